@@ -1,0 +1,56 @@
+using System;
+using System.IO;
+using System.Windows;
+using System.Xml.Serialization;
+
+namespace SyraVik.Workshop.Settings
+{
+    /// <summary>
+    /// Reads and writes project files as XML; unlike the global settings, nothing here is cached.
+    /// </summary>
+    public static class ProjectManager
+    {
+        #region VARIABLES
+
+        private static XmlSerializer _formatter;
+
+        #endregion
+
+        #region METHODS
+
+        #region PUBLIC
+
+        static ProjectManager()
+        {
+            _formatter = new XmlSerializer(typeof(ProjectSettings));
+        }
+
+        public static ProjectSettings Load(string path)
+        {
+            // Exceptions from a missing file or bad XML reach the caller.
+            using (var fileStream = new FileStream(path, FileMode.Open))
+                return (ProjectSettings) _formatter.Deserialize(fileStream);
+        }
+
+        public static void Save(string path, ProjectSettings settings)
+        {
+            using (var fileStream = new FileStream(path, FileMode.Create, FileAccess.ReadWrite))
+            {
+                // Serialization errors are only shown to the user; FileMode.Create has already
+                // emptied the file by then.
+                try
+                {
+                    _formatter.Serialize(fileStream, settings);
+                }
+                catch (Exception ex)
+                {
+                    MessageBox.Show(ex.Message + "\n" + ex.StackTrace);
+                }
+            }
+        }
+
+        #endregion
+
+        #endregion
+    }
+}

@@ -1,0 +1,36 @@
+namespace CommonInfrastructure.Common.Helpers
+{
+    public static class CollectionHelper
+    {
+        /// <summary>
+        /// Смещение значений в массиве (имитация сдвига массива)
+        /// </summary>
+        /// <param name="array">Массив</param>
+        /// <param name="start">Индекс стартового элемента</param>
+        /// <param name="count">Количество смещений вправо в массиве</param>
+        public static void Shift<T>(T[] array, int start, int count)
+        {
+            // Runs from the end toward start, so a positive count moves each element right before
+            // anything overwrites its new slot. The last element is never picked as a source.
+            for (int i = array.Length - 2; i >= start; i--)
+            {
+                //Значение выходит за границы массива
+                if (i + count >= array.Length ||
+                    i + count < 0)
+                    continue;
+
+                Swap(array, i, i + count);
+            }
+
+            // Clears the vacated start slot. start must be a valid index even when nothing moved.
+            array[start] = default;
+        }
+
+        public static void Swap<T>(T[] array, int index1, int index2)
+        {
+            T cash = array[index1];
+            array[index1] = array[index2];
+            array[index2] = cash;
+        }
+    }
+}
