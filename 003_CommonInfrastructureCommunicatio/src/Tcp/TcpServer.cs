@@ -47,6 +47,10 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp
 
         public event Action<Socket> Accepted;
 
+        public event Action Started;
+
+        public event Action Stopped;
+
         /// <summary>
         /// maxConnections is also the initial list capacity and the listen backlog, so a very large
         /// value reserves a large list.
@@ -104,6 +108,9 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp
                 _acceptAutoResetEvent.WaitOne(Timeout);
             }
 
+            if (_cancellationToken.IsCancellationRequested)
+                return;
+
             if (CanConnect)
                 Open();
         }
@@ -115,6 +122,9 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp
                 // The backlog equals MaxConnections.
                 Socket.Listen(MaxConnections);
                 Open();
+
+                if (!_cancellationToken.IsCancellationRequested)
+                    Started?.Invoke();
             }
             catch (SocketException exception)
             {
@@ -154,9 +164,13 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp
             if (_listenerThread == null)
                 return;
 
+            // Wakes a listener still waiting for a client.
+            _acceptAutoResetEvent.Set();
             _listenerThread.Join();
             _listenerThread = null;
             Close();
+
+            Stopped?.Invoke();
         }
 
         protected abstract TCommunication CreateTcpClientCommunicator(Socket socket, int packageSize = 0);

@@ -11,7 +11,7 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp.TwoWay
     /// Runs one thread reading and one thread writing on the same socket. A package size of 0 means
     /// data is passed on as it arrives and not cut into packages.
     /// </summary>
-    public class TcpTwoWayCommunication : TcpCommunication, IReceiver, ISender
+    public class TcpTwoWayCommunication : TcpCommunication, IReceiver, ISender, IDisposable
     {
         private List<byte> _receivingBuffer;
         private List<byte> _sendingBuffer;
@@ -61,7 +61,7 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp.TwoWay
         }
 
         /// <summary>
-        /// Empty data is ignored. The sender is woken only once the buffer holds more than
+        /// Empty data is ignored. The sender is woken once the buffer holds a whole package of
         /// SendPackageSize bytes, so with size 0 any data wakes it.
         /// </summary>
         public void Enqueue(byte[] data)
@@ -71,7 +71,7 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp.TwoWay
 
             _sendingBuffer.AddRange(data);
 
-            if (_sendingBuffer.Count > SendPackageSize)
+            if (_sendingBuffer.Count >= SendPackageSize)
                 _sendManualResetEventSlim.Set();
         }
 
@@ -221,6 +221,15 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp.TwoWay
             _sendingThread.Join();
             _receivingThread = null;
             _sendingThread = null;
+        }
+
+        public void Dispose()
+        {
+            _cancellationTokenSource.Cancel();
+            _sendManualResetEventSlim?.Set();
+            _receivingThread?.Join();
+            _sendingThread?.Join();
+            Socket?.Close();
         }
     }
 }

@@ -1,0 +1,12 @@
+using System;
+using System.Collections.Generic;
+
+namespace CommonInfrastructure.Pattern.Data.GenericRepository
+{
+    public interface ICanRemoveAllEntities<T>
+    {
+        event Action RemovedAll;
+
+        void RemoveAll();
+    }
+}
