@@ -725,6 +725,7 @@ namespace UserControlFun {
                     pos = mbr.BaseStream.Position;
                     if ((mbr.BaseStream.Position + sizearr) > mbr.BaseStream.Length) {
                         sizearr = mbr.BaseStream.Length - mbr.BaseStream.Position;
+                        System.Array.Resize(ref arrtmp1, Convert.ToInt32(sizearr));
                     }
                     mbr.BaseStream.Read(arrtmp1, 0, Convert.ToInt32(sizearr));
                     sw.Write(clsCANFile.ByteToStr(arrtmp1));
@@ -804,6 +805,7 @@ namespace UserControlFun {
                     pos = mbr.BaseStream.Position;
                     if ((mbr.BaseStream.Position + sizearr) > mbr.BaseStream.Length) {
                         sizearr = mbr.BaseStream.Length - mbr.BaseStream.Position;
+                        Array.Resize(ref arrtmp1, Convert.ToInt32(sizearr));
                     }
                     mbr.BaseStream.Read(arrtmp1, 0, Convert.ToInt32(sizearr));
                     clsCANFile.ByteToBLF(arrtmp1, ref handle);
@@ -943,6 +945,7 @@ namespace UserControlFun {
                     pos = mbr.BaseStream.Position;
                     if ((mbr.BaseStream.Position + sizearr) > mbr.BaseStream.Length) {
                         sizearr = mbr.BaseStream.Length - mbr.BaseStream.Position;
+                        System.Array.Resize(ref arrtmp, Convert.ToInt32(sizearr));
                     }
                     mbr.BaseStream.Read(arrtmp, 0, Convert.ToInt32(sizearr));
                     sw.Write(CRCByteToStr(arrtmp));
@@ -1064,6 +1067,7 @@ namespace UserControlFun {
                     pos = mbr.BaseStream.Position;
                     if ((mbr.BaseStream.Position + sizearr) > mbr.BaseStream.Length) {
                         sizearr = mbr.BaseStream.Length - mbr.BaseStream.Position;
+                        System.Array.Resize(ref arrtmp, Convert.ToInt32(sizearr));
                     }
                     mbr.BaseStream.Read(arrtmp, 0, Convert.ToInt32(sizearr));
                     sw.Write(WSByteToStr(arrtmp));
