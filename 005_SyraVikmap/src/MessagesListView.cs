@@ -22,7 +22,7 @@ namespace SyraVik.map
             this.View = View.Details;
             this.FullRowSelect = true;
             this.MultiSelect = false;
-            this.VirtualMode = false;
+            this.VirtualMode = true;
             this.VirtualListSize = 0;
 
             this.Font = new Font("Consolas", 9F, FontStyle.Regular, GraphicsUnit.Point, 204);
@@ -48,10 +48,10 @@ namespace SyraVik.map
 
         protected override unsafe void OnRetrieveVirtualItem(RetrieveVirtualItemEventArgs e)
         {
-            // Runs only when VirtualMode is on; the constructor turns it off, so a subclass must
-            // enable it and set VirtualListSize for rows to come from the buffer.
+            // Rows come from the buffer by index; the host sets VirtualListSize to the packet count.
             GPRS_PACKET* pak = this.m_trackmap.TrackLayer.mesages.Item(e.ItemIndex);
             DateTime utc = UnsafeMessageTableData.GetUTC(pak);
+            e.Item = new ListViewItem();
             this.OnFillListViewItem(e.Item, *pak, utc);
 
             base.OnRetrieveVirtualItem(e);
@@ -60,13 +60,18 @@ namespace SyraVik.map
 
         protected virtual void OnBuildColumns()
         {
+            this.Columns.Add("Time", 140);
+            this.Columns.Add("Latitude", 90);
+            this.Columns.Add("Longitude", 90);
         }
 
         protected virtual void OnFillListViewItem(ListViewItem lvi, GPRS_PACKET data, DateTime utc)
         {
-            // The item name carries the message time converted from UTC to local time, to the
+            // The row text and name carry the message time converted from UTC to local time, to the
             // second.
-            lvi.Name = utc.ToLocalTime().ToString("dd.MM.yyyy HH.mm.ss");
+            lvi.Text = lvi.Name = utc.ToLocalTime().ToString("dd.MM.yyyy HH.mm.ss");
+            lvi.SubItems.Add(data.Latitude.ToString("F6"));
+            lvi.SubItems.Add(data.Longitude.ToString("F6"));
         }
     }
 }

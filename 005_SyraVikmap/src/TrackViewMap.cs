@@ -205,10 +205,9 @@ namespace SyraVik.map
                         {
                             try
                             {
-                                // Date fields are taken as plain numbers here, not BCD as in
-                                // GetUTCFromBytes, so the same packet can give a different time;
+                                // Date fields are BCD, read by GetUTC as in the message list;
                                 // invalid values throw and are swallowed.
-                                DateTime _dt = new DateTime(2000 + (*pMsg).UTC2, (*pMsg).UTC1, (*pMsg).UTC0, (*pMsg).UTC3, (*pMsg).UTC4, (*pMsg).UTC5);
+                                DateTime _dt = UnsafeMessageTableData.GetUTC(pMsg);
                                 this.MessageClickEvent(_dt);
                             }
                             catch (Exception) { }

@@ -46,9 +46,13 @@ namespace SyraVik.Workshop.Tests.Commons
 
             using (var client = new System.Net.Sockets.TcpClient())
             {
-                client.Connect(IPAddress.Loopback, port);
+                // The listener thread may not be listening yet.
+                for (var tries = 0; !client.Connected; tries++)
+                {
+                    try { client.Connect(IPAddress.Loopback, port); }
+                    catch (SocketException) when (tries < 50) { Thread.Sleep(20); }
+                }
                 var frame = Enumerable.Range(1, 16).Select(x => (byte) x).ToArray();
-                // Two frames in one write with a partial third: only whole 16-byte packages are raised.
                 client.GetStream().Write(frame, 0, 16);
                 Assert.True(gotFrame.Wait(5000));
                 Assert.Equal(frame, received);

@@ -46,6 +46,7 @@ namespace SyraVik.map.protocols.PS
         {
             if (!disposed)
             {
+                if (m_pin.IsAllocated) m_pin.Free();
                 if (DataBuff != null) DataBuff = null;
                 if (m_count > 0) m_count = 0;
                 disposed = true;
