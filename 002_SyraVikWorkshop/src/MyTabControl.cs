@@ -33,7 +33,7 @@ namespace SyraVik.Workshop
                 Items = { new ToolStripMenuItem()
                 {
                     // Magenta pixels in the icon are drawn as transparent.
-                    Image = Properties.Resources.Close,
+                    Image = Properties.Resources.Close16x16,
                     ImageTransparentColor = Color.Magenta,
                     Name = "CloseToolStripMenuItem",
                     Text = "Закрыть",

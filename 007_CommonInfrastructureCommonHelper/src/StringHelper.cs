@@ -17,7 +17,7 @@ namespace CommonInfrastructure.Common.Helpers
             return result;
         }
 
-        public static string ReversBySegments(string @string, int count)
+        public static string ReversBySegments(this string @string, int count)
         {
             if (@string.Length == 0)
                 throw new InvalidOperationException("Строка не содержит символов, переворот строки недопустим");

@@ -7,7 +7,6 @@ using SyraVik.Workshop.Managers;
 using SyraVik.Workshop.Projects;
 using SyraVik.Workshop.Units;
 
-using CommonInfrastructure.Common.Core.Numbers;
 using CommonInfrastructure.IO.Xml;
 
 namespace SyraVik.Workshop.BufferManagement

@@ -13,8 +13,8 @@ namespace SyraVik.Workshop.Components
         private bool _isCellClicked;
         private int _rowSelectedIndex;
 
-        protected abstract void Fill(Boolean clear = false);
-        protected abstract void FillRow(Int32 index);
+        protected virtual void Fill(Boolean clear = false) { }
+        protected virtual void FillRow(Int32 index) { }
 
         public Int32 RowSelectedIndex
         {

@@ -9,7 +9,7 @@ namespace SyraVik.Workshop.Components
     /// Grid that tracks a single selected row index and raises SelectionSet or SelectionReset
     /// whenever that index is assigned.
     /// </summary>
-    public class DataGridView<T> : DataGridView, ISelectable
+    public class DataGridView<T> : System.Windows.Forms.DataGridView, ISelectable
     {
         private bool _isCellClicked;
 

@@ -11,7 +11,7 @@ namespace SyraVik.Workshop.Components
   /// Read-only grid of the manager's filters with a right-click menu for adding, reloading and
   /// saving filter files.
   /// </summary>
-  public class FilterDataGridViewComponent : DataGridView<Filter>
+  public class FilterDataGridView : DataGridView<Filter>
   {
     private ContextMenuStrip _contextMenuStrip;
     private ToolStripMenuItem _loadToolStripMenuItem;
@@ -19,7 +19,7 @@ namespace SyraVik.Workshop.Components
     private ToolStripMenuItem _saveToolStripMenuItem;
     private ToolStripMenuItem _saveSelectedToolStripMenuItem;
 
-    private FilterManager _manager;
+    private Managers.FilterManager _manager;
     private bool _isInitialized;
 
     #region Init
@@ -98,12 +98,12 @@ namespace SyraVik.Workshop.Components
 
     #region ctor
 
-    public FilterDataGridViewComponent()
+    public FilterDataGridView()
     {
       InitializeComponent();
     }
 
-    public FilterDataGridViewComponent( FilterManager manager ) : this()
+    public FilterDataGridView( Managers.FilterManager manager ) : this()
     {
       Initialize( manager );
     }
@@ -112,7 +112,9 @@ namespace SyraVik.Workshop.Components
 
     #region Methods
 
-    public void Initialize( FilterManager manager )
+    public Filter SelectedFilter => RowSelectedIndex == -1 ? null : _manager.Repository.GetByKey( RowSelectedIndex );
+
+    public void Initialize( Managers.FilterManager manager )
     {
       // Later calls are ignored, so the manager and its event subscriptions are bound only once.
       if( _isInitialized ) return;
@@ -129,7 +131,7 @@ namespace SyraVik.Workshop.Components
       // place.
       if( clear ) Clear();
       int i = 0;
-      foreach( var item in _manager.Filters )
+      foreach( var item in _manager.Repository.Get() )
       {
         FillRow( i, item );
         i++;
@@ -155,9 +157,13 @@ namespace SyraVik.Workshop.Components
 
     private void InitEvents()
     {
-      _manager.Cleared += ManagerOnCleared;
-      _manager.Update += ManagerOnUpdate;
-      _manager.Removed += ManagerOnRemoved;
+      _manager.Repository.RemovedAll += ManagerOnCleared;
+      _manager.Repository.Added += filter => ManagerOnUpdate();
+      _manager.Repository.AddedRange += filters => ManagerOnUpdate();
+      _manager.Repository.Edited += filter => ManagerOnUpdate();
+      _manager.Repository.EditedRange += filters => ManagerOnUpdate();
+      _manager.Repository.HierarchyChanged += ManagerOnUpdate;
+      _manager.Repository.Removed += ManagerOnRemoved;
 
       _loadToolStripMenuItem.Click += LoadToolStripMenuItemOnClick;
       _rebootToolStripMenuItem.Click += RebootToolStripMenuItemOnClick;
@@ -172,7 +178,7 @@ namespace SyraVik.Workshop.Components
 
       // The grid is read-only, so the flag is flipped on the manager's filter rather than in the
       // cell.
-      _manager[ e.RowIndex ].Enabled = !_manager[ e.RowIndex ].Enabled;
+      _manager.Repository.GetByKey( e.RowIndex ).Enabled = !_manager.Repository.GetByKey( e.RowIndex ).Enabled;
     }
 
     protected override void OnMouseClick( MouseEventArgs e )
@@ -202,9 +208,8 @@ namespace SyraVik.Workshop.Components
       Fill( true );
     }
 
-    private void ManagerOnRemoved( int index )
+    private void ManagerOnRemoved( Filter filter )
     {
-      Rows.RemoveAt( index );
       Fill( true );
       if( RowCount == 0 ) RowSelectedIndex = -1;
       else
@@ -230,10 +235,10 @@ namespace SyraVik.Workshop.Components
     {
       // Row indices are collected before the modal dialog opens; the grid rows map one-to-one to
       // the manager's filters.
-      var rows = new List<int>();
+      var rows = new List<Filter>();
       foreach( DataGridViewRow item in SelectedRows )
       {
-        rows.Add( item.Index );
+        rows.Add( _manager.Repository.GetByKey( item.Index ) );
       }
 
       using( var fileDialog = FileDialogs.SaveFileDialogManager.SaveFileDialogs[Properties.Resources.ExtensionFilter] )

@@ -14,19 +14,19 @@ namespace SyraVik.Workshop.Components
     /// Shows one row per distinct message of a CAN interface, refreshed by a timer that runs only
     /// while the server is started.
     /// </summary>
-    public class UniqueMessagesCanInterfaceDataGridView : DataGridView
+    public class UniqueMessagesCanInterfaceView : DataGridView
     {
         private Project _project;
         private CanInterface _canInterface;
         private bool _isInitialized;
         private System.Windows.Forms.Timer _timer;
 
-        public UniqueMessagesCanInterfaceDataGridView()
+        public UniqueMessagesCanInterfaceView()
         {
             InitializeComponent();
         }
 
-        public UniqueMessagesCanInterfaceDataGridView(CanInterface @interface, Project project) : this()
+        public UniqueMessagesCanInterfaceView(Project project, CanInterface @interface) : this()
         {
             Initialize(@interface, project);
         }
@@ -59,11 +59,26 @@ namespace SyraVik.Workshop.Components
                 _project.Server.Started += ServerOnStarted;
                 _project.Server.Stopped += ServerOnStopped;
                 _timer.Tick += TimerOnTick;
+                SettingsManager.Settings.UniqueMessagesCanInterfacesSettings.ControlGridCustomization.PropertyChanged += GridCustomizationOnPropertyChanged;
             }
 
-        private void ServerOnStopped() => _timer.Stop();
+        /// <summary>
+        /// The server and the loader raise their events on their own threads.
+        /// </summary>
+        private void OnUIThread(Action action)
+        {
+            if (IsHandleCreated && InvokeRequired) BeginInvoke(action);
+            else action();
+        }
 
-        private void ServerOnStarted() => _timer.Start();
+        private void ServerOnStopped() => OnUIThread(_timer.Stop);
+
+        private void ServerOnStarted() => OnUIThread(_timer.Start);
+
+        private void GridCustomizationOnPropertyChanged(object sender, PropertyChangedEventArgs e) =>
+            CellBorderStyle = SettingsManager.Settings.UniqueMessagesCanInterfacesSettings.ControlGridCustomization.EnabledGrid
+                ? DataGridViewCellBorderStyle.Single
+                : DataGridViewCellBorderStyle.None;
 
         #endregion
 
@@ -76,6 +91,8 @@ namespace SyraVik.Workshop.Components
 
             foreach (var column in SettingsManager.Settings.UniqueMessagesCanInterfacesSettings.ControlGridColumnsCustomized)
                 Columns.Add(new DataGridViewTextBoxColumn { HeaderText = column.Header, Name = column.Name, Width = column.Width});
+
+            GridCustomizationOnPropertyChanged(this, null);
 
             ResumeLayout(false);
             PerformLayout();
@@ -90,7 +107,7 @@ namespace SyraVik.Workshop.Components
                 FillRow(item);
         }
 
-        private void FillRow(Message message)
+        private void FillRow(Units.Message message)
         {
             var row = MessageConverter.ConvertUniqueMessageToArrayStringsForUniqueMessagesCanInterfaceDataGridView(_canInterface, message, _project.DateTimeAnalyzer);
             
@@ -129,7 +146,7 @@ namespace SyraVik.Workshop.Components
 
         #region Events
 
-        private void MessageManagerOnMessagesInitialized() => UpdateUI();
+        private void MessageManagerOnMessagesInitialized() => OnUIThread(UpdateUI);
         private void TimerOnTick(object sender, EventArgs e) => UpdateUI();
 
         #endregion

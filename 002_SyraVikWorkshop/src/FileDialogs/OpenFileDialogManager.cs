@@ -109,6 +109,17 @@ namespace SyraVik.Workshop.FileDialogs
                 CheckPathExists = true,
                 Multiselect = false
             });
+
+            // SendMessagesDataGridView asks for its dialog by this description.
+            OpenFileDialogs.Add("Данные отправляемых сообщений (*.syravik_send_messages)", new OpenFileDialog
+            {
+                DefaultExt = "syravik_send_messages",
+                Filter = "Данные отправляемых сообщений (*.syravik_send_messages)|*.syravik_send_messages",
+                Title = "Открыть отправляемые сообщения",
+                CheckFileExists = true,
+                CheckPathExists = true,
+                Multiselect = false
+            });
         }
         /// <summary>
         /// Returns null for an unknown extension, which leaves the dialog to choose its start
@@ -117,11 +128,11 @@ namespace SyraVik.Workshop.FileDialogs
         private static string GetInitialDirectory(string extension)
         {
             if (extension == Resources.ExtensionFilter)
-                return Settings.Default.FilterPath;
+                return Properties.Settings.Default.FilterPath;
             if (extension == Resources.ExtensionProject)
-                return Settings.Default.ProjectPath;
+                return Properties.Settings.Default.ProjectPath;
             if(extension == Resources.ExtensionCan)
-                return Settings.Default.LogPath;
+                return Properties.Settings.Default.LogPath;
             return null;
         }
         private static void SetInitialDirectory(string extension, string path)
@@ -130,12 +141,12 @@ namespace SyraVik.Workshop.FileDialogs
             // every successful open.
             var directoryName = new FileInfo(path).DirectoryName;
             if (extension == Resources.ExtensionFilter)
-                Settings.Default.FilterPath = directoryName;
+                Properties.Settings.Default.FilterPath = directoryName;
             if (extension == Resources.ExtensionProject)
-                Settings.Default.ProjectPath = directoryName;
+                Properties.Settings.Default.ProjectPath = directoryName;
             if (extension == Resources.ExtensionCan)
-                Settings.Default.LogPath = directoryName;
-            Settings.Default.Save();
+                Properties.Settings.Default.LogPath = directoryName;
+            Properties.Settings.Default.Save();
         }
     }
 }

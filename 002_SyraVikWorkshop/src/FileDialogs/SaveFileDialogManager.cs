@@ -56,6 +56,15 @@ namespace SyraVik.Workshop.FileDialogs
                 Title = "Сохранить файл фильтра (фильтров)",
                 CheckPathExists = true
             });
+
+            // SendMessagesDataGridView asks for its dialog by this description.
+            SaveFileDialogs.Add("Данные отправляемых сообщений (*.syravik_send_messages)", new SaveFileDialog()
+            {
+                DefaultExt = "syravik_send_messages",
+                Filter = "Данные отправляемых сообщений (*.syravik_send_messages)|*.syravik_send_messages",
+                Title = "Сохранить отправляемые сообщения",
+                CheckPathExists = true
+            });
         }
 
         /// <summary>

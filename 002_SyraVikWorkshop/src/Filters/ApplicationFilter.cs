@@ -66,6 +66,11 @@ namespace SyraVik.Workshop.Filters
             return base.Accessible() || EnabledSourceNnd || EnabledCommand;
         }
 
+        /// <summary>
+        /// For XmlSerializer; FilterManager.Load hands the loaded filter its project.
+        /// </summary>
+        public ApplicationFilter() => Type = EFilterType.Application;
+
         public ApplicationFilter(Project project) : base(project)
         {
             Type = EFilterType.Application;

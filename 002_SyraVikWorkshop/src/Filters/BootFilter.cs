@@ -67,6 +67,11 @@ namespace SyraVik.Workshop.Filters
             return base.Accessible() || EnabledSourceNnd || EnabledTargetNnd;
         }
 
+        /// <summary>
+        /// For XmlSerializer; FilterManager.Load hands the loaded filter its project.
+        /// </summary>
+        public BootFilter() => Type = EFilterType.Boot;
+
         public BootFilter(Project project) : base(project)
         {
             Type = EFilterType.Boot;

@@ -61,6 +61,11 @@ namespace SyraVik.Workshop.Filters
             }
         }
         
+        /// <summary>
+        /// For XmlSerializer; FilterManager.Load hands the loaded filter its project.
+        /// </summary>
+        public DateTimeFilter() => Type = EFilterType.DateTime;
+
         public DateTimeFilter(Project project) : base(project)
         {
             Type = EFilterType.DateTime;

@@ -92,6 +92,11 @@ namespace SyraVik.Workshop.Filters
             return base.Accessible() || EnabledMessageType || EnabledSourceNnd || EnabledTargetNnd;
         }
 
+        /// <summary>
+        /// For XmlSerializer; FilterManager.Load hands the loaded filter its project.
+        /// </summary>
+        public FileFilter() => Type = EFilterType.File;
+
         public FileFilter(Project project) : base(project)
         {
             Type = EFilterType.File;

@@ -10,27 +10,6 @@ using SyraVik.Workshop.Projects;
 namespace SyraVik.Workshop.Filters
 {
     /// <summary>
-    /// Перечисление всех возможных типов фильтров
-    /// </summary>
-    public enum EFilterType
-    {
-        
-        /// <summary>
-        /// XmlSerializer stores these by name, so renaming a member breaks filter files already
-        /// saved.
-        /// </summary>
-        Base,
-        General,
-        System,
-        Application,
-        Motor,
-        Boot,
-        Object,
-        Info,
-        File
-    }
-
-    /// <summary>
     /// Each concrete filter type must be listed with XmlInclude, or XmlSerializer cannot write or
     /// read it through the abstract Filter type.
     /// </summary>
@@ -165,7 +144,8 @@ namespace SyraVik.Workshop.Filters
             }
         }
 
-        public Project Project { get; }
+        [XmlIgnore]
+        public Project Project { get; internal set; }
 
         /// <summary>
         /// A change raises "Type", after which the manager detaches from this instance and treats
@@ -186,6 +166,8 @@ namespace SyraVik.Workshop.Filters
         /// The project is required because GeneralFilter reads the CAN interface settings through
         /// it.
         /// </summary>
+        protected Filter() => Id = Guid.NewGuid();
+
         protected Filter(Project project)
         {
             Project = project ?? throw new ArgumentNullException(nameof(project));

@@ -87,6 +87,11 @@ namespace SyraVik.Workshop.Filters
 
         #endregion
 
+        /// <summary>
+        /// For XmlSerializer; FilterManager.Load hands the loaded filter its project.
+        /// </summary>
+        public GeneralFilter() => Type = EFilterType.General;
+
         public GeneralFilter(Project project) : base(project)
         {
             Type = EFilterType.General;

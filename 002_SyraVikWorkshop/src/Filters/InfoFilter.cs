@@ -44,6 +44,11 @@ namespace SyraVik.Workshop.Filters
             return base.Accessible() || EnabledSourceNnd;
         }
 
+        /// <summary>
+        /// For XmlSerializer; FilterManager.Load hands the loaded filter its project.
+        /// </summary>
+        public InfoFilter() => Type = EFilterType.Info;
+
         public InfoFilter(Project project): base(project)
         {
             Type = EFilterType.Info;

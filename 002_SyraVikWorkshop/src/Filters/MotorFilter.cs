@@ -80,6 +80,11 @@ namespace SyraVik.Workshop.Filters
             return base.Accessible() || EnabledSourceNnd || EnabledCommand;
         }
 
+        /// <summary>
+        /// For XmlSerializer; FilterManager.Load hands the loaded filter its project.
+        /// </summary>
+        public MotorFilter() => Type = EFilterType.Motor;
+
         public MotorFilter(Project project) : base(project)
         {
             Type = EFilterType.Motor;

@@ -132,6 +132,11 @@ namespace SyraVik.Workshop.Filters
             }
         }
 
+        /// <summary>
+        /// For XmlSerializer; FilterManager.Load hands the loaded filter its project.
+        /// </summary>
+        public ObjectFilter() => Type = EFilterType.Object;
+
         public ObjectFilter(Project project): base(project)
         {
             Type = EFilterType.Object;

@@ -61,6 +61,11 @@ namespace SyraVik.Workshop.Filters
             }
         }
 
+        /// <summary>
+        /// For XmlSerializer; FilterManager.Load hands the loaded filter its project.
+        /// </summary>
+        public SystemFilter() => Type = EFilterType.System;
+
         public SystemFilter(Project project): base(project)
         {
             Type = EFilterType.System;

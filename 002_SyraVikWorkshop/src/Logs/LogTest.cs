@@ -28,7 +28,7 @@ namespace SyraVik.Workshop.Logs
         /// While the server runs the count is read live as stream length / 4; otherwise the value
         /// saved at pause is used.
         /// </summary>
-        public int Count => _project.Server.State == Enums.EStateServer.Started
+        public int Count => _project.Server.State == Enums.EServerState.Started
             ? (int)(Manager?.Repository?.Stream.Length >> 2 ?? 0)
             : _lastCount;
 
@@ -77,14 +77,15 @@ namespace SyraVik.Workshop.Logs
                 int firstIndexRange = -1;
                 int lastIndexRange = -1;
                 
-                while (start < end)
+                while (start <= end)
                 {
                     var bytes = _project.FileManager.Repository.GetRange(start, 0x10000);
                     for (var i = 0; i < bytes.Length; i += 0x10)
                     {
                         int position = start + (i >> 4);
-                        if ((bytes[i] & 0xF) > 8) continue;
+                        if (position > end) break;
                         var mes = MessageConverter.ConvertPackageToMessage(ref bytes, i);
+                        if (mes.Len > 8) continue;
                         foreach (Filter filter in filters)
                         {
                             if (!filter.Accessible() || !filter.Applicable(mes, position)) continue;
@@ -109,12 +110,14 @@ namespace SyraVik.Workshop.Logs
 
                     start += 0x10000;
                 }
+
+                if (firstIndexRange != -1)
+                    Ranges.Add(new BufferManagement.IntRange(firstIndexRange, lastIndexRange));
             }
             else
             {
                 var start = refreshed ? _project.MessageManager.PositionRange.Start : (_lastRange?.End ?? _project.MessageManager.PositionRange.Start);
-                // End is excluded here, while the added range includes it.
-                for (var i = start; i < _project.MessageManager.PositionRange.End; i++)
+                for (var i = start; i <= _project.MessageManager.PositionRange.End; i++)
                     Manager.SetPosition(i);
 
                 Ranges.Add(new BufferManagement.IntRange(_project.MessageManager.PositionRange.Start, _project.MessageManager.PositionRange.End));
@@ -124,7 +127,8 @@ namespace SyraVik.Workshop.Logs
             _lastRange = _project.MessageManager.PositionRange;
 
             Manager.Save();
-            
+            _lastCount = (int)(Manager.Repository.Stream.Length >> 2);
+
             Updated?.Invoke();
         }
 
@@ -133,6 +137,7 @@ namespace SyraVik.Workshop.Logs
         {
             _project.Server.Started += ServerOnStarted;
             _project.Server.Paused += ServerOnPaused;
+            _project.MessageManager.MessagesInitialized += Update;
             _project.FilterManager.Repository.Added += RepositoryOnAdded;
             _project.FilterManager.Repository.AddedRange += RepositoryOnAddedRange;
             _project.FilterManager.Repository.Edited += RepositoryOnEdited;

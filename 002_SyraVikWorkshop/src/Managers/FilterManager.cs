@@ -1,6 +1,7 @@
 using SyraVik.Workshop.Filters;
 using SyraVik.Workshop.Repositories;
 using System.Collections.Generic;
+using System.Linq;
 using CommonInfrastructure.IO.Xml;
 
 namespace SyraVik.Workshop.Managers
@@ -63,16 +64,20 @@ namespace SyraVik.Workshop.Managers
         }
 
         /// <summary>
-        /// The body is empty, so loading does nothing.
+        /// Adds the filters of the file, or replaces the current ones with them.
         /// </summary>
         public void Load(string path, bool replace = false)
         {
+            var filters = _xmlManager.LoadRange(path).ToList();
+            filters.ForEach(x => x.Project = _project);
 
+            if (replace) Repository.RemoveAll();
+            Repository.AddRange(filters);
         }
 
         /// <summary>
-        /// Filters defaults to null, and that null is handed straight to SaveRange.
+        /// Without a list every filter is saved.
         /// </summary>
-        public void Save(string path, IEnumerable<Filter> filters = null) => _xmlManager.SaveRange(path, filters);
+        public void Save(string path, IEnumerable<Filter> filters = null) => _xmlManager.SaveRange(path, filters ?? Repository.Get());
     }
 }

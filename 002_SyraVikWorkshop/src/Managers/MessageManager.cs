@@ -50,7 +50,7 @@ namespace SyraVik.Workshop.Managers
             if (!Repositories.ContainsKey((byte)message.CAN))
                 Repositories.Add((byte)message.CAN, new UniqueMessageRepository());
 
-            var mes = new Message(message);
+            var mes = new Units.Message(message);
             if (Repositories[(byte)message.CAN].ContainsByKey(message.IdNative))
             {
                 mes = Repositories[(byte)message.CAN].GetByKey(message.IdNative);
@@ -74,6 +74,7 @@ namespace SyraVik.Workshop.Managers
         #region Initialize and Events
         private void InitializeEvents()
         {
+            _project.FileManager.Created += FileManagerOnCreated;
             _project.FileManager.Loaded += FileManagerOnLoaded;
             _project.MessageConverter.FoundedDateTimeMessage += MessageConverterOnFoundedDateTimeMessage;
             _project.Server.Received += ServerOnReceived;
@@ -104,7 +105,7 @@ namespace SyraVik.Workshop.Managers
                         AddUniqueMessage(mes);
                     }
                     position += readLength;
-                    _project.Progress.ChangeValue(position);
+                    _project.Progress.ChangeValue(position - 1);
                 }
             _project.Progress.Reset();
 
@@ -147,6 +148,16 @@ namespace SyraVik.Workshop.Managers
             Task.Factory.StartNew(InitializeMessages);
         }
 
+        /// <summary>
+        /// A new capture file starts empty: no range, timestamps or unique messages yet.
+        /// </summary>
+        private void FileManagerOnCreated()
+        {
+            PositionRange = null;
+            PositionDateTimeMessages.Clear();
+            RemoveAllUniqueMessage();
+        }
+
         private void MessageConverterOnFoundedDateTimeMessage(int position, long binaryDateTime)
         {
             // Dictionary.Add throws if a position is reported twice, such as two reports without a
@@ -167,13 +178,10 @@ namespace SyraVik.Workshop.Managers
 
             var position = _project.FileManager.Repository.Add(obj);
 
-            // Add returns a byte offset; shifting by 4 turns it into a record index. A zero
-            // timestamp is not stored.
-            if (binDateTime != 0) PositionDateTimeMessages.Add(position >> 4, binDateTime);
+            // Add returns the record index. A zero timestamp is not stored.
+            if (binDateTime != 0) PositionDateTimeMessages.Add(position, binDateTime);
 
-            if (PositionRange == null)  PositionRange = new IntRange(0,0);
-
-            PositionRange = new IntRange(0, PositionRange.End + 1);
+            PositionRange = new IntRange(0, position);
             
             AddUniqueMessage(mes);
         }

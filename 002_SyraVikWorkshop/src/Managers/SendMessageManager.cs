@@ -25,17 +25,24 @@ namespace SyraVik.Workshop.Managers
         }
 
         /// <summary>
-        /// The replace flag is not used; the loaded list is only returned and the repository is
-        /// left as it was.
+        /// Adds the loaded messages to the repository, or replaces its messages with them.
         /// </summary>
         public IEnumerable<SendMessage> Load(string path, bool replace)
         {
-            return _xmlManager.LoadRange(path);
+            var messages = _xmlManager.LoadRange(path);
+
+            if (replace) Repository.RemoveAll();
+            Repository.AddRange(messages);
+
+            return messages;
         }
 
+        /// <summary>
+        /// Without a list every message is saved.
+        /// </summary>
         public void Save(string path, IEnumerable<SendMessage> messages = null)
         {
-            _xmlManager.SaveRange(path, messages);
+            _xmlManager.SaveRange(path, messages ?? Repository.Get());
         }
     }
 }

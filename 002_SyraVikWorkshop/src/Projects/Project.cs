@@ -38,11 +38,11 @@ namespace SyraVik.Workshop.Projects
         public CanInterfaceManager CanInterfaceManager { get; }
         public DateTimeAnalyzer DateTimeAnalyzer { get; }
         public FileManager FileManager { get; }
-        public FilterManager FilterManager { get; }
+        public Managers.FilterManager FilterManager { get; }
         public LogTest LogTest { get; }
         public Log Log { get; }
         public MessageConverter MessageConverter { get; }
-        public MessageManager MessageManager { get; }
+        public Managers.MessageManager MessageManager { get; }
         public SendMessageManager SendMessageManager { get; }
         public Server Server { get; }
         public PercentProgress Progress { get; }
@@ -96,7 +96,7 @@ namespace SyraVik.Workshop.Projects
             Server = new Server(this);
             CanInterfaceManager = new CanInterfaceManager();
             FileManager = new FileManager(this);
-            FilterManager = new FilterManager(this);
+            FilterManager = new Managers.FilterManager(this);
             MessageConverter = new MessageConverter(this);
             DateTimeAnalyzer = new DateTimeAnalyzer(this);
             MessageManager = new MessageManager(this);

@@ -12,9 +12,10 @@ namespace SyraVik.Workshop.Projects
         #region Constants
 
         /// <summary>
-        /// The path below spells the same name out again.
+        /// Settings/Manager keeps its own settings in Settings.xml beside it, so these have their
+        /// own file.
         /// </summary>
-        private const string FileName = "Settings.xml";
+        private const string FileName = "ApplicationSettings.xml";
 
         #endregion
         #region Fields
@@ -93,7 +94,7 @@ namespace SyraVik.Workshop.Projects
         static SettingsManager()
         {
             // The file sits in the application base directory.
-            Path = AppDomain.CurrentDomain.BaseDirectory + "\\" + "Settings.xml";
+            Path = AppDomain.CurrentDomain.BaseDirectory + "\\" + FileName;
             XmlManager = new XmlManager<ApplicationSettings>();
         }
 

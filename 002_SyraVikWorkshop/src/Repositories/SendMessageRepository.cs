@@ -83,7 +83,7 @@ namespace SyraVik.Workshop.Repositories
         public void RemoveRange(IEnumerable<SendMessage> entities)
         {
             foreach (var entity in entities)
-                _entities.Remove(entity);
+                Remove(entity);
         }
     }
 }

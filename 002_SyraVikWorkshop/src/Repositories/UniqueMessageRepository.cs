@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using SyraVik.Workshop.Units;
-using CommonInfrastructure.Common.Core.Helpers.CustomClasses;
 using CommonInfrastructure.Pattern.Data.GenericRepository;
 
 namespace SyraVik.Workshop.Repositories

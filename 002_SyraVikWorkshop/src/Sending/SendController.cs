@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Windows.Forms;
 using SyraVik.Workshop.BufferManagement;
 using SyraVik.Workshop.Managers;
@@ -48,7 +49,10 @@ namespace SyraVik.Workshop.Sending
             _sendMessagesDictionary = new Dictionary<DateTime, List<SendMessage>>();
             _timerQueue = new Timer();
 
-            Manager = new SendMessageManager(_project);
+            Manager = _project.SendMessageManager;
+
+            InitializeEvents();
+            _timerQueue.Start();
 
             _isInitialized = true;
         }
@@ -65,27 +69,28 @@ namespace SyraVik.Workshop.Sending
         }
 
         /// <summary>
-        /// Looks up the list for DateTime.Now, so only messages whose key equals the current
-        /// instant are found.
+        /// While the server runs, sends every enabled message that is due by now.
         /// </summary>
         private void TimerQueueOnTick(object sender, EventArgs e)
         {
+            if (_project.Server.State != Enums.EServerState.Started) return;
+
             var now = DateTime.Now;
-            var queue = _sendMessagesDictionary[now];
+            var queue = _sendMessagesDictionary.Where(x => x.Key <= now).SelectMany(x => x.Value).ToList();
 
             foreach (var message in queue)
             {
-                if (!message.Enabled) continue;
+                if (!message.Enabled || message.DateTime > now) continue;
 
                 _project.Server.AddSend(message);
 
                 // Count is decremented on each send; at zero the message is disabled. A repeating
-                // message gets its DateTime moved by Period milliseconds, but its dictionary key
+                // message is due again Period milliseconds after this send, but its dictionary key
                 // stays the same.
                 message.Count--;
 
                 if (message.Count != 0)
-                    message.DateTime = message.DateTime.AddMilliseconds(message.Period);
+                    message.DateTime = now.AddMilliseconds(message.Period);
                 else
                     message.Enabled = false;
             }

@@ -114,6 +114,7 @@ namespace SyraVik.Workshop.Units
         public SendMessage()
         {
             _message = new byte[16];
+            _timer = new Timer();
         }
 
         [NotifyPropertyChangedInvocator]

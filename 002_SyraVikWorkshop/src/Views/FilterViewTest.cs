@@ -13,7 +13,7 @@ namespace SyraVik.Workshop.Views
     public partial class FilterViewTest : UserControl
     {
         private bool            _autoHideSettingsPanel;
-        private FilterManager   _filterManager;
+        private Managers.FilterManager _filterManager;
         private bool            _isInitialized;
         private bool            _setFilterHandle;
         /// <summary>
@@ -43,9 +43,9 @@ namespace SyraVik.Workshop.Views
         /// Same as the parameterless constructor followed by Initialize; the parameterless one
         /// leaves the view unusable until Initialize is called.
         /// </summary>
-        public FilterViewTest(FilterManager filterManager) : this() => Initialize(filterManager);
+        public FilterViewTest(Managers.FilterManager filterManager) : this() => Initialize(filterManager);
 
-        public void Initialize(FilterManager filterManager)
+        public void Initialize(Managers.FilterManager filterManager)
         {
             // Repeated calls are ignored, so the manager given first stays in use and events are
             // subscribed once.

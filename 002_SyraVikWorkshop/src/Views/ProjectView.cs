@@ -1,11 +1,14 @@
 using System;
 using System.ComponentModel;
+using System.Linq;
 using System.Windows.Forms;
 using SyraVik.Workshop.Components;
 using SyraVik.Workshop.Enums;
 using SyraVik.Workshop.FileDialogs;
 using SyraVik.Workshop.Projects;
 using SyraVik.Workshop.Properties;
+using SyraVik.Workshop.Sending;
+using SyraVik.Workshop.Settings;
 using SyraVik.Workshop.Windows;
 using CommonInfrastructure.Common.Progresses;
 
@@ -39,12 +42,13 @@ namespace SyraVik.Workshop.Views
         private ToolStripButton _clearToolStripButton;
         private ToolStripButton _cancelOperationToolStripButton;
         private LogListView _logListView;
-        private TabControl _controlsTabControl;
+        private System.Windows.Forms.TabControl _controlsTabControl;
         private TabPage FiltersTabPage;
         private FilterViewTest _filterView;
         private TabPage SendMessageTabPage;
         private SendingView _sendingView;
         private LoadingView _loadingView;
+        private SendController _sendController;
 
         public ProjectView()
         {
@@ -108,8 +112,10 @@ namespace SyraVik.Workshop.Views
             {
                 case nameof(Project.Settings):
                     // The dialog replaces the whole settings object, so the new instance must be
-                    // subscribed to keep receiving CanInterfaces changes.
+                    // subscribed to keep receiving CanInterfaces changes, and its interfaces get
+                    // their tabs.
                     _project.Settings.PropertyChanged += SettingsOnPropertyChanged;
+                    InitializeUniqueMessagesCanInterfaceViewUI();
                     break;
             }
         }
@@ -130,6 +136,7 @@ namespace SyraVik.Workshop.Views
             _filterView.Initialize(_project.FilterManager);
             _loadingView.Initialize(_project.Progress);
             _sendingView.Initialize(_project.SendMessageManager);
+            _sendController = new SendController(_project);
 
             InitializeUniqueMessagesCanInterfaceViewUI();
         }
@@ -164,6 +171,11 @@ namespace SyraVik.Workshop.Views
         {
             _project.FileManager.Repository.Clear();
             _project.MessageManager.RemoveAllUniqueMessage();
+            _project.MessageManager.PositionDateTimeMessages.Clear();
+
+            foreach (System.Windows.Forms.TabPage tabPage in _controlsTabControl.TabPages)
+                foreach (var view in tabPage.Controls.OfType<UniqueMessagesCanInterfaceView>())
+                    view.Clear();
         }
 
         /// <summary>

@@ -17,7 +17,7 @@ namespace SyraVik.Workshop.Windows
         /// name, so tab text and project name must stay equal.
         /// </summary>
         public Project CurrentProject => ProjectManager.GetProject(ProjectsTabControl.SelectedTab.Text);
-        private Settings _settingsView;
+        private Workshop.Settings.Settings _settingsView;
 
         public Main()
         {
@@ -64,7 +64,7 @@ namespace SyraVik.Workshop.Windows
 
         private void InitUI()
         {
-            _settingsView = new Settings();
+            _settingsView = new Workshop.Settings.Settings();
 
             // The recent-file submenus are hidden in the designer and shown only when at least one
             // entry exists.
@@ -73,7 +73,7 @@ namespace SyraVik.Workshop.Windows
                 LastProjectsToolStripMenuItem.Visible = true;
                 foreach (var item in Properties.Settings.Default.LastProjects)
                 {
-                    LastProjectsToolStripMenuItem.DropDownItems.Add(item);
+                    LastProjectsToolStripMenuItem.DropDownItems.Add(item).Click += LastProjectsDropDownItemClick;
                 }
             }
 
@@ -119,7 +119,7 @@ namespace SyraVik.Workshop.Windows
             // The project name serves as both the tab key and its caption; CloseTab removes by
             // this key and ProjectDropDownItemClick selects by it.
             ProjectsTabControl.TabPages.Add(project.Name, project.Name);
-            ProjectsTabControl.TabPages[project.Name].Controls.Add(new ProjectView(project));
+            ProjectsTabControl.TabPages[project.Name].Controls.Add(new ProjectView(project) {Dock = DockStyle.Fill});
         }
 
         private void CloseSelectedTab()
@@ -180,7 +180,7 @@ namespace SyraVik.Workshop.Windows
             // Thrown before anything is added, so LastProjectsDropDownItemClick can report a
             // missing file without leaving a half-opened project.
             if (!File.Exists(path)) throw new FileNotFoundException("Файл проекта не найден по указанному пути", path);
-            var project = new Project(Path.GetFileNameWithoutExtension(path), ProjectManager.LoadSettings(path));
+            var project = new Project(Path.GetFileNameWithoutExtension(path)) { Settings = ProjectManager.LoadSettings(path) };
             AddProject(project);
             Properties.Settings.Default.ProjectPath = new FileInfo(path).DirectoryName;
             // A path already in the list is not inserted again, so it keeps its existing position.
@@ -246,12 +246,11 @@ namespace SyraVik.Workshop.Windows
             // The project and its tab are created before the dialog is shown, so they remain open
             // even when the dialog is cancelled.
             var project = CreateProject();
-            using (var ofd = OpenFileDialogManager.OpenFileDialogs[Properties.Resources.ExtensionCAN])
+            using (var ofd = OpenFileDialogManager.OpenFileDialogs[Properties.Resources.ExtensionCan])
             {
                 ofd.InitialDirectory = Properties.Settings.Default.LogPath;
                 if (ofd.ShowDialog() != DialogResult.OK) return;
-                project.FileManager.ChangeFileForOpen(ofd.FileName);
-                project.FileManager.LoadFromFile(project.Analyzer);
+                project.FileManager.Load(ofd.FileName);
                 Properties.Settings.Default.LogPath = new FileInfo(ofd.FileName).DirectoryName;
                 // Unlike OpenProject, the path is inserted without a duplicate check; the 10-entry
                 // cap still applies.
@@ -266,12 +265,11 @@ namespace SyraVik.Workshop.Windows
 
         private void SaveLog()
         {
-            using (var sfd = SaveFileDialogManager.SaveFileDialogs[Properties.Resources.ExtensionCAN])
+            using (var sfd = SaveFileDialogManager.SaveFileDialogs[Properties.Resources.ExtensionCan])
             {
                 sfd.InitialDirectory = Properties.Settings.Default.LogPath;
                 if (sfd.ShowDialog() != DialogResult.OK) return;
-                CurrentProject.FileManager.ChangeFileForSave(sfd.FileName);
-                CurrentProject.FileManager.LoadFromFile(CurrentProject.Analyzer);
+                CurrentProject.FileManager.Save(sfd.FileName);
                 Properties.Settings.Default.LogPath = new FileInfo(sfd.FileName).DirectoryName;
                 Properties.Settings.Default.LastLogs.Insert(0, sfd.FileName);
 
@@ -343,6 +341,9 @@ namespace SyraVik.Workshop.Windows
             catch (FileNotFoundException ex)
             {
                 MessageBox.Show(ex.Message + "\nДанный путь будет удален из меню последних файлов");
+                Properties.Settings.Default.LastProjects.Remove(ex.FileName);
+                Properties.Settings.Default.Save();
+                LastProjectsToolStripMenuItem.DropDownItems.Remove((ToolStripMenuItem) sender);
             }
         }
 
@@ -364,15 +365,12 @@ namespace SyraVik.Workshop.Windows
         /// </summary>
         private void GridInterfaceStatsToolStripMenuItem_Click(object sender, EventArgs e)
         {
-            foreach (var interfaceStatistics in CurrentProject.InterfaceStats)
-            {
-                interfaceStatistics.Settings.Grid = GridInterfaceStatsToolStripMenuItem.Checked;
-            }
+            SettingsManager.Settings.UniqueMessagesCanInterfacesSettings.ControlGridCustomization.EnabledGrid = GridInterfaceStatsToolStripMenuItem.Checked;
         }
 
         private void GridLogToolStripMenuItem_Click(object sender, EventArgs e)
         {
-            CurrentProject.Log.Settings.Grid = GridLogToolStripMenuItem.Checked;
+            SettingsManager.Settings.LogSettings.ControlGridCustomization.EnabledGrid = GridLogToolStripMenuItem.Checked;
         }
 
         private void HelpMenuToolStripMenuItem_Click(object sender, EventArgs e)

@@ -101,10 +101,6 @@ namespace SyraVik.Workshop.Components.Filters
                     break;
             }
 
-            // This runs after the switch and sets SelectedItem to the bare enum name, which is not
-            // among the combo items.
-            _typeFilterComboBox.SelectedItem = filter.Type.ToString();
-
             _labelFilterTextBox.Text = filter.Label;
             _enabledFilterCheckBox.Checked = filter.Enabled;
             // Black means no colour: with UseColor off the button shows black whatever Color

@@ -1,7 +1,6 @@
 using System;
 using System.Drawing;
 using System.Windows.Forms;
-using SyraVik.Workshop.Common;
 using SyraVik.Workshop.Filters;
 using CommonInfrastructure.Common.Helpers;
 

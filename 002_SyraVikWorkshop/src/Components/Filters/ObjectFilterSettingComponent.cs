@@ -4,7 +4,6 @@ namespace SyraVik.Workshop.Components.Filters
 
   using System;
   using System.Windows.Forms;
-  using SyraVik.Workshop.Controls;
   using SyraVik.Workshop.Filters;
 
   #endregion

@@ -2,9 +2,6 @@ using System;
 using System.Drawing;
 using System.Windows.Forms;
 using SyraVik.Workshop.Filters;
-using SyraVik.Workshop.IO;
-using SyraVik.Workshop.Messages;
-using SyraVik.Workshop.Settings.Filters;
 
 namespace SyraVik.Workshop.Components.Filters{
   /// <summary>
