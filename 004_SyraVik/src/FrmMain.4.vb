@@ -54,7 +54,7 @@ Partial Public Class frmMain
     Private WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
     Private WithEvents MenuItem_SetTimeUTC As System.Windows.Forms.MenuItem
     Private WithEvents MenuItem_SetTimeSYS As System.Windows.Forms.MenuItem
-    Private WithEvents CheckedListBox_NND As System.Windows.Forms.CheckedListBox
+    Friend WithEvents CheckedListBox_NND As System.Windows.Forms.CheckedListBox
     Private WithEvents ContextMenu_NND As System.Windows.Forms.ContextMenu
     Private WithEvents ComboBox_CRIS As System.Windows.Forms.ComboBox
     Private WithEvents mnuObjectSavePos As System.Windows.Forms.MenuItem
@@ -73,16 +73,16 @@ Partial Public Class frmMain
     ''' </summary>
     Private WithEvents GroupBox_FiltrMess As System.Windows.Forms.GroupBox
     Private WithEvents CheckBox_FiltrOBJ As System.Windows.Forms.CheckBox
-    Private WithEvents ComboBox_FiltrMess As System.Windows.Forms.ComboBox
-    Private WithEvents CheckBox_FiltrCRIS As System.Windows.Forms.CheckBox
-    Private WithEvents CheckBox_FiltrNND As System.Windows.Forms.CheckBox
+    Friend WithEvents ComboBox_FiltrMess As System.Windows.Forms.ComboBox
+    Friend WithEvents CheckBox_FiltrCRIS As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox_FiltrNND As System.Windows.Forms.CheckBox
     Private WithEvents CheckBox_FiltrCAN As System.Windows.Forms.CheckBox
-    Private WithEvents CheckBox_FiltrLOG As System.Windows.Forms.CheckBox
-    Private WithEvents CheckBox_ViewMess As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox_FiltrLOG As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox_ViewMess As System.Windows.Forms.CheckBox
     Private WithEvents GroupBox_CAN As System.Windows.Forms.GroupBox
     Private WithEvents GroupBox_CRIS_NND As System.Windows.Forms.GroupBox
     Private WithEvents Label_DeviceCounter As System.Windows.Forms.Label
-    Private WithEvents CheckBox_All As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox_All As System.Windows.Forms.CheckBox
     Private WithEvents Label_ChipMode As System.Windows.Forms.Label
     ''' <summary>
     ''' Minimum, Maximum and Value are all 255, shown as "FF" in hex. Assigning any other Value
@@ -107,8 +107,8 @@ Partial Public Class frmMain
     ''' Declared as a RadioButton despite the name. It shares GroupBox_MCU with CheckBox_GoBoot, so
     ''' checking one clears the other.
     ''' </summary>
-    Private WithEvents CheckBox_StartApp As System.Windows.Forms.RadioButton
-    Private WithEvents CheckBox_GoBoot As System.Windows.Forms.RadioButton
+    Friend WithEvents CheckBox_StartApp As System.Windows.Forms.RadioButton
+    Friend WithEvents CheckBox_GoBoot As System.Windows.Forms.RadioButton
     ''' <summary>
     ''' Tabs pick images by index: Chip 0, Boot 1, OBJ 2, LOG 3. Reordering the image stream changes
     ''' the tab icons.

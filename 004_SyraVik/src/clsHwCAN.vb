@@ -4,6 +4,14 @@ Imports Newtonsoft.Json
 
 Module modHwCAN
     Public WithEvents hwCAN As clsHwCAN
+    ' eventCANhardware codes (frmMain tests them raw: 6 no action, 7 and 8 clear the node list)
+    Public Enum enumHandleEvent
+        evCrash = 6
+    End Enum
+    Public Enum eventTypeCAN
+        STOP_CAN = 7
+        DISCONNECT_DEVICE_CAN = 8
+    End Enum
 End Module
 
 ''' <summary>
@@ -99,7 +107,7 @@ Public Class clsHwCAN
         Return Nothing
     End Function
 
-    Public Sub Dispose() Implements IHwCAN.Dispose, IDisposable.Dispose
+    Public Overloads Sub Dispose() Implements IHwCAN.Dispose, IDisposable.Dispose
         Dispose(True)
         System.GC.SuppressFinalize(Me)
     End Sub

@@ -672,7 +672,7 @@ start_read:
             End If
         End Get
     End Property
-    Default Public ReadOnly Property DRV(n As Integer) As CFS_DRIVE
+    Default Public ReadOnly Property Item(n As Integer) As CFS_DRIVE
         Get
             Return mDRV(n)
         End Get

@@ -135,7 +135,7 @@ Public Class clsSyraVikServer
 
                     Dim dtx As UInt32 = System.BitConverter.ToUInt32(mSC.rx_arr, mSC.rx_id + &H0)
 
-                    _message.m_dwTime = CInt(dtx)
+                    _message.m_dwTime = System.BitConverter.ToInt32(mSC.rx_arr, mSC.rx_id + &H0)
                     Dim cport As CAN_PORT = (mSC.rx_arr(mSC.rx_id + &H2) And &H3) + 1
                     Dim data_len As CAN_DLC = mSC.rx_arr(mSC.rx_id + &H3) >> 4
                     Select Case data_len

@@ -9,7 +9,7 @@ Public Class ctrlOBJ
     Friend myOBJ As New clsOBJ(1, 0, 0)
     Private toolTip1 As New System.Windows.Forms.ToolTip
     ''' <summary>
-    ''' When True, an EV_Disposed message disposes this control. The isClosing property switches it.
+    ''' When True, an lP_comm._Close message disposes this control. The isClosing property switches it.
     ''' </summary>
     Private bClosing As Boolean = True 'closing after 'evOBJ_Close'
     Private b_update As Boolean
@@ -193,14 +193,14 @@ Public Class ctrlOBJ
     Protected Overrides Sub WndProc(ByRef _mess As System.Windows.Forms.Message)
         Dim tmp As New OBJ_STRUCT
         ' WParam points at an OBJ_STRUCT that is copied out once here, and LParam selects the
-        ' event. Messages other than WM_OBJ go straight to the base class.
-        If _mess.Msg = WM_OBJ Then
+        ' event. Messages other than WM_VOBJ_EVENT go straight to the base class.
+        If _mess.Msg = WndMsg.WM_VOBJ_EVENT Then
             Dim was As OBJ_STRUCT
             was = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(_mess.WParam, GetType(OBJ_STRUCT)), OBJ_STRUCT)
             tmp = was
 
             Select Case _mess.LParam
-                Case EV_OBJ_STATUS
+                Case lP_comm._CommOBJ
 
                     Select Case tmp.command
                         Case messOBJ._Event
@@ -230,7 +230,7 @@ Public Class ctrlOBJ
 
                     End Select
 
-                Case EV_OBJ_BUILD 'fields
+                Case lP_comm._InfoOBJ 'fields
                     ' A layout message for another object number is ignored. An exception while
                     ' building is dropped, and the remaining steps, including clearing the text
                     ' buffers, are skipped.
@@ -258,9 +258,9 @@ Public Class ctrlOBJ
 
                     End If
 
-                Case EV_OBJ_XAF_VALUE
+                Case lP_comm._ArrayOBJ
                     ' An Exit Sub in this or the later cases returns before MyBase.WndProc, so a
-                    ' WM_OBJ message dropped here never reaches the base class.
+                    ' WM_VOBJ_EVENT message dropped here never reaches the base class.
                     If tmp.data(RxID1) <> myOBJ.Number Then Exit Sub
 
                     ' The first accepted format locks FormatArray. Later messages with a different
@@ -301,7 +301,7 @@ Public Class ctrlOBJ
                     End Select
                     VM_TL_Value(myOBJ.Array(0))
 
-                Case EV_OBJ_XAF_CROSS
+                Case lP_comm._CrossOBJ
                     If tmp.data(RxID1) <> myOBJ.Number Then Exit Sub
                     myOBJ.isCross = True
                     ' RxD2 is the high byte and RxD3 the low byte. For example, &H12 and &H34
@@ -316,7 +316,7 @@ Public Class ctrlOBJ
                         ListBox_Cross.Items(1) = modMCS51.byteHEX(tmp.data(RxD4)) & " " & modMCS51.byteHEX(tmp.data(RxD5))
                     End If
 
-                Case EV_OBJ_XAF_BITS
+                Case lP_comm._BitsOBJ
                     If tmp.data(RxID1) <> myOBJ.Number Then Exit Sub
                     Dim dlc As Integer = tmp.dlc - 1
 
@@ -341,7 +341,7 @@ Public Class ctrlOBJ
 
                     Next i
                     strBitsWait = ""
-                Case EV_OBJ_XAF_NAME
+                Case lP_comm._NameOBJ
                     If tmp.data(RxID1) <> myOBJ.Number Then Exit Sub
                     Dim dlc As Integer = tmp.dlc - 1
 
@@ -354,7 +354,7 @@ Public Class ctrlOBJ
                     myOBJ.Name = Replace(strNameWait, "Є", "э")
                     strNameWait = ""
 
-                Case EV_OBJ_XAF_HELP
+                Case lP_comm._HelpOBJ
                     If tmp.data(RxID1) <> myOBJ.Number Then Exit Sub
                     Dim dlc As Integer = tmp.dlc - 1
 
@@ -367,16 +367,16 @@ Public Class ctrlOBJ
                     myOBJ.Help = Replace(strHelpWait, "Є", "э")
                     strHelpWait = ""
 
-                Case EV_OBJ_XAF_EXT
+                Case lP_comm._UserOBJ
 
                     If tmp.data(RxID1) <> myOBJ.Number Then Exit Sub
 
 
-                Case EV_SaveMyPosition
+                Case lP_comm._SavePosition
 
                     RaiseEvent ev_SavePosition()
 
-                Case EV_Disposed
+                Case lP_comm._Close
                     ' With isClosing False the control stays alive, and the host is only told
                     ' through ev_Close.
                     If bClosing = True Then
@@ -384,23 +384,23 @@ Public Class ctrlOBJ
                     End If
                     RaiseEvent ev_Close()
 
-                Case EV_OnTop    'OnTop = Checked
+                Case lP_comm._OnTop    'OnTop = Checked
                     ' Going through the check boxes means their CheckedChanged handlers raise
                     ' ev_OnTop and ev_Opacity. A message and a click therefore take the same path,
                     ' and no event fires when the state is already set.
                     ChB_OnTop.Checked = True
-                Case EV_NotOnTop    'OnTop = Unchecked
+                Case lP_comm._OffTop    'OnTop = Unchecked
                     ChB_OnTop.Checked = False
-                Case EV_Opacity    'Weniger transparent
+                Case lP_comm._TransparentOn    'Weniger transparent
                     ChB_Transparent.Checked = True
-                Case EV_NotOpacity    'Normal
+                Case lP_comm._TransparentOff    'Normal
                     ChB_Transparent.Checked = False
-                Case EV_Disable
+                Case lP_comm._Disable
                     ' Switches the whole control, unlike MeEnable, which switches the child
                     ' controls and b_Enable.
                     Me.Enabled = False
                     RaiseEvent ev_Enable(False)
-                Case EV_Enable
+                Case lP_comm._Enable
                     Me.Enabled = True
                     RaiseEvent ev_Enable(True)
             End Select

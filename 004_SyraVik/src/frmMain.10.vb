@@ -451,7 +451,7 @@ Partial Public Class frmMain
         End Try
     End Function
 
-    Private Function PrepareBootInfo(ByVal nnd As Byte, ByVal can As Byte, ByRef bootINFO As BOOT_INFO_STRUCT) As Boolean
+    Friend Function PrepareBootInfo(ByVal nnd As Byte, ByVal can As Byte, ByRef bootINFO As BOOT_INFO_STRUCT) As Boolean
         Try
             Dim idProg As Integer
             For Each xel In xdocDB.Element("Table").Element("NND").Elements("Element")

@@ -518,9 +518,9 @@ Partial Public Class frmMain
             Dim cururl As String
             ' This version literal must stay equal to the one passed to compareversions.
             If "0.1.24".Contains("beta") Then
-                cururl = "http://updates.example:8090/api/app/cbu?beta=1"
+                cururl = UPDATE_HOST & "/api/app/cbu?beta=1"
             Else
-                cururl = "http://updates.example:8090/api/app/cbu"
+                cururl = UPDATE_HOST & "/api/app/cbu"
             End If
             Dim ResponseStream As Stream = WebRequest.Create(cururl).GetResponse.GetResponseStream
             Dim sr As StreamReader = New StreamReader(ResponseStream)

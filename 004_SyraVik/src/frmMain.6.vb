@@ -3,10 +3,7 @@ Imports System.Timers
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    Private Const WM_NCLBUTTONDOWN As Integer = &HA1
 
-    Private Declare Function SendMessage Lib "user32.dll" (ByVal hWnd As IntPtr, ByVal Msg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
-    Private Declare Function ReleaseCapture Lib "user32.dll" () As Boolean
 
     '-----------------------------------------------------------
     Private Sub frmMain_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed

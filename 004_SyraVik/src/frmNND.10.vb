@@ -594,7 +594,7 @@ Partial Public Class frmNND
     Private Sub loadNND(ByVal _nnd As Byte)
         Dim tmpBootINFO As BOOT_INFO_STRUCT
         tmpBootINFO = New BOOT_INFO_STRUCT
-        If PrepareBootInfo(_nnd, g_can, tmpBootINFO) = True Then
+        If StartForm.PrepareBootInfo(_nnd, g_can, tmpBootINFO) = True Then
             tmpBootINFO.CAN = g_can
             tmpBootINFO.NND = _nnd
             tmpBootINFO.APP.crc = True

@@ -16,9 +16,9 @@ Public Class frmUpdater
 
             Dim jsonRequest As String
             If "0.1.24".Contains("beta") Then
-                jsonRequest = "http://updates.example:8090/api/app/cbu?beta=1"
+                jsonRequest = UPDATE_HOST & "/api/app/cbu?beta=1"
             Else
-                jsonRequest = "http://updates.example:8090/api/app/cbu"
+                jsonRequest = UPDATE_HOST & "/api/app/cbu"
             End If
 
 
@@ -61,7 +61,7 @@ Public Class frmUpdater
                 If System.IO.File.Exists(dlg.FileName) Then
                     Kill(dlg.FileName)
                 End If
-                My.Computer.Network.DownloadFile("http://updates.example:8090" & JObject.SelectToken("app").SelectToken("release").Value(Of String)("url"), dlg.FileName)
+                My.Computer.Network.DownloadFile(UPDATE_HOST & JObject.SelectToken("app").SelectToken("release").Value(Of String)("url"), dlg.FileName)
                 If System.IO.File.Exists(dlg.FileName) Then
                     MsgBox("Succesfuly downloaded")
                 End If
@@ -75,6 +75,6 @@ Public Class frmUpdater
     End Sub
 
     Private Sub LinkLabel1_LinkClicked(sender As System.Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles linklblGoToSite.LinkClicked
-        Process.Start("http://updates.example:8090/app/cbu")
+        Process.Start(UPDATE_HOST & "/app/cbu")
     End Sub
 End Class

@@ -128,6 +128,14 @@ Public Module modBoot
         _write_verify = 3
         _abort = 4
         _finish = 7
+        ' The same codes under the names clsBoot uses, as the MASK_BOOT_COMM_* values below.
+        _Nothing = MASK_BOOT_COMM_DISCONNECT
+        _Group = MASK_BOOT_COMM_BASE
+        _Upload = MASK_BOOT_COMM_WRITE
+        _Download = MASK_BOOT_COMM_WRITE_VERIFY
+        _Stop = MASK_BOOT_COMM_ABORT
+        _DirectFlash = MASK_BOOT_COMM_FINISH
+        _Execute = MASK_BOOT_COMM_CONNECT
     End Enum
 
     Public Enum enumBootTarget
@@ -140,6 +148,8 @@ Public Module modBoot
         _File = 6
         _IP_sock = 7
         _Secure = 8
+        ' Memory targets lie below _Other; the boot info targets above it get no size announcement.
+        _Other = 9
 
         _BootHW = 11
         _BootMID = 12

@@ -354,7 +354,7 @@ sBOOT:
         _XAF.Serial_0 = (CByte(Val(Right(CStr(Year(Now)), 1)) * 16) + CByte(Month(Now)))
         ' Serial_0 holds the last digit of the year in the high nibble and the month in the low
         ' nibble, e.g. a year ending in 4 with month 11 gives &H4B.
-        _XAF.Serial_1 = Day(Now)
+        _XAF.Serial_1 = DateAndTime.Day(Now)
         ' _time is seconds since midnight. Halved, it fits 16 bits (86400 / 2 = 43200), with
         ' two-second resolution.
         _XAF.Serial_2 = HByte(CInt(_time / 2))

@@ -28,6 +28,7 @@ Public Module modFileSOCK
   End Enum
   Public Enum FS_COMM As Byte
     OK = &H0
+    FS_COMM_NULL = OK 'keep-alive answer, nothing to do
     '-----------------------------------------------------------------------------
     CONNECT = &H1
     INFO_ALL = &H3
@@ -98,6 +99,7 @@ Public Module modFileSOCK
     REQUEST = 1
     CONTINUE_ = 2 'сontunue
     UPDATE = 4
+    CONFIRM = 8
     '-----------------------------------------------------------------------------
     BUSY = &H80
     ERROR_ = 64  'END OPERATION (and erorr)
@@ -121,6 +123,7 @@ Public Module modFileSOCK
   End Enum
 
   Friend Const FS_BYTE_DIVIDER As Byte = &H7C '"|"
+  Friend Const FS_RS As Byte = FS_BYTE_DIVIDER 'frame marker: head.pd and the byte after the data
   Friend Const FS_HEAD_LEN As Byte = 10
 
   Friend Const FS_SECTOR_LEN As Integer = 512 'size sector for flush

@@ -3,6 +3,8 @@ Imports System.Threading
 Imports System.Data.SqlClient
 
 Module modLog
+    Friend ENABLE_LOG_SQL As Boolean = False ' copy init records to the SQL database too
+    Friend WRITE_INIT_LOG_NEEDED As Boolean = False
     Dim trd As Thread
     ''' <summary>
     ''' One log record, all as strings, handed to the database thread.

@@ -13,6 +13,15 @@ Public Module modOBJ
     ''' </summary>
     Public Const MAX_OBJ As Integer = 128
 
+    ' Byte indexes into OBJ_STRUCT.data for the info frames OBJ_WM_MM_Info hands on: the object
+    ' number, then the data bytes (count or fragment index, then the payload).
+    Public Const RxID1 As Integer = 0
+    Public Const RxD1 As Integer = 1
+    Public Const RxD2 As Integer = 2
+    Public Const RxD3 As Integer = 3
+    Public Const RxD4 As Integer = 4
+    Public Const RxD5 As Integer = 5
+
     ''' <summary>
     ''' Each scalar format is 16 plus the array code of the same width: 17 = 16 + 1, 18 = 16 + 2, 20
     ''' = 16 + 4, 24 = 16 + 8.

@@ -38,6 +38,12 @@ Public Module modStartUp
     Friend xdoc As XDocument
     Friend xdocDB As XDocument
     '--------------------------------------
+    ' message names (frmMessages, frmSendMessage) and SAE J1939 PGN names: Table/Message/Element
+    Friend xdocMessDBfilename As String = "MessDB.xml"
+    Friend xdocPGNDBfilename As String = "PGNDB.xml"
+    Friend xdocMessDB As XDocument
+    Friend xdocPGNDB As XDocument
+    '--------------------------------------
     Friend command_X As Byte
     Friend command_Y As Byte
     '--------------------------------------
@@ -47,7 +53,7 @@ Public Module modStartUp
     Friend isStartOK As Boolean = True
     Friend bShow As Boolean = False
     Friend StartForm As frmMain
-    Friend TrayForm As New frmLog
+    Friend TrayForm As New frmStartPrg
     Friend border As Integer = 4
     Friend border_frame_w As Integer = SystemInformation.FrameBorderSize.Width + SystemInformation.BorderSize.Width
     Friend border_frame_h As Integer = SystemInformation.FrameBorderSize.Height + SystemInformation.BorderSize.Height
