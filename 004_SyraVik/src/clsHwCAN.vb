@@ -88,6 +88,7 @@ Public Class clsHwCAN
     Private Sub DoListenCAN()
         Try
             mServer = New clsSyraVikServer
+            mServer.Listen()
 
             ' Polls every 200 ms and ends once bDispose is set or mServer is Nothing.
             Do Until bDispose

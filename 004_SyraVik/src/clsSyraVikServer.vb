@@ -32,7 +32,10 @@ Public Class clsSyraVikServer
 
         AddHandler evCAN.evDispose, AddressOf evDispose
         AddHandler evCAN.evReconnectCAN, AddressOf evReconnectCAN
+    End Sub
 
+    ''' <summary>The accept loop; clsHwCAN runs it on its listener thread once mServer is set.</summary>
+    Public Sub Listen()
         mDisconnect = False
         While (Not (bDispose Or mDisposed Or mDisconnect))
             ' Create a TCP/IP socket.
@@ -290,7 +293,7 @@ _END_PACK_CHK:
     End Sub
 
     Private Shared Sub OnTimerTx(ByVal State As Object)
-        Thread.CurrentThread.Name = "SyraVik Thread >>> SOCKET CAN TX TIMER"
+        If Thread.CurrentThread.Name Is Nothing Then Thread.CurrentThread.Name = "SyraVik Thread >>> SOCKET CAN TX TIMER"
         Dim mSC As sockCAN = CType(State, sockCAN)
         Dim ar As SocketError
 

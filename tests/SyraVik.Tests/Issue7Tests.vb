@@ -1,0 +1,98 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports Xunit
+Imports SyraVik
+
+''' <summary>
+''' Issue 7: the jobs on the CAN bus through the gateway. The gateway side of each test is a plain
+''' TCP client speaking the 16-byte frames, as stubs/gateway does.
+''' </summary>
+Public Class Issue7Tests
+
+    ''' <summary>A gateway connected to hwCAN's server on a fresh port, chosen as # > Port does.</summary>
+    Friend Class Gateway
+        Implements IDisposable
+        ReadOnly tcp As New TcpClient
+        ReadOnly s As NetworkStream
+
+        Sub New()
+            Dim tray As IntPtr = TrayForm.Handle   ' the accept posts a balloon to the tray form
+            If hwCAN Is Nothing Then hwCAN = New clsHwCAN
+            Dim l As New TcpListener(IPAddress.Loopback, 0)
+            l.Start()
+            PORT_NUM_CAN_SERVER = CType(l.LocalEndpoint, IPEndPoint).Port
+            l.Stop()
+            evCAN.CauseEvent_evReconnectCAN(0)
+            Dim t0 As DateTime = Now
+            Do
+                Try
+                    tcp.Connect(IPAddress.Loopback, PORT_NUM_CAN_SERVER)
+                Catch ex As SocketException
+                    Threading.Thread.Sleep(100)
+                End Try
+            Loop Until tcp.Connected OrElse (Now - t0).TotalSeconds > 10
+            s = tcp.GetStream()
+            s.ReadTimeout = 3000
+        End Sub
+
+        ''' <summary>A frame: port 0-3, DLC code, id (bit 30 extended), data bytes 8-15; byte 0 the CRC.</summary>
+        Shared Function Frame(ByVal port As Byte, ByVal dlc As Byte, ByVal id As UInteger, ParamArray data() As Byte) As Byte()
+            Dim f(15) As Byte
+            f(2) = port : f(3) = dlc << 4
+            BitConverter.GetBytes(id).CopyTo(f, 4)
+            data.CopyTo(f, 8)
+            f(0) = CalculateCRC8_TAB(f, 0, 1, 15)
+            Return f
+        End Function
+
+        ''' <summary>The status answer for CAN1: lost 5, balance 0, rx 64 and txFree mailboxes free.</summary>
+        Sub Status(ByVal txFree As Byte)
+            Send(Frame(0, 10, 5, 0, 0, 0, 0, 64, txFree))
+        End Sub
+
+        Sub Send(ByVal f() As Byte)
+            s.Write(f, 0, f.Length)
+            Threading.Thread.Sleep(200)
+        End Sub
+
+        ''' <summary>The next frame from the program, the FF FF receipts skipped; Nothing on timeout.</summary>
+        Function Read() As Byte()
+            Dim fr(15) As Byte, n As Integer = 0
+            Try
+                Do While n < 16
+                    Dim r As Integer = s.Read(fr, n, 16 - n)
+                    If r = 0 Then Return Nothing
+                    n += r
+                    While n >= 2 AndAlso fr(0) = &HFF AndAlso fr(1) = &HFF
+                        Array.Copy(fr, 2, fr, 0, n - 2)
+                        n -= 2
+                    End While
+                Loop
+            Catch ex As IO.IOException
+                Return Nothing
+            End Try
+            Return fr
+        End Function
+
+        Sub Dispose() Implements IDisposable.Dispose
+            tcp.Close()
+        End Sub
+    End Class
+
+    ''' <summary>Job 1: # > Port reconnects; the status answer reaches hwCAN; "u" sends the free-buffer frame.</summary>
+    <Fact>
+    Public Sub Job1_PortStatusAndFreeBuffer()
+        g_can = 1
+        Using gw As New Gateway
+            gw.Status(64)
+            Assert.True(hwCAN.isConnected)
+            Assert.Equal(CByte(64), hwCAN.TxMbxFree)
+            Assert.Equal(5UI, hwCAN.MessLost)
+            clsSyraVikServer.ClientBuffFree(g_can)
+            Dim f() As Byte = gw.Read()
+            Assert.Equal(12 << 4, CInt(f(3)))
+            Assert.Equal(CByte(1), f(1))
+        End Using
+    End Sub
+
+End Class
