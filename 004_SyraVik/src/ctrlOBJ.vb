@@ -196,7 +196,7 @@ Public Class ctrlOBJ
         ' event. Messages other than WM_VOBJ_EVENT go straight to the base class.
         If _mess.Msg = WndMsg.WM_VOBJ_EVENT Then
             Dim was As OBJ_STRUCT
-            was = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(_mess.WParam, GetType(OBJ_STRUCT)), OBJ_STRUCT)
+            was = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(_mess.WParam, GetType(OBJ_STRUCT)), OBJ_STRUCT)
             tmp = was
 
             Select Case _mess.LParam
