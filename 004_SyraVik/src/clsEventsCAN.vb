@@ -206,6 +206,8 @@ Public Class clsEventsCAN
             mess = "<" & PrepareCANmessage(_sCAN, "#" & _can & "  ")
             RaiseEvent evLogMessage(mess)
         End If
+        ' A client logged in as LOG... gets every received frame (LOGOBJ).
+        If logging Then logCanMessage(PrepareCANmessage(_sCAN, "#" & _can & "  "), False)
         ' Counts every received frame, whatever its Case and whether or not it is logged.
         mess_Rx += 1
         Select Case _mess

@@ -633,6 +633,7 @@ Partial Public Class clsUSB_SysTec
         If (logging Or isViewMess) Then s = ">" + PrepareCANmessage(message(0), "#" & handle & "  ")
         SendCanMsg = UcanWriteCanMsgEx(handle, 0, message, 1)
         If isViewMess Then evCAN.CauseEvent_LogMessage(s)
+        If logging Then logCanMessage(s, True)
         ' Incremented whatever the driver returns, so it counts attempts, not confirmed frames.
         mess_Tx += 1
     End Function

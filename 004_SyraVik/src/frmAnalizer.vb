@@ -7,6 +7,11 @@ Public Class frmAnalizer
     Private mKeys As New List(Of String)
     Private mOBJs As New List(Of Integer)
 
+    Private Sub frmAnalizer_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+        ' Lines may be added before a log is opened; Rebuild then finds no messages.
+        Analizer.ReadFile = New clsReadFile
+    End Sub
+
     Private Sub tsbOpen_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tsbOpen.Click
         If OpenFileDialog1.ShowDialog(Me) <> DialogResult.OK Then Return
         Dim rf As New clsReadFile
@@ -39,6 +44,8 @@ Public Class frmAnalizer
         modVOBJ.OBJ_AddHandle(g_can, nnd, obj, key, coll)
         mKeys.Add(key)
         mOBJs.Add((CInt(g_can) << 16) Or (CInt(nnd) << 8) Or obj)
+        ' Type 0: the line shows the state bit (OnPaint and the cursor states skip other types).
+        Analizer.arrTypeView(Analizer.ItemsCount).type = 0
         Analizer.ItemsCount += 1
         tsslInfo.Text = "#" & modMCS51.byteHEX(nnd) & "(" & modMCS51.byteHEX(obj) & ") line " & Analizer.ItemsCount
         Analizer.Rebuild()

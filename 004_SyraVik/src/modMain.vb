@@ -22,6 +22,8 @@ Module modMain
         End Try
         ' Balloon messages from the socket threads are posted to the tray form (BeginInvoke).
         Dim tray As IntPtr = TrayForm.Handle
+        ' Remote-control commands arrive as mouse moves on the hidden form's PictureBox1 (X command, Y argument).
+        Dim remote As IntPtr = TrayForm.PictureBox1.Handle
         StartSocketServers()
         Try
             Application.Run(New frmMain)

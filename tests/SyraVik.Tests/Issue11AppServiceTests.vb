@@ -1,0 +1,141 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports Xunit
+
+Public Class Issue11AppServiceTests
+
+    Friend Shared Function FreePort() As Integer
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Dim p As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+        Return p
+    End Function
+
+    ''' <summary>An APP client: lines end in CR both ways.</summary>
+    Private Class AppClient
+        Inherits TcpClient
+        Public Sub New(ByVal port As Integer)
+            MyBase.New("127.0.0.1", port)
+            GetStream.ReadTimeout = 5000
+        End Sub
+        Public Sub Send(ByVal line As String)
+            Dim b() As Byte = Text.Encoding.ASCII.GetBytes(line & vbCr)
+            GetStream.Write(b, 0, b.Length)
+        End Sub
+        Public Function ReadLine() As String
+            Dim sb As New Text.StringBuilder
+            Do
+                Dim c As Integer = GetStream.ReadByte()
+                If c < 0 OrElse c = 13 Then Return sb.ToString
+                sb.Append(ChrW(c))
+            Loop
+        End Function
+    End Class
+
+    Private Shared Sub WaitFor(ByVal cond As Func(Of Boolean))
+        Dim t0 As DateTime = Now
+        Do Until cond() OrElse (Now - t0).TotalSeconds > 5
+            Threading.Thread.Sleep(50)
+        Loop
+    End Sub
+
+    ''' <summary>
+    ''' The APP service as the start runs it: log-in replies, the commands that become CAN frames or
+    ''' act in the program, an unknown command, and the broadcasts of a received frame and of the stop.
+    ''' </summary>
+    <Fact>
+    Public Sub AppService_CommandsAndBroadcasts()
+        SyraVik.modMain.LoadData(Path.GetDirectoryName(GetType(Issue11AppServiceTests).Assembly.Location))
+        Dim marker As String = Path.Combine(Path.GetTempPath(), "syravik-restart-" & Guid.NewGuid().ToString("N"))
+        Dim script As String = marker & ".sh"
+        File.WriteAllText(script, "#!/bin/sh" & vbLf & "touch " & marker & vbLf)
+        Process.Start("chmod", "+x " & script).WaitForExit()
+        SyraVik.modStartUp.PATH_APP = script
+        If SyraVik.modHwCAN.hwCAN Is Nothing Then
+            SyraVik.modSyraVikSock.PORT_NUM_CAN_SERVER = FreePort()
+            SyraVik.modHwCAN.hwCAN = New SyraVik.clsHwCAN
+        End If
+        Dim frames As New List(Of String)
+        Dim onSend As SyraVik.clsHwCAN.eventCANsendEventHandler =
+            Sub(c As Byte, id As UInteger, ff As Byte, dlc As Byte, ByRef arr() As Byte)
+                SyncLock frames
+                    frames.Add(c & " " & Hex(id) & " " & BitConverter.ToString(arr, 0, dlc))
+                End SyncLock
+            End Sub
+        Dim prints As New List(Of String)
+        Dim onPrint As SyraVik.clsEventsCAN.evPrintMessageEventHandler = Sub() prints.Add(SyraVik.modCAN.prnText)
+        AddHandler SyraVik.modHwCAN.hwCAN.eventCANsend, onSend
+        AddHandler SyraVik.modStartUp.evCAN.evPrintMessage, onPrint
+        SyraVik.modSocket.PORT_NUM_APP = FreePort()
+        SyraVik.modSocket.StartSocketServers()
+        Threading.Thread.Sleep(300)
+        Try
+            Using app As New AppClient(SyraVik.modSocket.PORT_NUM_APP), log As New AppClient(SyraVik.modSocket.PORT_NUM_APP)
+                app.Send("CONNECT|APP1")
+                Assert.Equal("JOIN", app.ReadLine())
+                log.Send("CONNECT|APP1")
+                Assert.Equal("REFUSE", log.ReadLine())
+                log.Send("CONNECT|LOG1")
+                Assert.Equal("JOIN", log.ReadLine())
+
+                app.Send("OBJ|0120050101")
+                app.Send("IOBJ|010703")
+                app.Send("MESS|01210044" & "02AABB")
+                app.Send("FLASH|0120|/tmp/fw.hex")
+                app.Send("HELLO|x")
+                app.Send("PRINTDB|RSUL")
+                app.Send("BALLON|hello")
+                app.Send("RESTART|RSUL")
+                WaitFor(Function() prints.Count >= 2 AndAlso File.Exists(marker))
+                Assert.Equal({"1 2041FE0 05-FF-01-01-02-00-FF-FF", "1 1020FFE0 03", "1 88422 AA-BB"}, frames.ToArray())
+                Assert.Equal(CByte(&H20), SyraVik.modSocket.sock_flash_nnd)
+                Assert.Equal("/tmp/fw.hex", SyraVik.modSocket.sock_flash_path)
+                Assert.Equal({"SyraVik database TBus 5.0", "hello"}, prints.ToArray())
+                Assert.True(File.Exists(marker))
+
+                ' An alarm frame from node 20: ALARM to all, LOGOBJ first to the logger.
+                Dim msg As New SyraVik.clsUSB_SysTec.tCanMsgStruct
+                msg.m_dwID = &H4000 Or (&H20 << 5)
+                msg.m_bFF = &H80
+                msg.m_bDLC = 2
+                msg.m_bData = New Byte() {7, 1, 0, 0, 0, 0, 0, 0}
+                SyraVik.modStartUp.evCAN.StoreResvMess(1, msg, 0)
+                Assert.StartsWith("LOGOBJ?<& 00022000   07 01 __", log.ReadLine())
+                Assert.Equal("ALARM|01200701", log.ReadLine())
+                Assert.Equal("ALARM|01200701", app.ReadLine())
+
+                log.Send("DISCONNECT")
+                WaitFor(Function() Not SyraVik.modSocket.logging)
+                Assert.False(SyraVik.modSocket.logging)
+                SyraVik.modSocket.StopSocketServers()
+                Assert.Equal("OFF", app.ReadLine())
+            End Using
+        Finally
+            RemoveHandler SyraVik.modHwCAN.hwCAN.eventCANsend, onSend
+            RemoveHandler SyraVik.modStartUp.evCAN.evPrintMessage, onPrint
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Remote control: another program moves the mouse over the tray form's PictureBox1 (X command,
+    ''' Y argument), as a WM_MOUSEMOVE to its window; X or Y 0 is no command.
+    ''' </summary>
+    <Fact>
+    Public Sub RemoteCommand_MouseMoveOnTrayPictureStartsCommand()
+        Dim pic As IntPtr = SyraVik.modStartUp.TrayForm.PictureBox1.Handle
+        Dim got As New List(Of String)
+        Dim onStart As SyraVik.clsEventsCAN.evCommandStartEventHandler = Sub() got.Add(Hex(SyraVik.modStartUp.command_X) & " " & Hex(SyraVik.modStartUp.command_Y))
+        AddHandler SyraVik.modStartUp.evCAN.evCommandStart, onStart
+        Try
+            Const WM_MOUSEMOVE As Integer = &H200
+            SyraVik.modOBJ.SendMessage(pic, WM_MOUSEMOVE, IntPtr.Zero, New IntPtr((&H21 << 16) Or &H20))
+            SyraVik.modOBJ.SendMessage(pic, WM_MOUSEMOVE, IntPtr.Zero, New IntPtr(&H21 << 16))
+        Finally
+            RemoveHandler SyraVik.modStartUp.evCAN.evCommandStart, onStart
+        End Try
+        Assert.Equal({"20 21"}, got.ToArray())
+    End Sub
+
+End Class
