@@ -23,14 +23,15 @@ Public Class Issue7Tests
             PORT_NUM_CAN_SERVER = CType(l.LocalEndpoint, IPEndPoint).Port
             l.Stop()
             evCAN.CauseEvent_evReconnectCAN(0)
-            Dim t0 As DateTime = Now
-            Do
+            For i As Integer = 1 To 100
                 Try
                     tcp.Connect(IPAddress.Loopback, PORT_NUM_CAN_SERVER)
+                    Exit For
                 Catch ex As SocketException
                     Threading.Thread.Sleep(100)
+                    If i Mod 20 = 0 Then evCAN.CauseEvent_evReconnectCAN(0)
                 End Try
-            Loop Until tcp.Connected OrElse (Now - t0).TotalSeconds > 10
+            Next
             s = tcp.GetStream()
             s.ReadTimeout = 3000
         End Sub
@@ -55,11 +56,12 @@ Public Class Issue7Tests
             Threading.Thread.Sleep(200)
         End Sub
 
-        ''' <summary>The next frame from the program, the FF FF receipts skipped; Nothing on timeout.</summary>
-        Function Read() As Byte()
-            Dim fr(15) As Byte, n As Integer = 0
+        ''' <summary>The next frame from the program, the FF FF receipts skipped; Nothing after ms.</summary>
+        Function Read(Optional ByVal ms As Integer = 3000) As Byte()
+            Dim fr(15) As Byte, n As Integer = 0, t0 As DateTime = Now
             Try
                 Do While n < 16
+                    If (Now - t0).TotalMilliseconds > ms Then Return Nothing
                     Dim r As Integer = s.Read(fr, n, 16 - n)
                     If r = 0 Then Return Nothing
                     n += r
@@ -92,6 +94,64 @@ Public Class Issue7Tests
             Dim f() As Byte = gw.Read()
             Assert.Equal(12 << 4, CInt(f(3)))
             Assert.Equal(CByte(1), f(1))
+        End Using
+    End Sub
+
+    Private Shared ReadOnly infos As New List(Of String)
+    Private Shared Sub OnInfo(ByVal can As Byte, ByVal nnd As Byte, ByVal cris As Byte, ByVal id As Integer, ByRef data() As Byte)
+        SyncLock infos
+            infos.Add(String.Format("{0}/{1:X2}/{2} {3:X}:{4:X2}", can, nnd, cris, id, data(0)))
+        End SyncLock
+    End Sub
+
+    ''' <summary>Job 2: a node's answer to the info request reaches frmMain's handler as (CAN, NND, CRIS).</summary>
+    <Fact>
+    Public Sub Job2_NodeAnswerIsReported()
+        g_can = 1
+        infos.Clear()
+        AddHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo
+        Try
+            Using gw As New Gateway
+                gw.Send(Gateway.Frame(0, 8, &H40000000UI Or &H10000442UI, &H41, &H50, &H50, &H20, 7, 1, 4, 1))
+                Assert.Equal({"1/22/1 10000000:41"}, infos.ToArray)
+            End Using
+        Finally
+            RemoveHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo
+        End Try
+    End Sub
+
+    ''' <summary>The parser: a frame with a bad CRC is skipped, one from another CAN port is not stored.</summary>
+    <Fact>
+    Public Sub Rules_ParserCrcAndPortFilter()
+        g_can = 1
+        infos.Clear()
+        AddHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo
+        Try
+            Using gw As New Gateway
+                Dim bad() As Byte = Gateway.Frame(0, 8, &H40000000UI Or &H10000020UI, 1, 0, 0, 0, 0, 0, 0, 0)
+                bad(0) = bad(0) Xor &H5AS
+                Dim other() As Byte = Gateway.Frame(1, 8, &H40000000UI Or &H10000040UI, 2, 0, 0, 0, 0, 0, 0, 0)
+                Dim good() As Byte = Gateway.Frame(0, 8, &H40000000UI Or &H10000060UI, 3, 0, 0, 0, 0, 0, 0, 0)
+                gw.Send(bad.Concat(other).Concat(good).ToArray)
+                Assert.Equal({"1/03/0 10000000:03"}, infos.ToArray)
+            End Using
+        Finally
+            RemoveHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo
+        End Try
+    End Sub
+
+    ''' <summary>The program holds its frames until a status answer reports free tx mailboxes.</summary>
+    <Fact>
+    Public Sub Rules_StatusAnswerGatesSends()
+        g_can = 1
+        Using gw As New Gateway
+            gw.Status(0)
+            hwCAN.SendCanMsg(1, &H123, 0, 1, New Byte() {&H77})
+            Assert.Null(gw.Read(500))
+            gw.Status(64)
+            Dim f() As Byte = gw.Read()
+            Assert.Equal(&H123UI, BitConverter.ToUInt32(f, 4))
+            Assert.Equal(CByte(&H77), f(8))
         End Using
     End Sub
 
