@@ -138,7 +138,7 @@ Partial Public Class frmNND
     Private Sub CheckListOBJ_ChangeFilterOBJ(ByVal _obj As Byte) Handles CheckListOBJ.ChangeFilterOBJ
         evCAN.CauseEvent_RecordsetsRefresh()
     End Sub
-    Private Sub Button_OBJ_Mark_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Button_OBJ_Mark_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button_OBJ_Mark.Click
         If PressUpdateButton(Button_OBJ_Mark, TextBox_OBJ_Mark) Then
             Dim search = 0
             For Each xe_OBJ In xdocDB.Element("Table").Element("OBJ").Elements("Element")
@@ -162,7 +162,7 @@ Partial Public Class frmNND
             CheckListOBJ.ViewList_OBJ(CheckListOBJ.SelectedIndex)
         End If
     End Sub
-    Private Sub Button_OBJ_Discription_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Button_OBJ_Discription_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button_OBJ_Discription.Click
         If PressUpdateButton(Button_OBJ_Discription, TextBox_OBJ_Discription) Then
             Dim search = 0
             For Each xe_OBJ In xdocDB.Element("Table").Element("OBJ").Elements("Element")

@@ -3,6 +3,7 @@ Imports System.Drawing
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Windows.Forms
+Imports System.Xml.Linq
 Imports Xunit
 Imports SyraVik
 
@@ -137,6 +138,81 @@ Public Class Issue9ObjTests
         Finally
             frm.Dispose()
             IO.File.Delete(file)
+        End Try
+    End Sub
+
+    ''' <summary>The node: answers each data request of the program at once, as node 20 would.</summary>
+    Private Sub NodeAnswers(_can As Byte, _id As UInt32, _FF As Byte, _dlc As Byte, ByRef _arr As Byte())
+        If (_id And &HFFFFE000UI) <> &H2240000UI Then Exit Sub
+        Dim obj As Byte = _arr(0)
+        If _arr(4) = typeOBJ._Value Then
+            Receive(&H21FC400, &HFF, obj, 5 + obj, 0, typeOBJ._Status, 0, 0, 0)
+            Receive(&H21FC400, &HFF, obj, 5 + obj, 0, typeOBJ._Value, 0, 1, obj)
+        End If
+        If _arr(4) = typeOBJ._Cross Then Receive(&H21FC400, &HFF, obj, 5 + obj, 0, typeOBJ._Cross, 0, &H21, 3)
+    End Sub
+
+    ''' <summary>Answers Yes to the next message boxes.</summary>
+    Private Shared Function AnswerYes() As Timer
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                   If f.Modal Then f.DialogResult = DialogResult.Yes
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    <Fact>
+    Public Sub NodeWindow_ObjTab_MarkButton_AndObjsFileSavedAndLoaded()
+        Setup()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "syravik9-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        For Each f As String In {"Registry.xml", "TBus-5.0.xml", "MessDB.xml", "PGNDB.xml"}
+            IO.File.Copy(Path.Combine(Path.GetDirectoryName(GetType(Issue9ObjTests).Assembly.Location), f), Path.Combine(dir, f))
+        Next
+        modMain.LoadData(dir)
+        Dim objs As String = Path.Combine(dir, "n20.objs")
+        Dim row As XElement = modStartUp.xdocDB.Root.Element("NND").Elements("Element").First(Function(x) x.Element("NND_Number").Value = "32")
+        row.Element("NND_PathOBJ").Value = objs
+        modStartUp.arrCAN(1).arrNND(NND).NND = NND
+        modStartUp.arrCAN(1).arrNND(NND).OBJs = 2
+        modStartUp.arrCAN(1).arrNND(NND).SerialStr = "01020304"
+        modStartUp.arrCAN(1).arrNND(&H21).OBJs = 1
+        AddHandler modHwCAN.hwCAN.eventCANsend, AddressOf NodeAnswers
+        Dim frm As New frmNND(1, NND, 1)
+        Dim yes As Timer = AnswerYes()
+        Try
+            frm.Show()
+            frm.TabControl_NND.SelectedTab = frm.TabPage_OBJ
+            frm.TabPage_OBJ.Controls.OfType(Of listOBJ)().First().SelectedIndex = 1
+            ' Mark: the first click opens the box, the second saves it to TBus (node row 4). The
+            ' designer hides the button and the Init group, and nothing in the program shows them.
+            frm.Button_OBJ_Mark.Visible = True
+            frm.Button_OBJ_Mark.PerformClick()
+            frm.TextBox_OBJ_Mark.Text = "Pump"
+            frm.Button_OBJ_Mark.PerformClick()
+            Assert.Equal("Pump", modStartUp.xdocDB.Root.Element("OBJ").Elements("Element").First(Function(x) x.Element("OBJ_NND").Value = "4" AndAlso x.Element("OBJ_Number").Value = "1").Element("OBJ_Mark").Value)
+            Assert.Contains("Pump", IO.File.ReadAllText(Path.Combine(dir, "TBus-5.0.xml")))
+
+            ' Save OBJ data: status, cross and value of each object, as the node reports them.
+            frm.GroupBox_OBJ_Init.Visible = True
+            frm.Button_OBJ_Save.PerformClick()
+            Assert.Equal({"00050100000005", "00050101002103", "00050102000100", "01060100000006", "01060101002103", "01060102000101"},
+                         IO.File.ReadAllText(objs).Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries))
+            ' Load OBJ data to EEPROM: each line goes out as a default-data frame.
+            sent.Clear()
+            frm.Button_OBJ_Load.PerformClick()
+            Dim loaded() As String = sent.Where(Function(x) x.StartsWith("2641FE0 ")).ToArray()
+            Assert.Equal(6, loaded.Length)
+            Assert.Equal("2641FE0 00-FF-05-01-00-00-00-05", loaded(0))
+            Assert.Equal("2641FE0 01-FF-06-01-02-00-01-01", loaded(5))
+        Finally
+            yes.Dispose()
+            frm.Dispose()
+            RemoveHandler modHwCAN.hwCAN.eventCANsend, AddressOf NodeAnswers
+            Directory.Delete(dir, True)
         End Try
     End Sub
 
