@@ -609,4 +609,38 @@ Partial Public Class frmNND
     End Sub
 
 
+    ''' <summary>
+    ''' Drives registration (InitAction "Register": the M/N, then Date #2, then the log and the
+    ''' INIT of the new NND) and INIT on NND 255 (InitAction "INIT": Date #1, then the INIT). On the
+    ''' first tick of a step the value is written to the node; the step is done when the node
+    ''' reports it back (evCAN_MessInfo_UPDATE sets MNupdated, Date01updated, Date02updated).
+    ''' A step that is not reported within TICKS_REGISTRATION ticks ends the registration.
+    ''' </summary>
+    Private Sub TimerRegistration_Tick(sender As Object, e As EventArgs) Handles TimerRegistration.Tick
+        tickRegistratioCounter += 1
+        Select Case RegistrationState
+            Case "NeedMN"
+                If tickRegistratioCounter = 1 Then MNupdated = False : setNewMN()
+                If MNupdated Then RegistrationState = "NeedDate2" : tickRegistratioCounter = 0
+            Case "NeedDate2"
+                If tickRegistratioCounter = 1 Then Date02updated = False : getDate02() : setNewDate2()
+                If Date02updated Then RegistrationState = ""
+            Case "NeedDate1"
+                If tickRegistratioCounter = 1 Then Date01updated = False : getDate01() : setNewDate1()
+                If Date01updated Then RegistrationState = ""
+        End Select
+        If RegistrationState = "" Then
+            TimerRegistration.Stop() : tickRegistratioCounter = 0
+            If InitAction = "Register" Then writeInitLog()
+            InitAction = ""
+            ' INIT of the node: a new NND for a node in BOOT, BOOT_NND_Init otherwise.
+            If btnBootEvent.Text.Contains("INIT") Then btnBootEvent_Click(btnBootEvent, EventArgs.Empty)
+        ElseIf tickRegistratioCounter > TICKS_REGISTRATION Then
+            TimerRegistration.Stop() : tickRegistratioCounter = 0
+            THREAD_ToolStripStatusLabel_NND_Text(InitAction & ": no answer (" & RegistrationState & ")")
+            InitAction = "" : RegistrationState = ""
+        End If
+    End Sub
+    Private Const TICKS_REGISTRATION As Integer = 100
+
 End Class

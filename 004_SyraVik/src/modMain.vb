@@ -24,7 +24,8 @@ Module modMain
         Dim tray As IntPtr = TrayForm.Handle
         StartSocketServers()
         Try
-            Application.Run(New frmMain)
+            ' The default instance, as a startup form: clsBoot's timers synchronize on frmMain.
+            Application.Run(frmMain)
         Finally
             ' The shutdown flag the service threads poll (clsHwCAN, modSocket) before they end.
             bDispose = True

@@ -1,0 +1,102 @@
+Imports System.Windows.Forms
+Imports System.IO
+Imports Xunit
+
+''' <summary>Issue 10: the node window (frmNND) and its services, one test a job, then the rules.</summary>
+Public Class Issue10Tests
+
+    ''' <summary>Common tab: the mark, edited with the two-press button, is saved to TBus-5.0.xml.</summary>
+    <Fact>
+    Public Sub Common_MarkIsSavedToDatabase()
+        Using n As New Issue10Node
+            Dim f As SyraVik.frmNND = n.Open(&H20)
+            f.TabControl_NND.SelectedTab = f.TabPage_Common
+            f.Button_NND_Mark.PerformClick()
+            f.TextBox_NND_Mark.Text = "Pack A"
+            f.Button_NND_Mark.PerformClick()
+
+            Dim el = n.DB().Element("Table").Element("NND").Elements("Element").First(Function(x) x.Element("NND_Number").Value = "32")
+            Assert.Equal("Pack A", el.Element("NND_Mark").Value)
+            Assert.Contains("[Pack A]", f.Text)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' BOOT tab: the masked field's Update writes the M/N to the node over its boot loader
+    ''' (BOOT_NND_WriteTarget): request, the node's OK, the page of 16 characters, OK, disconnect.
+    ''' </summary>
+    <Fact>
+    Public Sub Boot_UpdateWritesMNOverBootLoader()
+        Using n As New Issue10Node
+            Dim f As SyraVik.frmNND = n.Open(&H20)
+            f.tsmiMemu.Tag = "MN=1111-2222-0000-0042"
+            f.tsmiMemu.PerformClick()
+
+            ' To node 20 from the program (FE): command &H400000, buffer &H600000.
+            Assert.Equal(New Byte() {&H82, 12, 0, 0, 0, 0, 0, 16}, n.WaitSent(&H441FC0))
+            n.Send(&H5FC400, &H82)
+            Dim page As New List(Of Byte)
+            For i As Integer = 1 To 3
+                page.AddRange(n.WaitSent(&H641FC0).Skip(2))
+            Next
+            Assert.Equal("1111222200000042", Text.Encoding.ASCII.GetString(page.ToArray()))
+            n.Send(&H5FC400, &H80)
+            Assert.Equal(New Byte() {0}, n.WaitSent(&H441FC0))
+            Issue10Node.Pump(300)
+            Assert.StartsWith(SyraVik.modBoot.BOOT_MESSAGE_RESULT_OK, f.ToolStripStatusLabel_NND.Text)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Registration (btnRegister, then TimerRegistration): the M/N is written and awaited, then
+    ''' Date #2; when the node has reported both the registration ends. A node that does not
+    ''' answer ends it after the timer's tick limit.
+    ''' </summary>
+    <Fact>
+    Public Sub Registration_StepsUntilNodeReportsOrTimesOut()
+        Using n As New Issue10Node
+            Dim f As SyraVik.frmNND = Register(n)
+            n.Call("TimerRegistration_Tick", Nothing, EventArgs.Empty)
+            Assert.Equal(12, n.WaitSent(&H441FC0)(1))           ' M/N missing: written (target _BootMID)
+            n.Call("TimerRegistration_Tick", Nothing, EventArgs.Empty)
+            Assert.Equal("NeedMN", n.Field("RegistrationState"))
+
+            n.Send(&H10022402, AscW("0"), AscW("0"), AscW("0"), AscW("0"), AscW("0"), AscW("0"), AscW("4"), AscW("2"))
+            Issue10Node.Pump(200)
+            n.Call("TimerRegistration_Tick", Nothing, EventArgs.Empty)
+            Assert.Equal("NeedDate2", n.Field("RegistrationState"))  ' date missing
+            SyraVik.modStartUp.arrCAN(1).arrNND(&H20).isBooting = False
+            n.Call("TimerRegistration_Tick", Nothing, EventArgs.Empty)
+            Assert.Equal(13, n.WaitSent(&H441FC0)(1))           ' Date #2 written (target _BootDate)
+
+            n.Send(&H10042402, AscW("0"), AscW("1"), AscW("."), AscW("0"), AscW("2"), AscW("."), AscW("2"), AscW("6"))
+            Issue10Node.Pump(200)
+            n.Call("TimerRegistration_Tick", Nothing, EventArgs.Empty)
+            Assert.Equal("", n.Field("RegistrationState"))       ' done
+            Assert.Equal("", n.Field("InitAction"))
+            Dim log As String = Application.StartupPath & "\log_1.csv"
+            Assert.Contains("11112222|00000042-12345678", IO.File.ReadAllText(log))
+            IO.File.Delete(log)
+        End Using
+        Using n As New Issue10Node
+            Dim f As SyraVik.frmNND = Register(n)
+            For i As Integer = 0 To 100
+                n.Call("TimerRegistration_Tick", Nothing, EventArgs.Empty)
+            Next
+            Assert.Equal("", n.Field("RegistrationState"))       ' timeout
+            Assert.Equal("Register: no answer (NeedMN)", f.ToolStripStatusLabel_NND.Text)
+        End Using
+    End Sub
+
+    Private Shared Function Register(ByVal n As Issue10Node) As SyraVik.frmNND
+        Dim f As SyraVik.frmNND = n.Open(&H20)
+        f.ComboBox_CRIS.SelectedIndex = 0
+        f.ComboBox_NND.SelectedIndex = 1
+        f.TextBox_Login.Text = "op"
+        f.mtbBootMN.Text = "1111-2222-0000-0042"
+        n.Call("btnRegister_Click", Nothing, EventArgs.Empty)
+        f.TimerRegistration.Stop()
+        Return f
+    End Function
+
+End Class
