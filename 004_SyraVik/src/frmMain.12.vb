@@ -526,6 +526,8 @@ Partial Public Class frmMain
             Dim sr As StreamReader = New StreamReader(ResponseStream)
             Dim json As New JsonTextReader(sr)
             Dim result As Object = JToken.ReadFrom(json)
+            ' Closing the response frees its connection for the updater's requests (two a host).
+            sr.Close()
             e.Result = result
         Catch ex As Exception
             e.Result = PROGRESS_BAR.W_ERR

@@ -32,6 +32,7 @@ Public Class frmUpdater
                 t = New Newtonsoft.Json.JsonTextReader(d)
 
                 JObject = JToken.ReadFrom(t)
+                resp.Close()
 
 
 
