@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
 
-Public Class Issue11FirmwarePackTests
+Public Class Issue11FileMenuTests
 
     ''' <summary>
     ''' Answers the modal windows a menu command opens, from a timer on the UI thread: the file dialog
@@ -109,6 +109,21 @@ Public Class Issue11FirmwarePackTests
             End Using
             Assert.False(File.Exists(Path.Combine(root, "BIN", "FF011261.BIN")))
         End Using
+    End Sub
+
+    ''' <summary>File > Application: the chosen database is saved as Path_DB_xml and the next start loads it.</summary>
+    <Fact>
+    Public Sub FileApplication_NextStartLoadsChosenDatabase()
+        Dim dir As String = Issue11UpdateTests.LoadCopy()
+        Dim other As String = Path.Combine(dir, "Other.xml")
+        File.Copy(Path.Combine(dir, "TBus-5.0.xml"), other)
+        Using frm As New SyraVik.frmMain, ans As New Answerer(frm, "OpenFileDialog1", other)
+            CType(GetType(SyraVik.frmMain).GetProperty("mnuApplication", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm), MenuItem).PerformClick()
+            Assert.StartsWith("Restart ", Assert.Single(ans.Messages))
+        End Using
+        SyraVik.modMain.LoadData(dir)
+        Assert.Equal(other, SyraVik.modStartUp.xdocDBfilename)
+        Assert.Equal("Other", SyraVik.modStartUp.DBName)
     End Sub
 
 End Class
