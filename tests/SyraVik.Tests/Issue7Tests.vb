@@ -120,6 +120,34 @@ Public Class Issue7Tests
         End Try
     End Sub
 
+    Private Shared ReadOnly logLines As New List(Of String)
+    Private Shared Sub OnLog(ByVal line As String)
+        SyncLock logLines
+            logLines.Add(line)
+        End SyncLock
+    End Sub
+
+    ''' <summary>Job 3: with View Messages on, a received frame gives the LOG line whose columns the filters read.</summary>
+    <Fact>
+    Public Sub Job3_ViewMessagesLogsFrame()
+        g_can = 1
+        logLines.Clear()
+        bViewMess = True
+        AddHandler evCAN.evLogMessage, AddressOf OnLog
+        Try
+            Using gw As New Gateway
+                gw.Send(Gateway.Frame(0, 4, &H40000000UI Or &H10000442UI, 0, 0, &H12, &H34))
+                Dim line As String = logLines.Single
+                Assert.StartsWith("<80002210   00 00 12 34 __ __ __ __  #1", line)
+                Assert.Equal("22", Mid(line, 6, 2))     ' NND column
+                Assert.Equal("1", Mid(line, 8, 1))      ' CRIS column
+            End Using
+        Finally
+            RemoveHandler evCAN.evLogMessage, AddressOf OnLog
+            bViewMess = False
+        End Try
+    End Sub
+
     ''' <summary>The parser: a frame with a bad CRC is skipped, one from another CAN port is not stored.</summary>
     <Fact>
     Public Sub Rules_ParserCrcAndPortFilter()
