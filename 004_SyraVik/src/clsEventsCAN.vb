@@ -425,7 +425,8 @@ Public Class clsEventsCAN
 
                 Else
                     '     "Response" - реакция по тегам ожидания      
-
+                    ' The ISP routines (modCC01) read the answer's data from can_arr.
+                    Array.Copy(_sCAN.m_bData, can_arr, can_arr.Length)
                     bResvMess = True
                     With Me
                         System.Threading.Monitor.Enter(Me)

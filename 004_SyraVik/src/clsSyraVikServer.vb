@@ -290,7 +290,8 @@ _END_PACK_CHK:
     End Sub
 
     Private Shared Sub OnTimerTx(ByVal State As Object)
-        Thread.CurrentThread.Name = "SyraVik Thread >>> SOCKET CAN TX TIMER"
+        ' A pool thread keeps its name: a second set throws (and ends the program).
+        If Thread.CurrentThread.Name Is Nothing Then Thread.CurrentThread.Name = "SyraVik Thread >>> SOCKET CAN TX TIMER"
         Dim mSC As sockCAN = CType(State, sockCAN)
         Dim ar As SocketError
 

@@ -222,6 +222,7 @@ Partial Public Class frmNND
                             ' whatever MCU_ISP says.
                             If NND_MCU.Elements("MCU_Model").Value = "CC01" Then
                                 isISP = True
+                                TabPage_ISP.Enabled = True
                             Else
                                 TabControl_NND.Controls.Remove(TabPage_ISP)
                             End If

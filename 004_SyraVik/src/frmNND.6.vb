@@ -364,6 +364,7 @@ Partial Public Class frmNND
                     evCAN.CauseEvent_evRemoveNND(sender, ea)
                     ComboBox_CRIS.Enabled = False
                     Button_MCU_ERASE.Enabled = True
+                    Button_MCU_INIT.Enabled = True
                 End If
             Else
                 ' Leaving ISP does not check the result of the mode change.
@@ -371,8 +372,17 @@ Partial Public Class frmNND
                 CheckBox_ISP_ON.CheckState = CheckState.Unchecked
                 ComboBox_CRIS.Enabled = False
                 Button_MCU_ERASE.Enabled = False
+                Button_MCU_INIT.Enabled = False
             End If
         End If
+    End Sub
+    ' As the main window's # > Chip > Init and its Clear: programs the boot, XAF and fuses, or
+    ' erases the chip, in ISP mode.
+    Private Sub Button_MCU_INIT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_MCU_INIT.Click
+        modCC01.ISP_PRG_BOOT_NND(mNND)
+    End Sub
+    Private Sub Button_MCU_ERASE_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_MCU_ERASE.Click
+        modCC01.ISP_CHIP_ERASE(mCRIS)
     End Sub
 
     Private Sub ComboBox_CRIS_FILL()

@@ -14,12 +14,13 @@ Friend Class Issue10Node
     Implements IDisposable
 
     Friend ReadOnly Folder As String
-    Friend ReadOnly Gateway As TcpClient
+    Friend Gateway As TcpClient
     Friend Form As SyraVik.frmNND
     ''' <summary>Frames the program sent to the gateway: CAN id (29 bits) and data.</summary>
     Friend ReadOnly Sent As New List(Of KeyValuePair(Of Integer, Byte()))
+    ''' <summary>Answers the gateway gives by itself: a frame with this id gets these data back.</summary>
+    Friend ReadOnly Replies As New Dictionary(Of Integer, Byte())
     Private ReadOnly reader As Thread
-    Private ReadOnly ownServer As Boolean
 
     Friend Sub New()
         Folder = Path.Combine(Path.GetTempPath(), "syravik10-" & Guid.NewGuid().ToString("N"))
@@ -37,39 +38,47 @@ Friend Class Issue10Node
             Next
         End If
         Dim tray As IntPtr = SyraVik.modStartUp.TrayForm.Handle
-        If SyraVik.modHwCAN.hwCAN Is Nothing Then
-            Dim l As New TcpListener(IPAddress.Loopback, 0)
-            l.Start()
-            SyraVik.modSyraVikSock.PORT_NUM_CAN_SERVER = CType(l.LocalEndpoint, IPEndPoint).Port
-            l.Stop()
-            SyraVik.modHwCAN.hwCAN = New SyraVik.clsHwCAN
-            ownServer = True
-        End If
-        Gateway = New TcpClient
+        ' A new adapter and CAN server on a free port for each test: the server takes one gateway
+        ' and listens again only after it has seen that one go. (Its server joins the adapter in
+        ' hwCAN, so that is cleared first.)
+        SyraVik.modHwCAN.hwCAN = Nothing
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        SyraVik.modSyraVikSock.PORT_NUM_CAN_SERVER = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+        SyraVik.modHwCAN.hwCAN = New SyraVik.clsHwCAN
+        ' A connection is taken when the server acknowledges the status answers (FF FF).
         Dim t0 As DateTime = Now
         Do
+            Gateway = New TcpClient
             Try
                 Gateway.Connect(IPAddress.Loopback, SyraVik.modSyraVikSock.PORT_NUM_CAN_SERVER)
+                ' Status answers (DLC code 10) on ports 0-3: 64 tx mailboxes free.
+                For port As Integer = 0 To 3
+                    Dim st(15) As Byte
+                    st(2) = CByte(port) : st(3) = 10 << 4 : st(&HD) = 64
+                    Write(st)
+                Next
+                Gateway.GetStream().ReadTimeout = 1000
+                Dim ack(1) As Byte
+                If Gateway.GetStream().Read(ack, 0, 2) = 2 AndAlso ack(0) = &HFF Then Exit Do
+            Catch ex As IOException
             Catch ex As SocketException
-                Thread.Sleep(100)
             End Try
-        Loop Until Gateway.Connected OrElse (Now - t0).TotalSeconds > 10
-        ' Status answers (DLC code 10) on ports 0-3: 64 tx mailboxes free.
-        For port As Integer = 0 To 3
-            Dim st(15) As Byte
-            st(2) = CByte(port) : st(3) = 10 << 4 : st(&HD) = 64
-            Write(st)
-        Next
+            Gateway.Close()
+            Thread.Sleep(200)
+        Loop Until (Now - t0).TotalSeconds > 10
+        Gateway.GetStream().ReadTimeout = Timeout.Infinite
         reader = New Thread(AddressOf Read) With {.IsBackground = True}
         reader.Start()
         Thread.Sleep(300)
     End Sub
 
-    ''' <summary>Sends one frame on CAN 1, extended id.</summary>
+    ''' <summary>Sends one frame on CAN 1 (an id above 7FF is extended).</summary>
     Friend Sub Send(ByVal id As Integer, ParamArray data() As Byte)
         Dim fr(15) As Byte
         fr(3) = CByte(data.Length << 4)
-        Array.Copy(BitConverter.GetBytes(id Or &H40000000), 0, fr, 4, 4)
+        Array.Copy(BitConverter.GetBytes(If(id > &H7FF, id Or &H40000000, id)), 0, fr, 4, 4)
         Array.Copy(data, 0, fr, 8, data.Length)
         Write(fr)
     End Sub
@@ -92,9 +101,11 @@ Friend Class Issue10Node
                     If buf.Count < 16 Then Exit Do
                     Dim fr() As Byte = buf.Take(16).ToArray()
                     buf.RemoveRange(0, 16)
+                    Dim id As Integer = BitConverter.ToInt32(fr, 4) And &H1FFFFFFF
                     SyncLock Sent
-                        Sent.Add(New KeyValuePair(Of Integer, Byte())(BitConverter.ToInt32(fr, 4) And &H1FFFFFFF, fr.Skip(8).Take(fr(3) >> 4).ToArray()))
+                        Sent.Add(New KeyValuePair(Of Integer, Byte())(id, fr.Skip(8).Take(fr(3) >> 4).ToArray()))
                     End SyncLock
+                    If Replies.ContainsKey(id) Then Send(id, Replies(id))
                 Loop
             Loop
         Catch ex As Exception
@@ -157,9 +168,6 @@ Friend Class Issue10Node
         Pump(100)
         Gateway.Close()
         Thread.Sleep(300)
-        ' The program has one adapter: a later test that makes its own finds none (its server
-        ' joins the adapter it finds, and the connections share the server's state).
-        If ownServer Then SyraVik.modHwCAN.hwCAN = Nothing
     End Sub
 
 End Class

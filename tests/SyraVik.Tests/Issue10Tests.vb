@@ -99,4 +99,26 @@ Public Class Issue10Tests
         Return f
     End Function
 
+    ''' <summary>
+    ''' ISP tab (a CC01 node): ISP on selects the chip in ISP mode (the node answers its Atmel boot
+    ''' version), which enables ERASE; ERASE erases the chip (ISP_CHIP_ERASE, answer OK).
+    ''' </summary>
+    <Fact>
+    Public Sub Isp_OnThenEraseChip()
+        Using n As New Issue10Node
+            n.Replies(&H10) = New Byte() {4, 1}
+            n.Replies(&H14) = New Byte() {0}
+            Dim f As SyraVik.frmNND = n.Open(&H22)
+            ' The main window's current node, the one Go_ModeISP switches.
+            SyraVik.modCC01.g_XAF.NND = &H22 : SyraVik.modCC01.g_XAF.CRIS = 1
+            f.TabControl_NND.SelectedTab = f.TabPage_ISP
+            f.CheckBox_ISP_ON.Checked = True
+            Assert.Equal(New Byte() {&H22}, n.WaitSent(&H10))
+            Assert.True(f.Button_MCU_ERASE.Enabled)
+            f.Button_MCU_ERASE.PerformClick()
+            Assert.Equal(New Byte() {0, &HFF}, n.WaitSent(&H14))
+            Assert.False(SyraVik.modCAN.bTimeOut)
+        End Using
+    End Sub
+
 End Class
