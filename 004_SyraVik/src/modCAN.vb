@@ -356,7 +356,7 @@ Public Module modCAN
         ' Bit 7 of m_bFF marks a 29-bit extended ID, which is shifted left by 3 and printed as 8
         ' hex digits. Standard IDs are printed as 3 digits.
         If (_UsbCanTable.m_bFF And 128) <> 0 Then
-            Dim n As UInteger = CUInt(_UsbCanTable.m_dwID << 3)
+            Dim n As UInteger = CUInt(_UsbCanTable.m_dwID) << 3
             result = Right("0000000" & Hex(n), 8) & "  " & data & "  " & _add & CStr(dTime - lastTime) & "ms"
         Else
             result = Right("00" & Hex(_UsbCanTable.m_dwID), 3) & "_____  " & data & "  " & _add & CStr(dTime - lastTime) & "ms"

@@ -95,16 +95,16 @@ Public Class Issue11AppServiceTests
                 Assert.Equal({"SyraVik database TBus 5.0", "hello"}, prints.ToArray())
                 Assert.True(File.Exists(marker))
 
-                ' An alarm frame from node 20: ALARM to all, LOGOBJ first to the logger.
+                ' An inter-object frame from node 20 (an id above 0x10000000): LOGOBJ first to the logger, IOBJ to all.
                 Dim msg As New SyraVik.clsUSB_SysTec.tCanMsgStruct
-                msg.m_dwID = &H4000 Or (&H20 << 5)
+                msg.m_dwID = &H10200400
                 msg.m_bFF = &H80
-                msg.m_bDLC = 2
-                msg.m_bData = New Byte() {7, 1, 0, 0, 0, 0, 0, 0}
+                msg.m_bDLC = 3
+                msg.m_bData = New Byte() {5, 6, 7, 0, 0, 0, 0, 0}
                 SyraVik.modStartUp.evCAN.StoreResvMess(1, msg, 0)
-                Assert.StartsWith("LOGOBJ?<& 00022000   07 01 __", log.ReadLine())
-                Assert.Equal("ALARM|01200701", log.ReadLine())
-                Assert.Equal("ALARM|01200701", app.ReadLine())
+                Assert.StartsWith("LOGOBJ?<& 81002000   05 06 07 __", log.ReadLine())
+                Assert.Equal("IOBJ|0120050607", log.ReadLine())
+                Assert.Equal("IOBJ|0120050607", app.ReadLine())
 
                 log.Send("DISCONNECT")
                 WaitFor(Function() Not SyraVik.modSocket.logging)
