@@ -17,12 +17,13 @@ Public Class Issue7Tests
 
         Sub New()
             Dim tray As IntPtr = TrayForm.Handle   ' the accept posts a balloon to the tray form
-            If hwCAN Is Nothing Then hwCAN = New clsHwCAN
             Dim l As New TcpListener(IPAddress.Loopback, 0)
             l.Start()
             PORT_NUM_CAN_SERVER = CType(l.LocalEndpoint, IPEndPoint).Port
             l.Stop()
+            hwCAN = New clsHwCAN
             evCAN.CauseEvent_evReconnectCAN(0)
+            Threading.Thread.Sleep(300)     ' the server's teardown of the last link closes its shared socket
             For i As Integer = 1 To 100
                 Try
                     tcp.Connect(IPAddress.Loopback, PORT_NUM_CAN_SERVER)
@@ -78,6 +79,7 @@ Public Class Issue7Tests
 
         Sub Dispose() Implements IDisposable.Dispose
             tcp.Close()
+            hwCAN = Nothing     ' the next test's hwCAN gets its own server, as at a start
         End Sub
     End Class
 
@@ -146,6 +148,27 @@ Public Class Issue7Tests
             RemoveHandler evCAN.evLogMessage, AddressOf OnLog
             bViewMess = False
         End Try
+    End Sub
+
+    ''' <summary>Clicks a menu item of a main window that was created but not loaded.</summary>
+    Private Shared Sub ClickMenu(ByVal form As frmMain, ByVal item As String)
+        Dim f As Reflection.FieldInfo = GetType(frmMain).GetField("_" & item, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        DirectCast(f.GetValue(form), Windows.Forms.MenuItem).PerformClick()
+    End Sub
+
+    ''' <summary>Job 4: # > Set Time > UTC sends the BCD time frame to all nodes.</summary>
+    <Fact>
+    Public Sub Job4_SetTimeUtcSendsBcdFrame()
+        g_can = 1
+        Using gw As New Gateway, form As New frmMain
+            gw.Status(64)
+            ClickMenu(form, "MenuItem_SetTimeUTC")
+            Dim f() As Byte = gw.Read()
+            Dim now As DateTime = Date.UtcNow
+            Assert.Equal(&H40000000UI Or &H5FDEUI, BitConverter.ToUInt32(f, 4))
+            Assert.Equal({&HFF, BYTE_2_BCD(now.Hour), &HFF, BYTE_2_BCD(now.Day), BYTE_2_BCD(now.Month), BYTE_2_BCD(now.Year - 2000)},
+                         {f(8), f(11), f(12), f(13), f(14), f(15)})
+        End Using
     End Sub
 
     ''' <summary>The parser: a frame with a bad CRC is skipped, one from another CAN port is not stored.</summary>
