@@ -1,3 +1,4 @@
+Imports System.Windows.Forms
 Imports System.Net
 Imports System.Net.Sockets
 Imports Xunit
@@ -102,7 +103,7 @@ Public Class Issue7Tests
     Private Shared ReadOnly infos As New List(Of String)
     Private Shared Sub OnInfo(ByVal can As Byte, ByVal nnd As Byte, ByVal cris As Byte, ByVal id As Integer, ByRef data() As Byte)
         SyncLock infos
-            infos.Add(String.Format("{0}/{1:X2}/{2} {3:X}:{4:X2}", can, nnd, cris, id, data(0)))
+            infos.Add(String.Format("{0}/{1:X2}/{2} {3:X}:{4}", can, nnd, cris, id, BitConverter.ToString(data)))
         End SyncLock
     End Sub
 
@@ -115,7 +116,7 @@ Public Class Issue7Tests
         Try
             Using gw As New Gateway
                 gw.Send(Gateway.Frame(0, 8, &H40000000UI Or &H10000442UI, &H41, &H50, &H50, &H20, 7, 1, 4, 1))
-                Assert.Equal({"1/22/1 10000000:41"}, infos.ToArray)
+                Assert.Equal({"1/22/1 10000000:41-50-50-20-07-01-04-01"}, infos.ToArray)
             End Using
         Finally
             RemoveHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo
@@ -153,7 +154,7 @@ Public Class Issue7Tests
     ''' <summary>Clicks a menu item of a main window that was created but not loaded.</summary>
     Private Shared Sub ClickMenu(ByVal form As frmMain, ByVal item As String)
         Dim f As Reflection.FieldInfo = GetType(frmMain).GetField("_" & item, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-        DirectCast(f.GetValue(form), Windows.Forms.MenuItem).PerformClick()
+        DirectCast(f.GetValue(form), MenuItem).PerformClick()
     End Sub
 
     ''' <summary>Job 4: # > Set Time > UTC sends the BCD time frame to all nodes.</summary>
@@ -171,6 +172,37 @@ Public Class Issue7Tests
         End Using
     End Sub
 
+    Private Shared Sub OnAlarm(ByVal can As Byte, ByVal nnd As Byte, ByVal cris As Byte, ByRef data() As Byte)
+        OnInfo(can, nnd, cris, &H4000, data)
+    End Sub
+
+    ''' <summary>Job 5: # > Message > Demo adds the chosen node from its TBus row, and removes it by the disconnect alarm.</summary>
+    <Fact>
+    Public Sub Job5_DemoAddsAndRemovesNode()
+        LoadData(IO.Path.GetDirectoryName(GetType(frmMain).Assembly.Location))
+        ReDim arrCAN(4)
+        For i As Integer = 1 To 4
+            ReDim arrCAN(i).arrNND(255)
+        Next
+        g_can = 1
+        infos.Clear()
+        AddHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo
+        AddHandler evCAN.evSyraVik_Alarm, AddressOf OnAlarm
+        Try
+            Using form As New frmMain
+                Dim nud As NumericUpDown = GetType(frmMain).GetField("_NumericUpDown_NND", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(form)
+                nud.Minimum = 32 : nud.Value = 32
+                ClickMenu(form, "MenuItem_DemoAddNND")
+                ClickMenu(form, "MenuItemDemo_RemoveNND")
+            End Using
+            ' node &H20 "Battery": manufacturer 1, MCU 2, 4 OBJs, OBJ model 1
+            Assert.Equal({"1/20/1 10000000:00-00-00-00-01-02-04-01", "1/20/1 4000:01-00-00-00-00-00-00-00"}, infos.ToArray)
+        Finally
+            RemoveHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo
+            RemoveHandler evCAN.evSyraVik_Alarm, AddressOf OnAlarm
+        End Try
+    End Sub
+
     ''' <summary>The parser: a frame with a bad CRC is skipped, one from another CAN port is not stored.</summary>
     <Fact>
     Public Sub Rules_ParserCrcAndPortFilter()
@@ -184,7 +216,7 @@ Public Class Issue7Tests
                 Dim other() As Byte = Gateway.Frame(1, 8, &H40000000UI Or &H10000040UI, 2, 0, 0, 0, 0, 0, 0, 0)
                 Dim good() As Byte = Gateway.Frame(0, 8, &H40000000UI Or &H10000060UI, 3, 0, 0, 0, 0, 0, 0, 0)
                 gw.Send(bad.Concat(other).Concat(good).ToArray)
-                Assert.Equal({"1/03/0 10000000:03"}, infos.ToArray)
+                Assert.Equal({"1/03/0 10000000:03-00-00-00-00-00-00-00"}, infos.ToArray)
             End Using
         Finally
             RemoveHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo
