@@ -1,3 +1,4 @@
+Imports System.Windows.Forms
 Imports System.Net
 Imports System.Net.Sockets
 Imports Xunit
@@ -17,12 +18,13 @@ Public Class Issue7Tests
 
         Sub New()
             Dim tray As IntPtr = TrayForm.Handle   ' the accept posts a balloon to the tray form
-            If hwCAN Is Nothing Then hwCAN = New clsHwCAN
             Dim l As New TcpListener(IPAddress.Loopback, 0)
             l.Start()
             PORT_NUM_CAN_SERVER = CType(l.LocalEndpoint, IPEndPoint).Port
             l.Stop()
+            hwCAN = New clsHwCAN
             evCAN.CauseEvent_evReconnectCAN(0)
+            Threading.Thread.Sleep(300)     ' the server's teardown of the last link closes its shared socket
             For i As Integer = 1 To 100
                 Try
                     tcp.Connect(IPAddress.Loopback, PORT_NUM_CAN_SERVER)
@@ -78,6 +80,7 @@ Public Class Issue7Tests
 
         Sub Dispose() Implements IDisposable.Dispose
             tcp.Close()
+            hwCAN = Nothing     ' the next test's hwCAN gets its own server, as at a start
         End Sub
     End Class
 
@@ -100,7 +103,7 @@ Public Class Issue7Tests
     Private Shared ReadOnly infos As New List(Of String)
     Private Shared Sub OnInfo(ByVal can As Byte, ByVal nnd As Byte, ByVal cris As Byte, ByVal id As Integer, ByRef data() As Byte)
         SyncLock infos
-            infos.Add(String.Format("{0}/{1:X2}/{2} {3:X}:{4:X2}", can, nnd, cris, id, data(0)))
+            infos.Add(String.Format("{0}/{1:X2}/{2} {3:X}:{4}", can, nnd, cris, id, BitConverter.ToString(data)))
         End SyncLock
     End Sub
 
@@ -113,7 +116,7 @@ Public Class Issue7Tests
         Try
             Using gw As New Gateway
                 gw.Send(Gateway.Frame(0, 8, &H40000000UI Or &H10000442UI, &H41, &H50, &H50, &H20, 7, 1, 4, 1))
-                Assert.Equal({"1/22/1 10000000:41"}, infos.ToArray)
+                Assert.Equal({"1/22/1 10000000:41-50-50-20-07-01-04-01"}, infos.ToArray)
             End Using
         Finally
             RemoveHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo
@@ -148,6 +151,58 @@ Public Class Issue7Tests
         End Try
     End Sub
 
+    ''' <summary>Clicks a menu item of a main window that was created but not loaded.</summary>
+    Private Shared Sub ClickMenu(ByVal form As frmMain, ByVal item As String)
+        Dim f As Reflection.FieldInfo = GetType(frmMain).GetField("_" & item, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        DirectCast(f.GetValue(form), MenuItem).PerformClick()
+    End Sub
+
+    ''' <summary>Job 4: # > Set Time > UTC sends the BCD time frame to all nodes.</summary>
+    <Fact>
+    Public Sub Job4_SetTimeUtcSendsBcdFrame()
+        g_can = 1
+        Using gw As New Gateway, form As New frmMain
+            gw.Status(64)
+            ClickMenu(form, "MenuItem_SetTimeUTC")
+            Dim f() As Byte = gw.Read()
+            Dim now As DateTime = Date.UtcNow
+            Assert.Equal(&H40000000UI Or &H5FDEUI, BitConverter.ToUInt32(f, 4))
+            Assert.Equal({&HFF, BYTE_2_BCD(now.Hour), &HFF, BYTE_2_BCD(now.Day), BYTE_2_BCD(now.Month), BYTE_2_BCD(now.Year - 2000)},
+                         {f(8), f(11), f(12), f(13), f(14), f(15)})
+        End Using
+    End Sub
+
+    Private Shared Sub OnAlarm(ByVal can As Byte, ByVal nnd As Byte, ByVal cris As Byte, ByRef data() As Byte)
+        OnInfo(can, nnd, cris, &H4000, data)
+    End Sub
+
+    ''' <summary>Job 5: # > Message > Demo adds the chosen node from its TBus row, and removes it by the disconnect alarm.</summary>
+    <Fact>
+    Public Sub Job5_DemoAddsAndRemovesNode()
+        LoadData(IO.Path.GetDirectoryName(GetType(frmMain).Assembly.Location))
+        ReDim arrCAN(4)
+        For i As Integer = 1 To 4
+            ReDim arrCAN(i).arrNND(255)
+        Next
+        g_can = 1
+        infos.Clear()
+        AddHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo
+        AddHandler evCAN.evSyraVik_Alarm, AddressOf OnAlarm
+        Try
+            Using form As New frmMain
+                Dim nud As NumericUpDown = GetType(frmMain).GetField("_NumericUpDown_NND", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(form)
+                nud.Minimum = 32 : nud.Value = 32
+                ClickMenu(form, "MenuItem_DemoAddNND")
+                ClickMenu(form, "MenuItemDemo_RemoveNND")
+            End Using
+            ' node &H20 "Battery": manufacturer 1, MCU 2, 4 OBJs, OBJ model 1
+            Assert.Equal({"1/20/1 10000000:00-00-00-00-01-02-04-01", "1/20/1 4000:01-00-00-00-00-00-00-00"}, infos.ToArray)
+        Finally
+            RemoveHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo
+            RemoveHandler evCAN.evSyraVik_Alarm, AddressOf OnAlarm
+        End Try
+    End Sub
+
     ''' <summary>The parser: a frame with a bad CRC is skipped, one from another CAN port is not stored.</summary>
     <Fact>
     Public Sub Rules_ParserCrcAndPortFilter()
@@ -161,7 +216,7 @@ Public Class Issue7Tests
                 Dim other() As Byte = Gateway.Frame(1, 8, &H40000000UI Or &H10000040UI, 2, 0, 0, 0, 0, 0, 0, 0)
                 Dim good() As Byte = Gateway.Frame(0, 8, &H40000000UI Or &H10000060UI, 3, 0, 0, 0, 0, 0, 0, 0)
                 gw.Send(bad.Concat(other).Concat(good).ToArray)
-                Assert.Equal({"1/03/0 10000000:03"}, infos.ToArray)
+                Assert.Equal({"1/03/0 10000000:03-00-00-00-00-00-00-00"}, infos.ToArray)
             End Using
         Finally
             RemoveHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo
