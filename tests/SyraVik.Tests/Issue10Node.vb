@@ -164,8 +164,11 @@ Friend Class Issue10Node
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        Dim remote As Boolean = Form IsNot Nothing AndAlso Form.TabPage_Remote IsNot Nothing
         If Form IsNot Nothing AndAlso Not Form.IsDisposed Then Form.Close()
         Pump(100)
+        ' The Remote tab's file server closes its listener 2 s after the window.
+        If remote Then Thread.Sleep(2500)
         Gateway.Close()
         Thread.Sleep(300)
     End Sub

@@ -121,4 +121,67 @@ Public Class Issue10Tests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Remote tab (HW note "Remote"): the module connects to TCP 10003 and the program asks in turn
+    ''' for its info, NV-RAM pages 0-3 and file masks, shows name, version, LAN settings and file
+    ''' types; a file type lists that directory.
+    ''' </summary>
+    <Fact>
+    Public Sub Remote_ModuleConnectsShowsSettingsAndDirectory()
+        Using n As New Issue10Node
+            Dim f As SyraVik.frmNND = n.Open(&H23)
+            Using m As New Issue10Module
+                m.Send(SyraVik.FS_COMM.CONNECT, 0, 0, Text.Encoding.ASCII.GetBytes("SV:0000000100000002"))
+                Assert.Equal(SyraVik.FS_COMM.INFO_ALL, CType(m.Receive().Item1, SyraVik.FS_COMM))
+                m.Send(SyraVik.FS_COMM.INFO_ALL, 0, 0, Text.Encoding.ASCII.GetBytes("Modem".PadRight(16, Chr(0)) & "1.02" & "0001"))
+                For page As Integer = 0 To 3
+                    Assert.Equal(8 + page, CInt(m.Receive().Item1))
+                    Dim nv(511) As Byte
+                    If page = 0 Then
+                        nv(&H80) = 127 : nv(&H83) = 1
+                        Text.Encoding.ASCII.GetBytes("MODEM-1").CopyTo(nv, &HA0)
+                    End If
+                    m.Send(CByte(8 + page), 0, 0, nv)
+                Next
+                Assert.Equal(SyraVik.FS_COMM.ALL_FILE_MASK, CType(m.Receive().Item1, SyraVik.FS_COMM))
+                m.Send(SyraVik.FS_COMM.ALL_FILE_MASK, 0, 0, Text.Encoding.ASCII.GetBytes("*.LOG/RD;*.BIN/WR" & Chr(0)))
+                Issue10Node.Pump(300)
+
+                Dim tab As SyraVik.tabSockFiles = f.TabPage_Remote
+                Assert.Contains("Modem", tab.gbFiles.Text)
+                Assert.Equal("MODEM-1", tab.tbName.Text)
+                Assert.Equal("127.0.0.1", tab.dgvLAN.Item(1, 0).Value)
+                Assert.Equal(New Object() {"LOG", "BIN"}, tab.cbFiles.Items.Cast(Of Object)().ToArray())
+
+                ' A file type asks for its directory. (The answer's parse reads with
+                ' Marshal.ReadInt32(Object, Int32), which Mono does not implement.)
+                tab.cbFiles.SelectedIndex = 0
+                Dim req = m.Receive()
+                Assert.Equal(SyraVik.FS_COMM.DIR_FILE_MASK, CType(req.Item1, SyraVik.FS_COMM))
+                Assert.Equal("*.LOG", Text.Encoding.ASCII.GetString(req.Item4))
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' FS_HEAD framing both ways: the program's frame is the head (pd = FS_RS), the data, FS_RS and
+    ''' a padding FS_RS to an even length; a module frame whose end marker is wrong is dropped and
+    ''' the frame after it is read.
+    ''' </summary>
+    <Fact>
+    Public Sub Remote_FramingAndBadMarker()
+        Using n As New Issue10Node
+            Dim f As SyraVik.frmNND = n.Open(&H23)
+            Using m As New Issue10Module
+                Dim bad() As Byte = Issue10Module.Frame(SyraVik.FS_COMM.CONNECT, 0, 0, Text.Encoding.ASCII.GetBytes("SV:1111111122222222"))
+                bad(bad.Length - 1) = 0
+                Dim good() As Byte = Issue10Module.Frame(SyraVik.FS_COMM.CONNECT, 0, 0, Text.Encoding.ASCII.GetBytes("SV:0000000100000002"))
+                m.Client.GetStream().Write(bad.Concat(good).ToArray(), 0, bad.Length + good.Length)
+
+                Assert.Equal(New Byte() {&H7C, 0, 3, 1, 0, 0, 0, 0, 0, 0, &H7C, &H7C}, m.ReceiveRaw(12))
+                Assert.Equal("00000001-00000002", f.TabPage_Remote.gbFiles.Text)
+            End Using
+        End Using
+    End Sub
+
 End Class
