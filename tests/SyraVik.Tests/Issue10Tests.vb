@@ -184,4 +184,49 @@ Public Class Issue10Tests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' QRScan tab (NND 255): listening on the typed UDP port, a HI datagram registers a scanner in
+    ''' the device combo, a malformed one is dropped; the chosen scanner is saved as QR_UUID and
+    ''' its SCAN datagram shows its message, another scanner's does not.
+    ''' </summary>
+    <Fact>
+    Public Sub QRScan_RegistersScannerAndShowsItsScan()
+        Using n As New Issue10Node, udp As New Net.Sockets.UdpClient
+            Dim f As SyraVik.frmNND = n.Open(&HFF, "FFFFFFFF")
+            Dim probe As New Net.Sockets.UdpClient(0)
+            Dim port As Integer = CType(probe.Client.LocalEndPoint, Net.IPEndPoint).Port
+            probe.Close()
+            f.TabControl_NND.SelectedTab = f.TabPageQRScan
+            f.TextBox_Port.Text = CStr(port)
+            f.btnListen.PerformClick()
+            Dim send = Sub(d As String)
+                           Dim b() As Byte = Text.Encoding.ASCII.GetBytes(d)
+                           udp.Send(b, b.Length, "127.0.0.1", port)
+                           Issue10Node.Pump(300)
+                       End Sub
+            send("HI:1:SC-01:2:Model9:3:Acme")
+            send("HI:1:SC-02:2")                                  ' malformed: no vendor
+            Assert.Equal(New Object() {"Acme Model9"}, f.ComboBox_SelectDevice.Items.Cast(Of Object)().ToArray())
+
+            f.ComboBox_SelectDevice.SelectedIndex = 0
+            Assert.Contains("<Value>SC-01</Value>", IO.File.ReadAllText(IO.Path.Combine(n.Folder, "Registry.xml")))
+
+            ' The message box of a scan: closed as soon as it shows.
+            Dim boxes As Integer = 0
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each fm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                       If fm.GetType().Name.Contains("MessageBox") Then boxes += 1 : fm.Close()
+                                   Next
+                               End Sub
+            t.Start()
+            send("SCAN:1:SC-09:2:other")
+            send("SCAN:1:SC-01:2:hello")
+            Issue10Node.Pump(500)
+            t.Stop()
+            Assert.Equal(1, boxes)
+            f.btnListen.PerformClick()
+        End Using
+    End Sub
+
 End Class
