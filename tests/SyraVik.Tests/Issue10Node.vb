@@ -142,6 +142,8 @@ Friend Class Issue10Node
         With SyraVik.modStartUp.arrCAN(1).arrNND(nnd)
             .NND = nnd : .SerialStr = serial : .OBJs = 0 : .isBooting = False
         End With
+        ' The program's UI thread runs in a WinForms context (BackgroundWorker events come back to it).
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         ' clsBoot's timers synchronize on the main window (frmMain's default instance).
         Dim main As IntPtr = SyraVik.My.MyProject.Forms.frmMain.Handle
         Form = New SyraVik.frmNND(1, nnd, SyraVik.modCAN.find_CRIS(nnd), -1)

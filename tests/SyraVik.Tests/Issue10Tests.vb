@@ -204,7 +204,11 @@ Public Class Issue10Tests
                            udp.Send(b, b.Length, "127.0.0.1", port)
                            Issue10Node.Pump(300)
                        End Sub
-            send("HI:1:SC-01:2:Model9:3:Acme")
+            ' A scanner says HI again and again (the listener may not be bound yet).
+            For i As Integer = 1 To 20
+                send("HI:1:SC-01:2:Model9:3:Acme")
+                If f.ComboBox_SelectDevice.Items.Count > 0 Then Exit For
+            Next
             send("HI:1:SC-02:2")                                  ' malformed: no vendor
             Assert.Equal(New Object() {"Acme Model9"}, f.ComboBox_SelectDevice.Items.Cast(Of Object)().ToArray())
 
