@@ -233,4 +233,50 @@ Public Class Issue10Tests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Files tab (HW note "File") over CAN streams: the drive list at load (drive, types, size,
+    ''' free, quote), then a type's directory.
+    ''' </summary>
+    <Fact>
+    Public Sub Files_DriveTypesAndDirectory()
+        Using n As New Issue10Node
+            ' Requests to node 24 from the program (FE, channel 15); answers from node 24 (CRIS 1) to
+            ' the program carry the code Or &H10.
+            Dim req = Function(code As Integer) (code << 21) + (&H24 << 13) + (&HFE << 5) + 30
+            Dim ans = Function(code As Integer) ((code Or &H10) << 21) + (&HFE << 13) + (&H24 << 5) + 2
+            Dim f As SyraVik.frmNND = n.Open(&H24)
+            Assert.Equal(New Byte() {0}, n.WaitSent(req(&H20)))
+            n.Send(ans(&H20), 0, 1, AscW("C"), 4, 16, 0, 3, 0)
+            Assert.NotNull(n.WaitSent(req(&H21)))
+            For Each part As String In {"*.LOG", "/RD;*", ".BIN/", "WR" & Chr(0) & "  "}
+                n.Send(ans(&H21), New Byte() {0, 1, 0}.Concat(Text.Encoding.ASCII.GetBytes(part)).ToArray())
+            Next
+            Assert.NotNull(n.WaitSent(req(&H23)))
+            n.Send(ans(&H23), 0, 1, 0, 1, 0, 0, 1, 0)                  ' page 256, size 65536
+            Assert.NotNull(n.WaitSent(req(&H24)))
+            n.Send(ans(&H24), 0, 1, 2, 0, 0, 0, 1, 0)                  ' 2 files, 65536 free
+            Assert.NotNull(n.WaitSent(req(&H25)))
+            n.Send(ans(&H25), 0, 1)
+            Issue10Node.Pump(300)
+
+            Dim tab As SyraVik.tabSyraVikFiles = f.TabPage_Files
+            Assert.Equal(New Object() {"C:\"}, tab.cbDrives.Items.Cast(Of Object)().ToArray())
+            tab.cbDrives.SelectedIndex = 0
+            Assert.Equal(New Object() {"*.LOG", "*.BIN"}, tab.cbFiles.Items.Cast(Of Object)().ToArray())
+            Assert.Equal("v.3 size=64Kb free=64Kb ... 2 files", tab.labInfo.Text)
+
+            tab.cbFiles.SelectedIndex = 0
+            Dim mask As New List(Of Byte)
+            For i As Integer = 1 To 2
+                mask.AddRange(n.WaitSent(req(&H2C)).Skip(3))
+            Next
+            Assert.Equal("C:\*.LOG" & Chr(0), Text.Encoding.ASCII.GetString(mask.ToArray()))
+            n.Send(ans(&H2C), &H12, 0, 0, 0, 0, 8, 0, 0)               ' 00000012.LOG, 2048 bytes
+            n.Send(ans(&H2C), 0)
+            Issue10Node.Pump(300)
+            Assert.Equal("00000012.LOG", tab.lvFiles.Items(0).SubItems(1).Text)
+            Assert.Equal("2048", tab.lvFiles.Items(0).SubItems(2).Text)
+        End Using
+    End Sub
+
 End Class
