@@ -121,4 +121,162 @@ Public Class Issue10Tests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Remote tab (HW note "Remote"): the module connects to TCP 10003 and the program asks in turn
+    ''' for its info, NV-RAM pages 0-3 and file masks, shows name, version, LAN settings and file
+    ''' types; a file type lists that directory.
+    ''' </summary>
+    <Fact>
+    Public Sub Remote_ModuleConnectsShowsSettingsAndDirectory()
+        Using n As New Issue10Node
+            Dim f As SyraVik.frmNND = n.Open(&H23)
+            Using m As New Issue10Module
+                m.Send(SyraVik.FS_COMM.CONNECT, 0, 0, Text.Encoding.ASCII.GetBytes("SV:0000000100000002"))
+                Assert.Equal(SyraVik.FS_COMM.INFO_ALL, CType(m.Receive().Item1, SyraVik.FS_COMM))
+                m.Send(SyraVik.FS_COMM.INFO_ALL, 0, 0, Text.Encoding.ASCII.GetBytes("Modem".PadRight(16, Chr(0)) & "1.02" & "0001"))
+                For page As Integer = 0 To 3
+                    Assert.Equal(8 + page, CInt(m.Receive().Item1))
+                    Dim nv(511) As Byte
+                    If page = 0 Then
+                        nv(&H80) = 127 : nv(&H83) = 1
+                        Text.Encoding.ASCII.GetBytes("MODEM-1").CopyTo(nv, &HA0)
+                    End If
+                    m.Send(CByte(8 + page), 0, 0, nv)
+                Next
+                Assert.Equal(SyraVik.FS_COMM.ALL_FILE_MASK, CType(m.Receive().Item1, SyraVik.FS_COMM))
+                m.Send(SyraVik.FS_COMM.ALL_FILE_MASK, 0, 0, Text.Encoding.ASCII.GetBytes("*.LOG/RD;*.BIN/WR" & Chr(0)))
+                Issue10Node.Pump(300)
+
+                Dim tab As SyraVik.tabSockFiles = f.TabPage_Remote
+                Assert.Contains("Modem", tab.gbFiles.Text)
+                Assert.Equal("MODEM-1", tab.tbName.Text)
+                Assert.Equal("127.0.0.1", tab.dgvLAN.Item(1, 0).Value)
+                Assert.Equal(New Object() {"LOG", "BIN"}, tab.cbFiles.Items.Cast(Of Object)().ToArray())
+
+                ' A file type asks for its directory. (The answer's parse reads with
+                ' Marshal.ReadInt32(Object, Int32), which Mono does not implement.)
+                tab.cbFiles.SelectedIndex = 0
+                Dim req = m.Receive()
+                Assert.Equal(SyraVik.FS_COMM.DIR_FILE_MASK, CType(req.Item1, SyraVik.FS_COMM))
+                Assert.Equal("*.LOG", Text.Encoding.ASCII.GetString(req.Item4))
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' FS_HEAD framing both ways: the program's frame is the head (pd = FS_RS), the data, FS_RS and
+    ''' a padding FS_RS to an even length; a module frame whose end marker is wrong is dropped and
+    ''' the frame after it is read.
+    ''' </summary>
+    <Fact>
+    Public Sub Remote_FramingAndBadMarker()
+        Using n As New Issue10Node
+            Dim f As SyraVik.frmNND = n.Open(&H23)
+            Using m As New Issue10Module
+                Dim bad() As Byte = Issue10Module.Frame(SyraVik.FS_COMM.CONNECT, 0, 0, Text.Encoding.ASCII.GetBytes("SV:1111111122222222"))
+                bad(bad.Length - 1) = 0
+                Dim good() As Byte = Issue10Module.Frame(SyraVik.FS_COMM.CONNECT, 0, 0, Text.Encoding.ASCII.GetBytes("SV:0000000100000002"))
+                m.Client.GetStream().Write(bad.Concat(good).ToArray(), 0, bad.Length + good.Length)
+
+                Assert.Equal(New Byte() {&H7C, 0, 3, 1, 0, 0, 0, 0, 0, 0, &H7C, &H7C}, m.ReceiveRaw(12))
+                Assert.Equal("00000001-00000002", f.TabPage_Remote.gbFiles.Text)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' QRScan tab (NND 255): listening on the typed UDP port, a HI datagram registers a scanner in
+    ''' the device combo, a malformed one is dropped; the chosen scanner is saved as QR_UUID and
+    ''' its SCAN datagram shows its message, another scanner's does not.
+    ''' </summary>
+    <Fact>
+    Public Sub QRScan_RegistersScannerAndShowsItsScan()
+        Using n As New Issue10Node, udp As New Net.Sockets.UdpClient
+            Dim f As SyraVik.frmNND = n.Open(&HFF, "FFFFFFFF")
+            Dim probe As New Net.Sockets.UdpClient(0)
+            Dim port As Integer = CType(probe.Client.LocalEndPoint, Net.IPEndPoint).Port
+            probe.Close()
+            f.TabControl_NND.SelectedTab = f.TabPageQRScan
+            f.TextBox_Port.Text = CStr(port)
+            f.btnListen.PerformClick()
+            Dim send = Sub(d As String)
+                           Dim b() As Byte = Text.Encoding.ASCII.GetBytes(d)
+                           udp.Send(b, b.Length, "127.0.0.1", port)
+                           Issue10Node.Pump(300)
+                       End Sub
+            ' A scanner says HI again and again (the listener may not be bound yet).
+            For i As Integer = 1 To 20
+                send("HI:1:SC-01:2:Model9:3:Acme")
+                If f.ComboBox_SelectDevice.Items.Count > 0 Then Exit For
+            Next
+            send("HI:1:SC-02:2")                                  ' malformed: no vendor
+            Assert.Equal(New Object() {"Acme Model9"}, f.ComboBox_SelectDevice.Items.Cast(Of Object)().ToArray())
+
+            f.ComboBox_SelectDevice.SelectedIndex = 0
+            Assert.Contains("<Value>SC-01</Value>", IO.File.ReadAllText(IO.Path.Combine(n.Folder, "Registry.xml")))
+
+            ' The message box of a scan: closed as soon as it shows.
+            Dim boxes As Integer = 0
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each fm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                       If fm.GetType().Name.Contains("MessageBox") Then boxes += 1 : fm.Close()
+                                   Next
+                               End Sub
+            t.Start()
+            send("SCAN:1:SC-09:2:other")
+            send("SCAN:1:SC-01:2:hello")
+            Issue10Node.Pump(500)
+            t.Stop()
+            Assert.Equal(1, boxes)
+            f.btnListen.PerformClick()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Files tab (HW note "File") over CAN streams: the drive list at load (drive, types, size,
+    ''' free, quote), then a type's directory.
+    ''' </summary>
+    <Fact>
+    Public Sub Files_DriveTypesAndDirectory()
+        Using n As New Issue10Node
+            ' Requests to node 24 from the program (FE, channel 15); answers from node 24 (CRIS 1) to
+            ' the program carry the code Or &H10.
+            Dim req = Function(code As Integer) (code << 21) + (&H24 << 13) + (&HFE << 5) + 30
+            Dim ans = Function(code As Integer) ((code Or &H10) << 21) + (&HFE << 13) + (&H24 << 5) + 2
+            Dim f As SyraVik.frmNND = n.Open(&H24)
+            Assert.Equal(New Byte() {0}, n.WaitSent(req(&H20)))
+            n.Send(ans(&H20), 0, 1, AscW("C"), 4, 16, 0, 3, 0)
+            Assert.NotNull(n.WaitSent(req(&H21)))
+            For Each part As String In {"*.LOG", "/RD;*", ".BIN/", "WR" & Chr(0) & "  "}
+                n.Send(ans(&H21), New Byte() {0, 1, 0}.Concat(Text.Encoding.ASCII.GetBytes(part)).ToArray())
+            Next
+            Assert.NotNull(n.WaitSent(req(&H23)))
+            n.Send(ans(&H23), 0, 1, 0, 1, 0, 0, 1, 0)                  ' page 256, size 65536
+            Assert.NotNull(n.WaitSent(req(&H24)))
+            n.Send(ans(&H24), 0, 1, 2, 0, 0, 0, 1, 0)                  ' 2 files, 65536 free
+            Assert.NotNull(n.WaitSent(req(&H25)))
+            n.Send(ans(&H25), 0, 1)
+            Issue10Node.Pump(300)
+
+            Dim tab As SyraVik.tabSyraVikFiles = f.TabPage_Files
+            Assert.Equal(New Object() {"C:\"}, tab.cbDrives.Items.Cast(Of Object)().ToArray())
+            tab.cbDrives.SelectedIndex = 0
+            Assert.Equal(New Object() {"*.LOG", "*.BIN"}, tab.cbFiles.Items.Cast(Of Object)().ToArray())
+            Assert.Equal("v.3 size=64Kb free=64Kb ... 2 files", tab.labInfo.Text)
+
+            tab.cbFiles.SelectedIndex = 0
+            Dim mask As New List(Of Byte)
+            For i As Integer = 1 To 2
+                mask.AddRange(n.WaitSent(req(&H2C)).Skip(3))
+            Next
+            Assert.Equal("C:\*.LOG" & Chr(0), Text.Encoding.ASCII.GetString(mask.ToArray()))
+            n.Send(ans(&H2C), &H12, 0, 0, 0, 0, 8, 0, 0)               ' 00000012.LOG, 2048 bytes
+            n.Send(ans(&H2C), 0)
+            Issue10Node.Pump(300)
+            Assert.Equal("00000012.LOG", tab.lvFiles.Items(0).SubItems(1).Text)
+            Assert.Equal("2048", tab.lvFiles.Items(0).SubItems(2).Text)
+        End Using
+    End Sub
+
 End Class
