@@ -30,8 +30,8 @@ Friend Class Issue10Node
             File.Copy(Path.Combine(data, f), Path.Combine(Folder, f))
         Next
         SyraVik.modMain.LoadData(Folder)
+        If SyraVik.modStartUp.arrNNDopen Is Nothing Then ReDim SyraVik.modStartUp.arrNNDopen(4, 255)
         If SyraVik.modStartUp.arrCAN Is Nothing Then
-            ReDim SyraVik.modStartUp.arrNNDopen(4, 255)
             ReDim SyraVik.modStartUp.arrCAN(4)
             For i As Integer = 1 To 4
                 ReDim SyraVik.modStartUp.arrCAN(i).arrNND(255)
