@@ -172,6 +172,8 @@ Friend Class Issue10Node
         ' The Remote tab's file server closes its listener 2 s after the window.
         If remote Then Thread.Sleep(2500)
         Gateway.Close()
+        ' The server's send timer goes on while its (shared) socket counts as connected.
+        SyraVik.modStartUp.evCAN.CauseEvent_evReconnectCAN(0)
         Thread.Sleep(300)
     End Sub
 

@@ -52,7 +52,7 @@ Public Class Issue10Tests
     ''' Date #2; when the node has reported both the registration ends. A node that does not
     ''' answer ends it after the timer's tick limit.
     ''' </summary>
-    <Fact(Skip:="Passes alone; in the full run it shares the program's static gateway state with the other tests and the frame it waits for may not come")>
+    <Fact>
     Public Sub Registration_StepsUntilNodeReportsOrTimesOut()
         Using n As New Issue10Node
             Dim f As SyraVik.frmNND = Register(n)
@@ -62,7 +62,7 @@ Public Class Issue10Tests
             Assert.Equal("NeedMN", n.Field("RegistrationState"))
 
             n.Send(&H10022402, AscW("0"), AscW("0"), AscW("0"), AscW("0"), AscW("0"), AscW("0"), AscW("4"), AscW("2"))
-            Issue10Node.Pump(200)
+            WaitTrue(n, "MNupdated")
             n.Call("TimerRegistration_Tick", Nothing, EventArgs.Empty)
             Assert.Equal("NeedDate2", n.Field("RegistrationState"))  ' date missing
             SyraVik.modStartUp.arrCAN(1).arrNND(&H20).isBooting = False
@@ -70,7 +70,7 @@ Public Class Issue10Tests
             Assert.Equal(13, n.WaitSent(&H441FC0)(1))           ' Date #2 written (target _BootDate)
 
             n.Send(&H10042402, AscW("0"), AscW("1"), AscW("."), AscW("0"), AscW("2"), AscW("."), AscW("2"), AscW("6"))
-            Issue10Node.Pump(200)
+            WaitTrue(n, "Date02updated")
             n.Call("TimerRegistration_Tick", Nothing, EventArgs.Empty)
             Assert.Equal("", n.Field("RegistrationState"))       ' done
             Assert.Equal("", n.Field("InitAction"))
@@ -86,6 +86,11 @@ Public Class Issue10Tests
             Assert.Equal("", n.Field("RegistrationState"))       ' timeout
             Assert.Equal("Register: no answer (NeedMN)", f.ToolStripStatusLabel_NND.Text)
         End Using
+    End Sub
+
+    Private Shared Sub WaitTrue(ByVal n As Issue10Node, ByVal flag As String)
+        Dim t0 As DateTime = Now
+        Do : Issue10Node.Pump(20) : Loop Until CBool(n.Field(flag)) OrElse (Now - t0).TotalSeconds > 5
     End Sub
 
     Private Shared Function Register(ByVal n As Issue10Node) As SyraVik.frmNND

@@ -80,6 +80,7 @@ Public Class Issue7Tests
 
         Sub Dispose() Implements IDisposable.Dispose
             tcp.Close()
+            evCAN.CauseEvent_evReconnectCAN(0)      ' the server's send timer ends with its socket
             hwCAN = Nothing     ' the next test's hwCAN gets its own server, as at a start
         End Sub
     End Class

@@ -210,7 +210,7 @@ Public Class Issue9ObjTests
             Assert.Equal("2641FE0 01-FF-06-01-02-00-01-01", loaded(5))
         Finally
             yes.Dispose()
-            frm.Dispose()
+            frm.Close()     ' as the window's close box: its Closing handler drops its event handlers
             RemoveHandler modHwCAN.hwCAN.eventCANsend, AddressOf NodeAnswers
             Directory.Delete(dir, True)
         End Try
