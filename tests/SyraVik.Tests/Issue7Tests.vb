@@ -151,11 +151,30 @@ Public Class Issue7Tests
         End Try
     End Sub
 
-    ''' <summary>Clicks a menu item of a main window that was created but not loaded.</summary>
+    ''' <summary>A control or menu item of a main window that was created but not loaded.</summary>
+    Private Shared Function Ctl(ByVal form As frmMain, ByVal name As String) As Object
+        Return GetType(frmMain).GetField("_" & name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(form)
+    End Function
+
     Private Shared Sub ClickMenu(ByVal form As frmMain, ByVal item As String)
-        Dim f As Reflection.FieldInfo = GetType(frmMain).GetField("_" & item, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-        DirectCast(f.GetValue(form), MenuItem).PerformClick()
+        DirectCast(Ctl(form, item), MenuItem).PerformClick()
     End Sub
+
+    ''' <summary>The shipped data files, copied to a new folder and loaded as at the start; the node table emptied.</summary>
+    Private Shared Function LoadDataCopy() As String
+        Dim src As String = IO.Path.GetDirectoryName(GetType(frmMain).Assembly.Location)
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "syravik7-" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        For Each f As String In {"Registry.xml", "TBus-5.0.xml", "MessDB.xml", "PGNDB.xml"}
+            IO.File.Copy(IO.Path.Combine(src, f), IO.Path.Combine(dir, f))
+        Next
+        LoadData(dir)
+        ReDim arrCAN(4)
+        For i As Integer = 1 To 4
+            ReDim arrCAN(i).arrNND(255)
+        Next
+        Return dir
+    End Function
 
     ''' <summary>Job 4: # > Set Time > UTC sends the BCD time frame to all nodes.</summary>
     <Fact>
@@ -179,18 +198,14 @@ Public Class Issue7Tests
     ''' <summary>Job 5: # > Message > Demo adds the chosen node from its TBus row, and removes it by the disconnect alarm.</summary>
     <Fact>
     Public Sub Job5_DemoAddsAndRemovesNode()
-        LoadData(IO.Path.GetDirectoryName(GetType(frmMain).Assembly.Location))
-        ReDim arrCAN(4)
-        For i As Integer = 1 To 4
-            ReDim arrCAN(i).arrNND(255)
-        Next
+        LoadDataCopy()
         g_can = 1
         infos.Clear()
         AddHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo
         AddHandler evCAN.evSyraVik_Alarm, AddressOf OnAlarm
         Try
             Using form As New frmMain
-                Dim nud As NumericUpDown = GetType(frmMain).GetField("_NumericUpDown_NND", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(form)
+                Dim nud As NumericUpDown = Ctl(form, "NumericUpDown_NND")
                 nud.Minimum = 32 : nud.Value = 32
                 ClickMenu(form, "MenuItem_DemoAddNND")
                 ClickMenu(form, "MenuItemDemo_RemoveNND")
@@ -201,6 +216,21 @@ Public Class Issue7Tests
             RemoveHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo
             RemoveHandler evCAN.evSyraVik_Alarm, AddressOf OnAlarm
         End Try
+    End Sub
+
+    ''' <summary>Job 6: the CRIS combo's MCU list sets the group's MCU and the MCU of its nodes in TBus-5.0.xml.</summary>
+    <Fact>
+    Public Sub Job6_McuPerCrisUpdatesTBus()
+        Dim dir As String = LoadDataCopy()
+        Using form As New frmMain
+            Dim cris As ComboBox = Ctl(form, "ComboBox_CRIS")
+            cris.Items.AddRange({"00 - Drive", "01 - Power", "02 - Service"})
+            cris.SelectedIndex = 1
+            DirectCast(Ctl(form, "TSComboBox_MCU"), ToolStripComboBox).SelectedIndex = 2    ' STM32F2xxxE
+        End Using
+        Dim db As XDocument = XDocument.Load(IO.Path.Combine(dir, "TBus-5.0.xml"))
+        Assert.Equal("STM32F2xxxE", db...<CRIS>.<Element>(1).<CRIS_MCU_name>.Value)
+        Assert.Equal({"1", "1", "1", "3", "3"}, db...<NND>.<Element>.<NND_MCU>.Select(Function(x) x.Value).ToArray)
     End Sub
 
     ''' <summary>The parser: a frame with a bad CRC is skipped, one from another CAN port is not stored.</summary>
