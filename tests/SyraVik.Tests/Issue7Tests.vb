@@ -233,6 +233,24 @@ Public Class Issue7Tests
         Assert.Equal({"1", "1", "1", "3", "3"}, db...<NND>.<Element>.<NND_MCU>.Select(Function(x) x.Value).ToArray)
     End Sub
 
+    ''' <summary>Job 8: the node list's Properties ... opens frmNND for the chosen node.</summary>
+    <Fact>
+    Public Sub Job8_PropertiesOpensNodeWindow()
+        LoadDataCopy()
+        ReDim arrNNDopen(4, 255)
+        Using gw As New Gateway, form As New frmMain
+            DirectCast(Ctl(form, "ComboBox_SelCAN"), ComboBox).SelectedIndex = 0
+            Dim nud As NumericUpDown = Ctl(form, "NumericUpDown_NND")
+            nud.Minimum = 32 : nud.Value = 32
+            GetType(frmMain).GetMethod("InitContextMenu_NND", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, Nothing)
+            DirectCast(Ctl(form, "ContextMenu_NND"), ContextMenu).MenuItems(0).PerformClick()
+            Using w As frmNND = Application.OpenForms.OfType(Of frmNND).Single
+                Assert.Contains("NND #20", w.Text)
+                Assert.NotEqual(0, arrNNDopen(1, 32))
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>The parser: a frame with a bad CRC is skipped, one from another CAN port is not stored.</summary>
     <Fact>
     Public Sub Rules_ParserCrcAndPortFilter()
