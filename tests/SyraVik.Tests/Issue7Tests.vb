@@ -245,10 +245,10 @@ Public Class Issue7Tests
             nud.Minimum = 32 : nud.Value = 32
             GetType(frmMain).GetMethod("InitContextMenu_NND", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, Nothing)
             DirectCast(Ctl(form, "ContextMenu_NND"), ContextMenu).MenuItems(0).PerformClick()
-            Using w As frmNND = Application.OpenForms.OfType(Of frmNND).Single
-                Assert.Contains("NND #20", w.Text)
-                Assert.NotEqual(0, arrNNDopen(1, 32))
-            End Using
+            Dim w As frmNND = Application.OpenForms.OfType(Of frmNND).Single
+            Assert.Contains("NND #20", w.Text)
+            Assert.NotEqual(0, arrNNDopen(1, 32))
+            w.Close()       ' its Closing handler drops its event handlers
         End Using
     End Sub
 
