@@ -591,7 +591,7 @@ Public Module modBoot
             Dim offs As Integer
 
             i = ARM_OFFSET_APP_INENT_WORLD
-            i = System.Runtime.InteropServices.Marshal.ReadInt32(_arr, i)
+            i = BitConverter.ToInt32(_arr, i)
             ' An image without ARM_APP_WORD at offset 4 is rejected before any other field is
             ' read.
             If i <> ARM_APP_WORD Then
@@ -611,7 +611,7 @@ Public Module modBoot
             ' After three length-prefixed fields comes a 32-bit absolute pointer to the version
             ' text, and subtracting _dev.offset makes it an index. The next word points to the
             ' 8-character name.
-            offs = System.Runtime.InteropServices.Marshal.ReadInt32(_arr, i)
+            offs = BitConverter.ToInt32(_arr, i)
             offs -= _dev.offset
 
             If i < UBound(_arr) - 4 Then
@@ -625,7 +625,7 @@ Public Module modBoot
 
             '''''''''''NameMe
             i += 4
-            offs = System.Runtime.InteropServices.Marshal.ReadInt32(_arr, i)
+            offs = BitConverter.ToInt32(_arr, i)
             offs -= _dev.offset
 
             If i < UBound(_arr) - 4 Then

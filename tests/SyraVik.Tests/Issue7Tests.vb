@@ -252,6 +252,85 @@ Public Class Issue7Tests
         End Using
     End Sub
 
+    Private Shared bootResult As String
+    Private Shared Sub OnBootFinish(ByVal can As Byte, ByVal nnd As Byte, ByVal mess As String)
+        bootResult = mess
+    End Sub
+
+    ''' <summary>
+    ''' Job 7: the boot loader transfer of an application image to node &amp;H20 (restart, size, pages
+    ''' of 512 bytes in 6-byte buffer frames, finish), the node's answers given by the gateway side.
+    ''' </summary>
+    <Fact>
+    Public Sub Job7_BootLoaderSendsImageInPages()
+        LoadDataCopy()
+        g_can = 1
+        arrCAN(1).arrNND(&H20).Name = "Battery1"
+        Dim img(599) As Byte
+        For i As Integer = 0 To img.Length - 1
+            img(i) = i And &HFF
+        Next
+        Const EXT As UInteger = &H40000000UI
+        Dim comm As UInteger = EXT Or &H441FC0UI, buff As UInteger = EXT Or &H641FC0UI, node As UInteger = EXT Or &H5FC400UI
+        bootResult = Nothing
+        AddHandler evBoot_Finish, AddressOf OnBootFinish
+        Try
+            Using gw As New Gateway
+                gw.Status(64)
+                Assert.StartsWith(BOOT_MESSAGE_NND_RESTART, BOOT_ARM_ARR(1, &H20, img))
+                Assert.Equal({&H3FFFC0UI Or EXT, &H20UI}, Head(gw.Read(), 1))
+                gw.Send(Gateway.Frame(0, 8, EXT Or &H10002402UI, Text.Encoding.ASCII.GetBytes("BOOT 1.0")))
+                Assert.Equal({comm, &HFFUI}, Head(gw.Read(), 1))                          ' answer to the boot loader
+                Assert.Equal({comm, 8, 2, 0, 0, 2, &H58, 2, 0}, Head(gw.Read(), 8))       ' 600 bytes, pages of 512
+                For Each page As Integer() In {New Integer() {0, 512}, New Integer() {512, 88}}
+                    Assert.Equal({comm, &H83, 2, 0, 0, page(0) >> 8, page(0) And &HFF, page(1) >> 8, page(1) And &HFF}, Head(gw.Read(), 8))
+                    gw.Send(Gateway.Frame(0, 1, node, &H83))
+                    For pos As Integer = 0 To page(1) - 1 Step 6
+                        Dim f() As Byte = gw.Read()
+                        Dim n As Integer = Math.Min(6, page(1) - pos)
+                        Assert.Equal({buff, pos >> 8, pos And &HFF}, Head(f, 2))
+                        Assert.Equal(img.Skip(page(0) + pos).Take(n), f.Skip(10).Take(n))
+                    Next
+                    gw.Send(Gateway.Frame(0, 1, node, &H83))
+                Next
+                Assert.Equal({comm, &H87, 2}, Head(gw.Read(), 2))                          ' finish
+                gw.Send(Gateway.Frame(0, 1, node, &H87))
+                Assert.Equal({comm, 0}, Head(gw.Read(), 1))                                ' disconnect
+                For i As Integer = 1 To 20
+                    If bootResult IsNot Nothing Then Exit For
+                    Threading.Thread.Sleep(100)
+                Next
+                Assert.StartsWith(BOOT_MESSAGE_RESULT_OK, bootResult)
+            End Using
+        Finally
+            RemoveHandler evBoot_Finish, AddressOf OnBootFinish
+        End Try
+    End Sub
+
+    ''' <summary>A frame's id and its first n data bytes.</summary>
+    Private Shared Function Head(ByVal f() As Byte, ByVal n As Integer) As UInteger()
+        Return {BitConverter.ToUInt32(f, 4)}.Concat(f.Skip(8).Take(n).Select(Function(b) CUInt(b))).ToArray
+    End Function
+
+    ''' <summary>
+    ''' modBoot's Intel HEX reading: data records land at address + extended page - start address
+    ''' (24-bit remap) and the image ends at the last byte written; a record beyond the image
+    ''' buffer stops the load.
+    ''' </summary>
+    <Fact>
+    Public Sub Rules_HexFileToImage()
+        Dim file As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(file, ":020000040801F1" & vbLf & ":04001000AABBCCDDDE" & vbLf & ":020000040802F0" & vbLf & ":020000001122CB" & vbLf & ":00000001FF" & vbLf)
+        Dim arr() As Byte = Nothing
+        Assert.Equal(BOOT_MESSAGE_HEX_OPEN_OK, HEX_2_ARR(arr, file, &H8010000, True))
+        Assert.Equal(&H10002, arr.Length)
+        Assert.Equal(New Byte() {0, &HAA, &HBB, &HCC, &HDD, 0}, arr.Skip(&HF).Take(6).ToArray)
+        Assert.Equal(New Byte() {&H11, &H22}, arr.Skip(&H10000).ToArray)
+
+        IO.File.AppendAllText(file, ":020000040830C2" & vbLf & ":0100000033CC" & vbLf)     ' page &H0830: past the 1 MiB image buffer
+        Assert.Equal(BOOT_MESSAGE_HEX_FILE_BIG, HEX_2_ARR(arr, file, &H8010000, True))
+    End Sub
+
     ''' <summary>The parser: a frame with a bad CRC is skipped, one from another CAN port is not stored.</summary>
     <Fact>
     Public Sub Rules_ParserCrcAndPortFilter()
