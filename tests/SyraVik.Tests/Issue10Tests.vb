@@ -279,4 +279,28 @@ Public Class Issue10Tests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Window options: transparent and on top; a disconnect alarm (DID 1) from the node closes the
+    ''' window unless "no auto close" is checked.
+    ''' </summary>
+    <Fact>
+    Public Sub WindowOptions_TransparentOnTopAndAutoClose()
+        Using n As New Issue10Node
+            Dim f As SyraVik.frmNND = n.Open(&H20)
+            f.ChB_Transparent.Checked = True
+            f.ChB_OnTop.Checked = True
+            Assert.Equal(SyraVik.modStartUp.appOpacity, f.Opacity)
+            Assert.True(f.TopMost)
+
+            f.ChB_AutoClose.Checked = True
+            n.Send(&H4402, 1, 0)
+            Issue10Node.Pump(300)
+            Assert.False(f.IsDisposed)
+            f.ChB_AutoClose.Checked = False
+            n.Send(&H4402, 1, 0)
+            Issue10Node.Pump(300)
+            Assert.True(f.IsDisposed)
+        End Using
+    End Sub
+
 End Class
