@@ -144,7 +144,9 @@ Friend Class Issue10Node
         End With
         ' The program's UI thread runs in a WinForms context (BackgroundWorker events come back to it).
         SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
-        ' clsBoot's timers synchronize on the main window (frmMain's default instance).
+        ' clsBoot's timers synchronize on the main window (frmMain's default instance): one made
+        ' on this thread, which the test pumps.
+        If SyraVik.My.MyProject.Forms.frmMain.InvokeRequired Then SyraVik.My.MyProject.Forms.frmMain = Nothing
         Dim main As IntPtr = SyraVik.My.MyProject.Forms.frmMain.Handle
         Form = New SyraVik.frmNND(1, nnd, SyraVik.modCAN.find_CRIS(nnd), -1)
         Form.Show()

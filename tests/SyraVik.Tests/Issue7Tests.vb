@@ -18,6 +18,9 @@ Public Class Issue7Tests
 
         Sub New()
             Dim tray As IntPtr = TrayForm.Handle   ' the accept posts a balloon to the tray form
+            ' clsBoot's timers synchronize on frmMain's default instance; with no window made yet
+            ' (none is pumped here) they run on their own threads.
+            If SyraVik.My.MyProject.Forms.frmMain.IsHandleCreated Then SyraVik.My.MyProject.Forms.frmMain = Nothing
             Dim l As New TcpListener(IPAddress.Loopback, 0)
             l.Start()
             PORT_NUM_CAN_SERVER = CType(l.LocalEndpoint, IPEndPoint).Port
