@@ -27,7 +27,7 @@ Public Class Issue9ObjTests
         modCAN.g_can = 1
         modCC01.g_XAF.NND = &H21
         If modHwCAN.hwCAN Is Nothing Then
-            modSyraVikSock.PORT_NUM_CAN_SERVER = FreePort()
+            modSyraVikSock.PORT_NUM_CAN_SERVER = Issue11AppServiceTests.FreePort()
             modHwCAN.hwCAN = New clsHwCAN
         End If
         AddHandler modHwCAN.hwCAN.eventCANsend, AddressOf OnSend
@@ -215,13 +215,5 @@ Public Class Issue9ObjTests
             Directory.Delete(dir, True)
         End Try
     End Sub
-
-    Private Shared Function FreePort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        Dim p As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-        Return p
-    End Function
 
 End Class

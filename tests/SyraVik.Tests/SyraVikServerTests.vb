@@ -19,7 +19,7 @@ Public Class SyraVikServerTests
     ''' </summary>
     <Fact>
     Public Sub SendCanMsg_BuildsGatewayFrame()
-        Dim port As Integer = FreePort()
+        Dim port As Integer = Issue11AppServiceTests.FreePort()
         SyraVik.modSyraVikSock.PORT_NUM_CAN_SERVER = port
         ' The server greets a new client with a balloon posted to the tray form (BeginInvoke).
         Dim tray As IntPtr = SyraVik.modStartUp.TrayForm.Handle
@@ -64,13 +64,5 @@ Public Class SyraVikServerTests
             Assert.Equal(New Byte() {&HA1, &HB2, &HC3}, fr.Skip(8).Take(3).ToArray())
         End Using
     End Sub
-
-    Private Shared Function FreePort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        Dim p As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-        Return p
-    End Function
 
 End Class
