@@ -258,41 +258,37 @@ Public Class Issue7Tests
     End Sub
 
     ''' <summary>
-    ''' Job 7: the boot loader transfer of an application image to node &amp;H20 (restart, size, pages
-    ''' of 512 bytes in 6-byte buffer frames, finish), the node's answers given by the gateway side.
+    ''' Job 7: the Boot tab's Load all flashes node &amp;H20 (already in its boot loader) from the CRIS
+    ''' folder's app_20.hex, placed by TBus PROG 2 at &amp;H08010000: size, one page of 128 bytes in
+    ''' 6-byte buffer frames, finish; the node's answers given by the gateway side.
     ''' </summary>
     <Fact>
-    Public Sub Job7_BootLoaderSendsImageInPages()
-        LoadDataCopy()
+    Public Sub Job7_LoadAllFlashesNodeFromCrisFolder()
+        Dim dir As String = LoadDataCopy()
+        IO.File.WriteAllLines(IO.Path.Combine(dir, "app_20.hex"), {":020000040801F1", ":1000000000000000415050200000000000000000EF",
+            ":1000100020000000000000000000000000000000C0", ":1000200000000000000000000000000000000000D0", ":1000300000000000000000000000000000000000C0",
+            ":1000400002041301010100600001086800010800BA", ":1000500000000000000000000000000000000000A0", ":10006000312E3032000000004261747465727931C3",
+            ":10007000707172737475767778797A7B7C7D7E7F08", ":00000001FF"})
+        xdoc.<Table>.<Element>.Single(Function(x) x.<Name>.Value = "Path_NND").<Value>.Value = dir     ' the CRIS folder
         g_can = 1
-        arrCAN(1).arrNND(&H20).Name = "Battery1"
-        Dim img(599) As Byte
-        For i As Integer = 0 To img.Length - 1
-            img(i) = i And &HFF
-        Next
+        arrCAN(1).arrNND(&H20).Name = "BOOT 1.0"
         Const EXT As UInteger = &H40000000UI
         Dim comm As UInteger = EXT Or &H441FC0UI, buff As UInteger = EXT Or &H641FC0UI, node As UInteger = EXT Or &H5FC400UI
         bootResult = Nothing
         AddHandler evBoot_Finish, AddressOf OnBootFinish
         Try
-            Using gw As New Gateway
+            Using gw As New Gateway, form As New frmMain
                 gw.Status(64)
-                Assert.StartsWith(BOOT_MESSAGE_NND_RESTART, BOOT_ARM_ARR(1, &H20, img))
-                Assert.Equal({&H3FFFC0UI Or EXT, &H20UI}, Head(gw.Read(), 1))
-                gw.Send(Gateway.Frame(0, 8, EXT Or &H10002402UI, Text.Encoding.ASCII.GetBytes("BOOT 1.0")))
-                Assert.Equal({comm, &HFFUI}, Head(gw.Read(), 1))                          ' answer to the boot loader
-                Assert.Equal({comm, 8, 2, 0, 0, 2, &H58, 2, 0}, Head(gw.Read(), 8))       ' 600 bytes, pages of 512
-                For Each page As Integer() In {New Integer() {0, 512}, New Integer() {512, 88}}
-                    Assert.Equal({comm, &H83, 2, 0, 0, page(0) >> 8, page(0) And &HFF, page(1) >> 8, page(1) And &HFF}, Head(gw.Read(), 8))
-                    gw.Send(Gateway.Frame(0, 1, node, &H83))
-                    For pos As Integer = 0 To page(1) - 1 Step 6
-                        Dim f() As Byte = gw.Read()
-                        Dim n As Integer = Math.Min(6, page(1) - pos)
-                        Assert.Equal({buff, pos >> 8, pos And &HFF}, Head(f, 2))
-                        Assert.Equal(img.Skip(page(0) + pos).Take(n), f.Skip(10).Take(n))
-                    Next
-                    gw.Send(Gateway.Frame(0, 1, node, &H83))
+                DirectCast(Ctl(form, "CheckedListBox_NND"), CheckedListBox).Items.Add("20 - Battery")
+                GetType(frmMain).GetMethod("Button_LoadAllNND_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {Nothing, EventArgs.Empty})
+                GetType(frmMain).GetMethod("TimerMultiLoadAPP_Tick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {Nothing, EventArgs.Empty})    ' its multi-load timer's first tick
+                Assert.Equal({comm, 8, 2, 0, 0, 0, &H80, 2, 0}, Head(gw.Read(), 8))   ' 128 bytes, pages of 512
+                Assert.Equal({comm, &H83, 2, 0, 0, 0, 0, 0, &H80}, Head(gw.Read(), 8))
+                gw.Send(Gateway.Frame(0, 1, node, &H83))
+                For pos As Integer = 0 To 127 Step 6
+                    Assert.Equal({buff, pos >> 8, pos And &HFF}, Head(gw.Read(), 2))
                 Next
+                gw.Send(Gateway.Frame(0, 1, node, &H83))
                 Assert.Equal({comm, &H87, 2}, Head(gw.Read(), 2))                          ' finish
                 gw.Send(Gateway.Frame(0, 1, node, &H87))
                 Assert.Equal({comm, 0}, Head(gw.Read(), 1))                                ' disconnect
