@@ -193,7 +193,7 @@ Public Class clsFileSOCK
                                         Dim id1 As Integer = rx_id
                                         Dim id2 As Integer = rx_id + head.info * 4S
                                         For n As Integer = 0 To head.info - 1
-                                            files(n) = Right("0000000" & Hex(Marshal.ReadInt32(rx_arr, id1)), 8) & Right(Mask, 4) & vbTab & Marshal.ReadInt32(rx_arr, id2)
+                                            files(n) = Right("0000000" & Hex(BitConverter.ToInt32(rx_arr, id1)), 8) & Right(Mask, 4) & vbTab & BitConverter.ToInt32(rx_arr, id2)
                                             id1 += 4
                                             id2 += 4
                                         Next

@@ -158,12 +158,18 @@ Public Class Issue10Tests
                 Assert.Equal("127.0.0.1", tab.dgvLAN.Item(1, 0).Value)
                 Assert.Equal(New Object() {"LOG", "BIN"}, tab.cbFiles.Items.Cast(Of Object)().ToArray())
 
-                ' A file type asks for its directory. (The answer's parse reads with
-                ' Marshal.ReadInt32(Object, Int32), which Mono does not implement.)
+                ' A file type asks for its directory; the answer (names, then sizes) is listed.
                 tab.cbFiles.SelectedIndex = 0
                 Dim req = m.Receive()
                 Assert.Equal(SyraVik.FS_COMM.DIR_FILE_MASK, CType(req.Item1, SyraVik.FS_COMM))
                 Assert.Equal("*.LOG", Text.Encoding.ASCII.GetString(req.Item4))
+                m.Send(SyraVik.FS_COMM.DIR_FILE_MASK, 0, 2, {1, 0, 0, 0, 10, 0, 0, 0, 0, 8, 0, 0, 100, 0, 0, 0})
+                Dim t0 As DateTime = Now
+                Do Until tab.lvFiles.Items.Count = 2 OrElse (Now - t0).TotalSeconds > 5
+                    Issue10Node.Pump(20)
+                Loop
+                Assert.Equal("0000000A.LOG", tab.lvFiles.Items(0).SubItems(1).Text)
+                Assert.Equal(2048, CInt(tab.lvFiles.Items(1).Tag))
             End Using
         End Using
     End Sub
