@@ -175,6 +175,7 @@ Friend Class Issue10Node
         ' The server's send timer goes on while its (shared) socket counts as connected.
         SyraVik.modStartUp.evCAN.CauseEvent_evReconnectCAN(0)
         Thread.Sleep(300)
+        Try : Directory.Delete(Folder, True) : Catch ex As IOException : End Try
     End Sub
 
 End Class
