@@ -626,13 +626,13 @@ start_read:
         Dim msg_dlc As Byte
         res(0) = _file.drive
         res(1) = _file.hndl
-        Marshal.WriteInt16(res, 2, _file.block_len)
+        BitConverter.GetBytes(_file.block_len).CopyTo(res, 2)
         ' A zero-length block, which is the CRC request, or &HFFFF is sent as 4 bytes without an
         ' offset.
         If _file.block_len = 0 OrElse _file.block_len = &HFFFF Then
             msg_dlc = 4
         Else
-            Marshal.WriteInt32(res, 4, _file.offset)
+            BitConverter.GetBytes(_file.offset).CopyTo(res, 4)
             msg_dlc = 8
         End If
         Call hwCAN.SendCanMsg(mCAN, g_mesw_dist_me(CInt(mesSyraVikStream.FileBlock) << 8, mNND), 128, msg_dlc, res)
