@@ -132,6 +132,8 @@ Module modSocket
     '------------------------------------------------------------------------------------------
     Private Sub ReplyToSenderAPP(ByVal strMessage As String, ByVal sender As UserConnection)
         If Not sender.SendData(strMessage) Then
+            ' A dropped LOG client ends logging, as its DISCONNECT does.
+            If sender.Name = Logger Then logging = False
             clientsAPP.Remove(sender.Name)
         End If
     End Sub

@@ -119,6 +119,40 @@ Public Class Issue11AppServiceTests
     End Sub
 
     ''' <summary>
+    ''' A LOG client that drops without DISCONNECT: the broadcast that finds it gone ends logging, so
+    ''' the next received frame is not logged to it (a null client would end the gateway's read).
+    ''' </summary>
+    <Fact>
+    Public Sub AppService_DroppedLoggerEndsLogging()
+        SyraVik.modMain.LoadData(Path.GetDirectoryName(GetType(Issue11AppServiceTests).Assembly.Location))
+        SyraVik.modSocket.PORT_NUM_APP = FreePort()
+        SyraVik.modSocket.StartSocketServers()
+        Try
+            Dim log As AppClient = Nothing
+            WaitFor(Function()
+                        Try
+                            log = New AppClient(SyraVik.modSocket.PORT_NUM_APP)
+                        Catch ex As SocketException
+                        End Try
+                        Return log IsNot Nothing
+                    End Function)
+            log.Send("CONNECT|LOG2")
+            Assert.Equal("JOIN", log.ReadLine())
+            log.Client.LingerState = New LingerOption(True, 0)
+            log.Close()
+            WaitFor(Function()
+                        SyraVik.modSocket.BroadcastAPP("ALARM|01200701")
+                        Return Not SyraVik.modSocket.logging
+                    End Function)
+            Assert.False(SyraVik.modSocket.logging)
+            Dim msg As New SyraVik.clsUSB_SysTec.tCanMsgStruct With {.m_dwID = &H10200400, .m_bFF = &H80, .m_bDLC = 1, .m_bData = New Byte(7) {}}
+            SyraVik.modStartUp.evCAN.StoreResvMess(1, msg, 0)
+        Finally
+            SyraVik.modSocket.StopSocketServers()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Remote control: another program moves the mouse over the tray form's PictureBox1 (X command,
     ''' Y argument), as a WM_MOUSEMOVE to its window; X or Y 0 is no command.
     ''' </summary>

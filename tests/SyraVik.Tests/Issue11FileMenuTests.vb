@@ -111,6 +111,43 @@ Public Class Issue11FileMenuTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' An ARM application (node 20, C_M4 at 0x08010000 in TBus-5.0.xml) in a pack: the image gets its
+    ''' length at 0x0C and its CRC32 from offset 4 at 0, and the © record names MCU 7, size and address.
+    ''' </summary>
+    <Fact>
+    Public Sub CreateFirmwarePack_ArmImage()
+        Issue11UpdateTests.LoadCopy()
+        Dim root As String = Path.Combine(Path.GetTempPath(), "syravik-fw-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(root, "HEX"))
+        Dim img(91) As Byte
+        Text.Encoding.ASCII.GetBytes("APP ").CopyTo(img, 4)
+        img(&H10) = &H20 : img(&H40) = 1 : img(&H41) = 7
+        BitConverter.GetBytes(&H8010050).CopyTo(img, &H44) : BitConverter.GetBytes(&H8010054).CopyTo(img, &H48)
+        Text.Encoding.ASCII.GetBytes("2.0bARMAPP01").CopyTo(img, &H50)
+        Dim lines As New List(Of String) From {HexLine(0, 4, {8, 1})}
+        For a As Integer = 0 To img.Length - 1 Step 16
+            lines.Add(HexLine(a, 0, img.Skip(a).Take(16).ToArray()))
+        Next
+        lines.Add(":00000001FF")
+        File.WriteAllLines(Path.Combine(root, "HEX", "arm.hex"), lines)
+        Dim script As String = Path.Combine(root, "pack.txt")
+        File.WriteAllLines(script, {"[@20]", "[APP]", " TEST", "[VER]", " 2.0b", "[#20]", "%" & root.Replace("/", "\") & "\HEX\%", """arm.hex""", "©", "[END]"})
+
+        Using frm As New SyraVik.frmMain
+            Using ans As New Answerer(frm, "OpenFileDialog1", script)
+                frm.miFirmwarePack.PerformClick()
+                Assert.Contains("«ARMAPP01» ver. 2.0b (7) 92", ans.Messages.Single())
+            End Using
+        End Using
+        Dim pack() As Byte = File.ReadAllBytes(Path.Combine(root, "BIN", "FF202062.BIN"))
+        Dim at As Integer = BitConverter.ToInt32(pack, 8)
+        Dim arm() As Byte = pack.Skip(at).Take(92).ToArray()
+        Assert.Equal(88, BitConverter.ToInt32(arm, &HC))
+        Assert.Equal(SyraVik.modBoot.CalculateCRC32(arm, 0, 4), BitConverter.ToUInt32(arm, 0))
+        Assert.Equal({169, &H20, 7, 2, 0, 0, 0, 0, 92, 0, 0, 0, 0, 0, 1, 8}, pack.Skip(at - 3 * 16).Take(16).Select(Function(b) CInt(b)).ToArray())
+    End Sub
+
     ''' <summary>File > Application: the chosen database is saved as Path_DB_xml and the next start loads it.</summary>
     <Fact>
     Public Sub FileApplication_NextStartLoadsChosenDatabase()
