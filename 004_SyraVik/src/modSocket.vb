@@ -153,7 +153,8 @@ Module modSocket
     Friend Sub BroadcastAPP(ByVal strMessage As String)
         Try
             Dim oneClient As UserConnection
-            For Each de As DictionaryEntry In clientsAPP
+            ' A copy, since a client that fails is removed and the rest still get the message.
+            For Each de As DictionaryEntry In CType(clientsAPP.Clone(), Hashtable)
                 oneClient = CType(de.Value, UserConnection)
                 ReplyToSenderAPP(strMessage, oneClient)
             Next

@@ -120,7 +120,8 @@ Public Class Issue11AppServiceTests
 
     ''' <summary>
     ''' A LOG client that drops without DISCONNECT: the broadcast that finds it gone ends logging, so
-    ''' the next received frame is not logged to it (a null client would end the gateway's read).
+    ''' the next received frame is not logged to it (a null client would end the gateway's read), and
+    ''' the other clients still get that broadcast.
     ''' </summary>
     <Fact>
     Public Sub AppService_DroppedLoggerEndsLogging()
@@ -136,15 +137,26 @@ Public Class Issue11AppServiceTests
                         End Try
                         Return log IsNot Nothing
                     End Function)
+            ' No clients left from other tests: LOG2 comes before APP2 in the table.
+            GetType(SyraVik.modSocket).GetField("clientsAPP", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing).Clear()
+            Dim app As New AppClient(SyraVik.modSocket.PORT_NUM_APP)
+            app.Send("CONNECT|APP2")
+            Assert.Equal("JOIN", app.ReadLine())
             log.Send("CONNECT|LOG2")
             Assert.Equal("JOIN", log.ReadLine())
             log.Client.LingerState = New LingerOption(True, 0)
             log.Close()
+            Dim n As Integer = 0
             WaitFor(Function()
-                        SyraVik.modSocket.BroadcastAPP("ALARM|01200701")
+                        n += 1
+                        SyraVik.modSocket.BroadcastAPP("ALARM|012007" & n.ToString("X2"))
                         Return Not SyraVik.modSocket.logging
                     End Function)
             Assert.False(SyraVik.modSocket.logging)
+            For i As Integer = 1 To n
+                Assert.Equal("ALARM|012007" & i.ToString("X2"), app.ReadLine())
+            Next
+            app.Close()
             Dim msg As New SyraVik.clsUSB_SysTec.tCanMsgStruct With {.m_dwID = &H10200400, .m_bFF = &H80, .m_bDLC = 1, .m_bData = New Byte(7) {}}
             SyraVik.modStartUp.evCAN.StoreResvMess(1, msg, 0)
         Finally
