@@ -23,13 +23,7 @@ Friend Class Issue10Node
     Private ReadOnly reader As Thread
 
     Friend Sub New()
-        Folder = Path.Combine(Path.GetTempPath(), "syravik10-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(Folder)
-        Dim data As String = Path.GetDirectoryName(GetType(Issue10Node).Assembly.Location)
-        For Each f As String In {"Registry.xml", "TBus-5.0.xml", "MessDB.xml", "PGNDB.xml"}
-            File.Copy(Path.Combine(data, f), Path.Combine(Folder, f))
-        Next
-        SyraVik.modMain.LoadData(Folder)
+        Folder = Issue11UpdateTests.LoadCopy()
         If SyraVik.modStartUp.arrNNDopen Is Nothing Then ReDim SyraVik.modStartUp.arrNNDopen(4, 255)
         If SyraVik.modStartUp.arrCAN Is Nothing Then
             ReDim SyraVik.modStartUp.arrCAN(4)

@@ -166,13 +166,7 @@ Public Class Issue7Tests
 
     ''' <summary>The shipped data files, copied to a new folder and loaded as at the start; the node table emptied.</summary>
     Private Shared Function LoadDataCopy() As String
-        Dim src As String = IO.Path.GetDirectoryName(GetType(frmMain).Assembly.Location)
-        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "syravik7-" & Guid.NewGuid().ToString("N"))
-        IO.Directory.CreateDirectory(dir)
-        For Each f As String In {"Registry.xml", "TBus-5.0.xml", "MessDB.xml", "PGNDB.xml"}
-            IO.File.Copy(IO.Path.Combine(src, f), IO.Path.Combine(dir, f))
-        Next
-        LoadData(dir)
+        Dim dir As String = Issue11UpdateTests.LoadCopy()
         ReDim arrCAN(4)
         For i As Integer = 1 To 4
             ReDim arrCAN(i).arrNND(255)

@@ -167,12 +167,7 @@ Public Class Issue9ObjTests
     <Fact>
     Public Sub NodeWindow_ObjTab_MarkButton_AndObjsFileSavedAndLoaded()
         Setup()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "syravik9-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        For Each f As String In {"Registry.xml", "TBus-5.0.xml", "MessDB.xml", "PGNDB.xml"}
-            IO.File.Copy(Path.Combine(Path.GetDirectoryName(GetType(Issue9ObjTests).Assembly.Location), f), Path.Combine(dir, f))
-        Next
-        modMain.LoadData(dir)
+        Dim dir As String = Issue11UpdateTests.LoadCopy()
         Dim objs As String = Path.Combine(dir, "n20.objs")
         Dim row As XElement = modStartUp.xdocDB.Root.Element("NND").Elements("Element").First(Function(x) x.Element("NND_Number").Value = "32")
         row.Element("NND_PathOBJ").Value = objs
