@@ -121,6 +121,12 @@ Public Class clsSyraVikServer
         If mSC.socket.Connected Then
             Try
                 Dim bytesRead As Integer = mSC.socket.EndReceive(ar)
+                If bytesRead = 0 Then
+                    ' The gateway closed the link: the listener takes its next connection.
+                    mSC.socket.Close()
+                    mEvConnect.Set()
+                    Exit Sub
+                End If
                 ' Parser
                 While bytesRead >= 16
                     While bytesRead >= 16

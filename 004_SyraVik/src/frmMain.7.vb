@@ -216,6 +216,7 @@ Partial Public Class frmMain
     ''' is rejected by the control.
     ''' </summary>
     Private Sub ComboBox_NND_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        If ComboBox_NND.SelectedIndex = -1 Then Exit Sub     ' Mono raises it with no item when the list is emptied
         NumericUpDown_NND.Value = CByte("&h" & ComboBox_NND.Text)
     End Sub
 

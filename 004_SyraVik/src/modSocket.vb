@@ -181,7 +181,7 @@ Module modSocket
                 sock_flash_path = strArry(2)
             Case "CONNECT"
                 ConnectUserAPP(strArry(1), sender)
-                If (Mid(strArry(1), 1, 3) = "LOG") Then
+                If (Mid(strArry(1), 1, 3) = "LOG") AndAlso sender.Name = strArry(1) Then    ' joined, not refused
                     Logger = sender.Name
                     logging = True
                 End If

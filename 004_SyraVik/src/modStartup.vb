@@ -151,7 +151,7 @@ Public Module modStartUp
         Set(value As Boolean)
             bAll = value
             StartForm.CheckBox_All.Checked = value
-            For _j As Byte = 0 To StartForm.CheckedListBox_NND.Items.Count - 1
+            For _j As Integer = 0 To StartForm.CheckedListBox_NND.Items.Count - 1
                 StartForm.CheckedListBox_NND.SetItemCheckState(_j, StartForm.CheckBox_All.CheckState)
             Next
         End Set
