@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
 
-Public Class Issue11AnalizerTests
+Public Class AnalizerTests
 
     ''' <summary>One 16-byte gateway record: CRC-8, ms in bits 18-27, DLC code in bits 28-31, id, data.</summary>
     Friend Shared Function Rec(ByVal ms As Integer, ByVal dlc As Integer, ByVal id As UInteger, ParamArray data() As Byte) As Byte()

@@ -3,7 +3,7 @@ Imports System.Net
 Imports System.Net.Sockets
 Imports Xunit
 
-Public Class Issue11AppServiceTests
+Public Class AppServiceTests
 
     Friend Shared Function FreePort() As Integer
         Dim l As New TcpListener(IPAddress.Loopback, 0)
@@ -47,7 +47,7 @@ Public Class Issue11AppServiceTests
     ''' </summary>
     <Fact>
     Public Sub AppService_CommandsAndBroadcasts()
-        SyraVik.modMain.LoadData(Path.GetDirectoryName(GetType(Issue11AppServiceTests).Assembly.Location))
+        SyraVik.modMain.LoadData(Path.GetDirectoryName(GetType(AppServiceTests).Assembly.Location))
         Dim marker As String = Path.Combine(Path.GetTempPath(), "syravik-restart-" & Guid.NewGuid().ToString("N"))
         Dim script As String = marker & ".sh"
         File.WriteAllText(script, "#!/bin/sh" & vbLf & "touch " & marker & vbLf)
@@ -79,6 +79,8 @@ Public Class Issue11AppServiceTests
                 Assert.Equal("REFUSE", log.ReadLine())
                 log.Send("CONNECT|LOG1")
                 Assert.Equal("JOIN", log.ReadLine())
+                app.Send("CONNECT|LOG1")
+                Assert.Equal("REFUSE", app.ReadLine())      ' and LOG1 stays the logger
 
                 app.Send("OBJ|0120050101")
                 app.Send("IOBJ|010703")
@@ -125,7 +127,7 @@ Public Class Issue11AppServiceTests
     ''' </summary>
     <Fact>
     Public Sub AppService_DroppedLoggerEndsLogging()
-        SyraVik.modMain.LoadData(Path.GetDirectoryName(GetType(Issue11AppServiceTests).Assembly.Location))
+        SyraVik.modMain.LoadData(Path.GetDirectoryName(GetType(AppServiceTests).Assembly.Location))
         SyraVik.modSocket.PORT_NUM_APP = FreePort()
         SyraVik.modSocket.StartSocketServers()
         Try

@@ -5,16 +5,16 @@ Imports Xunit
 Imports SyraVik
 
 ''' <summary>
-''' Issue 7: the jobs on the CAN bus through the gateway. The gateway side of each test is a plain
+''' The jobs on the CAN bus through the gateway. The gateway side of each test is a plain
 ''' TCP client speaking the 16-byte frames, as stubs/gateway does.
 ''' </summary>
-Public Class Issue7Tests
+Public Class BusJobsTests
 
     ''' <summary>A gateway connected to hwCAN's server on a fresh port, chosen as # > Port does.</summary>
     Friend Class Gateway
         Implements IDisposable
-        ReadOnly tcp As New TcpClient
-        ReadOnly s As NetworkStream
+        Dim tcp As New TcpClient
+        Dim s As NetworkStream
 
         Sub New()
             Dim tray As IntPtr = TrayForm.Handle   ' the accept posts a balloon to the tray form
@@ -37,6 +37,16 @@ Public Class Issue7Tests
                     If i Mod 20 = 0 Then evCAN.CauseEvent_evReconnectCAN(0)
                 End Try
             Next
+            s = tcp.GetStream()
+            s.ReadTimeout = 3000
+        End Sub
+
+        ''' <summary>Ends the link from the gateway's side and connects again, as a restarted gateway does.</summary>
+        Sub Reconnect()
+            tcp.Close()
+            Threading.Thread.Sleep(500)     ' the server sees the end and listens again
+            tcp = New TcpClient
+            tcp.Connect(IPAddress.Loopback, PORT_NUM_CAN_SERVER)
             s = tcp.GetStream()
             s.ReadTimeout = 3000
         End Sub
@@ -104,6 +114,31 @@ Public Class Issue7Tests
         End Using
     End Sub
 
+    ''' <summary>Job 1: a gateway that ends and connects again is served, without # > Port.</summary>
+    <Fact>
+    Public Sub Job1_GatewayThatReconnectsIsServed()
+        g_can = 1
+        Using gw As New Gateway
+            gw.Status(64)
+            gw.Reconnect()
+            gw.Status(64)
+            clsSyraVikServer.ClientBuffFree(g_can)
+            Assert.Equal(12 << 4, CInt(gw.Read()(3)))
+        End Using
+    End Sub
+
+    ''' <summary>"All" (its check box, and isAll that the remote commands set) runs with no node listed.</summary>
+    <Fact>
+    Public Sub All_RunsWithNoNodeListed()
+        Dim start As frmMain = StartForm
+        Using form As New frmMain
+            StartForm = form
+            form.CheckBox_All.Checked = True
+            Assert.True(isAll)
+        End Using
+        StartForm = start
+    End Sub
+
     Private Shared ReadOnly infos As New List(Of String)
     Private Shared Sub OnInfo(ByVal can As Byte, ByVal nnd As Byte, ByVal cris As Byte, ByVal id As Integer, ByRef data() As Byte)
         SyncLock infos
@@ -166,7 +201,7 @@ Public Class Issue7Tests
 
     ''' <summary>The shipped data files, copied to a new folder and loaded as at the start; the node table emptied.</summary>
     Private Shared Function LoadDataCopy() As String
-        Dim dir As String = Issue11UpdateTests.LoadCopy()
+        Dim dir As String = UpdateCheckTests.LoadCopy()
         ReDim arrCAN(4)
         For i As Integer = 1 To 4
             ReDim arrCAN(i).arrNND(255)
@@ -216,19 +251,27 @@ Public Class Issue7Tests
         End Try
     End Sub
 
-    ''' <summary>Job 6: the CRIS combo's MCU list sets the group's MCU and the MCU of its nodes in TBus-5.0.xml.</summary>
+    ''' <summary>
+    ''' Job 6: choosing a CRIS group, after another one, fills the node combo and NND box with its
+    ''' nodes; its MCU list sets the group's MCU and the MCU of its nodes in TBus-5.0.xml (the CC01
+    ''' node sits in the Service group and keeps its own).
+    ''' </summary>
     <Fact>
     Public Sub Job6_McuPerCrisUpdatesTBus()
         Dim dir As String = LoadDataCopy()
         Using form As New frmMain
             Dim cris As ComboBox = Ctl(form, "ComboBox_CRIS")
             cris.Items.AddRange({"00 - Drive", "01 - Power", "02 - Service"})
+            cris.SelectedIndex = 0
             cris.SelectedIndex = 1
+            Dim nnd As ComboBox = Ctl(form, "ComboBox_NND")
+            Assert.Equal({"20", "3F"}, {nnd.Items(0), nnd.Items(nnd.Items.Count - 1)})
+            Assert.Equal(32D, DirectCast(Ctl(form, "NumericUpDown_NND"), NumericUpDown).Value)
             DirectCast(Ctl(form, "TSComboBox_MCU"), ToolStripComboBox).SelectedIndex = 2    ' STM32F2xxxE
         End Using
         Dim db As XDocument = XDocument.Load(IO.Path.Combine(dir, "TBus-5.0.xml"))
         Assert.Equal("STM32F2xxxE", db...<CRIS>.<Element>(1).<CRIS_MCU_name>.Value)
-        Assert.Equal({"1", "1", "1", "4", "4", "4", "4", "4"}, db...<NND>.<Element>.<NND_MCU>.Select(Function(x) x.Value).ToArray)
+        Assert.Equal({"1", "1", "1", "4", "4", "3", "4", "4"}, db...<NND>.<Element>.<NND_MCU>.Select(Function(x) x.Value).ToArray)
     End Sub
 
     ''' <summary>Job 8: the node list's Properties ... opens frmNND for the chosen node.</summary>

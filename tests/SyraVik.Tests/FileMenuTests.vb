@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
 
-Public Class Issue11FileMenuTests
+Public Class FileMenuTests
 
     ''' <summary>
     ''' Answers the modal windows a menu command opens, from a timer on the UI thread: the file dialog
@@ -73,7 +73,7 @@ Public Class Issue11FileMenuTests
     ''' </summary>
     <Fact>
     Public Sub CreateFirmwarePack_WritesPackFromScript()
-        Issue11UpdateTests.LoadCopy()
+        UpdateCheckTests.LoadCopy()
         Dim root As String = Path.Combine(Path.GetTempPath(), "syravik-fw-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(root, "HEX"))
         WriteHex(Path.Combine(root, "HEX", "app.hex"))
@@ -117,7 +117,7 @@ Public Class Issue11FileMenuTests
     ''' </summary>
     <Fact>
     Public Sub CreateFirmwarePack_ArmImage()
-        Issue11UpdateTests.LoadCopy()
+        UpdateCheckTests.LoadCopy()
         Dim root As String = Path.Combine(Path.GetTempPath(), "syravik-fw-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(root, "HEX"))
         Dim img(91) As Byte
@@ -151,7 +151,7 @@ Public Class Issue11FileMenuTests
     ''' <summary>File > Application: the chosen database is saved as Path_DB_xml and the next start loads it.</summary>
     <Fact>
     Public Sub FileApplication_NextStartLoadsChosenDatabase()
-        Dim dir As String = Issue11UpdateTests.LoadCopy()
+        Dim dir As String = UpdateCheckTests.LoadCopy()
         Dim other As String = Path.Combine(dir, "Other.xml")
         File.Copy(Path.Combine(dir, "TBus-5.0.xml"), other)
         Using frm As New SyraVik.frmMain, ans As New Answerer(frm, "OpenFileDialog1", other)

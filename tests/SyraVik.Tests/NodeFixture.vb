@@ -6,11 +6,11 @@ Imports System.Net.Sockets
 Imports System.Threading
 
 ''' <summary>
-''' Issue 10 fixture: the program's data files in a temporary folder, the CAN server of clsHwCAN
+''' The node fixture: the program's data files in a temporary folder, the CAN server of clsHwCAN
 ''' and a loopback client playing the gateway (16-byte frames, byte 0 the CRC-8), and a node
 ''' window opened as frmMain's node list opens it.
 ''' </summary>
-Friend Class Issue10Node
+Friend Class NodeFixture
     Implements IDisposable
 
     Friend ReadOnly Folder As String
@@ -23,7 +23,7 @@ Friend Class Issue10Node
     Private ReadOnly reader As Thread
 
     Friend Sub New()
-        Folder = Issue11UpdateTests.LoadCopy()
+        Folder = UpdateCheckTests.LoadCopy()
         If SyraVik.modStartUp.arrNNDopen Is Nothing Then ReDim SyraVik.modStartUp.arrNNDopen(4, 255)
         If SyraVik.modStartUp.arrCAN Is Nothing Then
             ReDim SyraVik.modStartUp.arrCAN(4)

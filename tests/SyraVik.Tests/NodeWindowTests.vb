@@ -2,13 +2,13 @@ Imports System.Windows.Forms
 Imports System.IO
 Imports Xunit
 
-''' <summary>Issue 10: the node window (frmNND) and its services, one test a job, then the rules.</summary>
-Public Class Issue10Tests
+''' <summary>The node window (frmNND) and its services, one test a job, then the rules.</summary>
+Public Class NodeWindowTests
 
     ''' <summary>Common tab: the mark, edited with the two-press button, is saved to TBus-5.0.xml.</summary>
     <Fact>
     Public Sub Common_MarkIsSavedToDatabase()
-        Using n As New Issue10Node
+        Using n As New NodeFixture
             Dim f As SyraVik.frmNND = n.Open(&H20)
             f.TabControl_NND.SelectedTab = f.TabPage_Common
             f.Button_NND_Mark.PerformClick()
@@ -27,7 +27,7 @@ Public Class Issue10Tests
     ''' </summary>
     <Fact>
     Public Sub Boot_UpdateWritesMNOverBootLoader()
-        Using n As New Issue10Node
+        Using n As New NodeFixture
             Dim f As SyraVik.frmNND = n.Open(&H20)
             f.tsmiMemu.Tag = "MN=1111-2222-0000-0042"
             f.tsmiMemu.PerformClick()
@@ -42,7 +42,7 @@ Public Class Issue10Tests
             Assert.Equal("1111222200000042", Text.Encoding.ASCII.GetString(page.ToArray()))
             n.Send(&H5FC400, &H80)
             Assert.Equal(New Byte() {0}, n.WaitSent(&H441FC0))
-            Issue10Node.Pump(300)
+            NodeFixture.Pump(300)
             Assert.StartsWith(SyraVik.modBoot.BOOT_MESSAGE_RESULT_OK, f.ToolStripStatusLabel_NND.Text)
         End Using
     End Sub
@@ -54,7 +54,7 @@ Public Class Issue10Tests
     ''' </summary>
     <Fact>
     Public Sub Registration_StepsUntilNodeReportsOrTimesOut()
-        Using n As New Issue10Node
+        Using n As New NodeFixture
             Dim f As SyraVik.frmNND = Register(n)
             n.Call("TimerRegistration_Tick", Nothing, EventArgs.Empty)
             Assert.Equal(12, n.WaitSent(&H441FC0)(1))           ' M/N missing: written (target _BootMID)
@@ -78,7 +78,7 @@ Public Class Issue10Tests
             Assert.Contains("11112222|00000042-12345678", IO.File.ReadAllText(log))
             IO.File.Delete(log)
         End Using
-        Using n As New Issue10Node
+        Using n As New NodeFixture
             Dim f As SyraVik.frmNND = Register(n)
             For i As Integer = 0 To 100
                 n.Call("TimerRegistration_Tick", Nothing, EventArgs.Empty)
@@ -88,12 +88,12 @@ Public Class Issue10Tests
         End Using
     End Sub
 
-    Private Shared Sub WaitTrue(ByVal n As Issue10Node, ByVal flag As String)
+    Private Shared Sub WaitTrue(ByVal n As NodeFixture, ByVal flag As String)
         Dim t0 As DateTime = Now
-        Do : Issue10Node.Pump(20) : Loop Until CBool(n.Field(flag)) OrElse (Now - t0).TotalSeconds > 5
+        Do : NodeFixture.Pump(20) : Loop Until CBool(n.Field(flag)) OrElse (Now - t0).TotalSeconds > 5
     End Sub
 
-    Private Shared Function Register(ByVal n As Issue10Node) As SyraVik.frmNND
+    Private Shared Function Register(ByVal n As NodeFixture) As SyraVik.frmNND
         Dim f As SyraVik.frmNND = n.Open(&H20)
         f.ComboBox_CRIS.SelectedIndex = 0
         f.ComboBox_NND.SelectedIndex = 1
@@ -110,18 +110,18 @@ Public Class Issue10Tests
     ''' </summary>
     <Fact>
     Public Sub Isp_OnThenEraseChip()
-        Using n As New Issue10Node
-            n.Replies(&H10) = New Byte() {4, 1}
-            n.Replies(&H14) = New Byte() {0}
-            Dim f As SyraVik.frmNND = n.Open(&H22)
+        Using n As New NodeFixture
+            n.Replies(&H20) = New Byte() {4, 1}
+            n.Replies(&H24) = New Byte() {0}
+            Dim f As SyraVik.frmNND = n.Open(&H40)
             ' The main window's current node, the one Go_ModeISP switches.
-            SyraVik.modCC01.g_XAF.NND = &H22 : SyraVik.modCC01.g_XAF.CRIS = 1
+            SyraVik.modCC01.g_XAF.NND = &H40 : SyraVik.modCC01.g_XAF.CRIS = 2
             f.TabControl_NND.SelectedTab = f.TabPage_ISP
             f.CheckBox_ISP_ON.Checked = True
-            Assert.Equal(New Byte() {&H22}, n.WaitSent(&H10))
+            Assert.Equal(New Byte() {&H40}, n.WaitSent(&H20))
             Assert.True(f.Button_MCU_ERASE.Enabled)
             f.Button_MCU_ERASE.PerformClick()
-            Assert.Equal(New Byte() {0, &HFF}, n.WaitSent(&H14))
+            Assert.Equal(New Byte() {0, &HFF}, n.WaitSent(&H24))
             Assert.False(SyraVik.modCAN.bTimeOut)
         End Using
     End Sub
@@ -133,9 +133,9 @@ Public Class Issue10Tests
     ''' </summary>
     <Fact>
     Public Sub Remote_ModuleConnectsShowsSettingsAndDirectory()
-        Using n As New Issue10Node
+        Using n As New NodeFixture
             Dim f As SyraVik.frmNND = n.Open(&H23)
-            Using m As New Issue10Module
+            Using m As New RemoteModulePlayer
                 m.Send(SyraVik.FS_COMM.CONNECT, 0, 0, Text.Encoding.ASCII.GetBytes("SV:0000000100000002"))
                 Assert.Equal(SyraVik.FS_COMM.INFO_ALL, CType(m.Receive().Item1, SyraVik.FS_COMM))
                 m.Send(SyraVik.FS_COMM.INFO_ALL, 0, 0, Text.Encoding.ASCII.GetBytes("Modem".PadRight(16, Chr(0)) & "1.02" & "0001"))
@@ -150,7 +150,7 @@ Public Class Issue10Tests
                 Next
                 Assert.Equal(SyraVik.FS_COMM.ALL_FILE_MASK, CType(m.Receive().Item1, SyraVik.FS_COMM))
                 m.Send(SyraVik.FS_COMM.ALL_FILE_MASK, 0, 0, Text.Encoding.ASCII.GetBytes("*.LOG/RD;*.BIN/WR" & Chr(0)))
-                Issue10Node.Pump(300)
+                NodeFixture.Pump(300)
 
                 Dim tab As SyraVik.tabSockFiles = f.TabPage_Remote
                 Assert.Contains("Modem", tab.gbFiles.Text)
@@ -166,7 +166,7 @@ Public Class Issue10Tests
                 m.Send(SyraVik.FS_COMM.DIR_FILE_MASK, 0, 2, {1, 0, 0, 0, 10, 0, 0, 0, 0, 8, 0, 0, 100, 0, 0, 0})
                 Dim t0 As DateTime = Now
                 Do Until tab.lvFiles.Items.Count = 2 OrElse (Now - t0).TotalSeconds > 5
-                    Issue10Node.Pump(20)
+                    NodeFixture.Pump(20)
                 Loop
                 Assert.Equal("0000000A.LOG", tab.lvFiles.Items(0).SubItems(1).Text)
                 Assert.Equal(2048, CInt(tab.lvFiles.Items(1).Tag))
@@ -181,12 +181,12 @@ Public Class Issue10Tests
     ''' </summary>
     <Fact>
     Public Sub Remote_FramingAndBadMarker()
-        Using n As New Issue10Node
+        Using n As New NodeFixture
             Dim f As SyraVik.frmNND = n.Open(&H23)
-            Using m As New Issue10Module
-                Dim bad() As Byte = Issue10Module.Frame(SyraVik.FS_COMM.CONNECT, 0, 0, Text.Encoding.ASCII.GetBytes("SV:1111111122222222"))
+            Using m As New RemoteModulePlayer
+                Dim bad() As Byte = RemoteModulePlayer.Frame(SyraVik.FS_COMM.CONNECT, 0, 0, Text.Encoding.ASCII.GetBytes("SV:1111111122222222"))
                 bad(bad.Length - 1) = 0
-                Dim good() As Byte = Issue10Module.Frame(SyraVik.FS_COMM.CONNECT, 0, 0, Text.Encoding.ASCII.GetBytes("SV:0000000100000002"))
+                Dim good() As Byte = RemoteModulePlayer.Frame(SyraVik.FS_COMM.CONNECT, 0, 0, Text.Encoding.ASCII.GetBytes("SV:0000000100000002"))
                 m.Client.GetStream().Write(bad.Concat(good).ToArray(), 0, bad.Length + good.Length)
 
                 Assert.Equal(New Byte() {&H7C, 0, 3, 1, 0, 0, 0, 0, 0, 0, &H7C, &H7C}, m.ReceiveRaw(12))
@@ -202,7 +202,7 @@ Public Class Issue10Tests
     ''' </summary>
     <Fact>
     Public Sub QRScan_RegistersScannerAndShowsItsScan()
-        Using n As New Issue10Node, udp As New Net.Sockets.UdpClient
+        Using n As New NodeFixture, udp As New Net.Sockets.UdpClient
             Dim f As SyraVik.frmNND = n.Open(&HFF, "FFFFFFFF")
             Dim probe As New Net.Sockets.UdpClient(0)
             Dim port As Integer = CType(probe.Client.LocalEndPoint, Net.IPEndPoint).Port
@@ -213,7 +213,7 @@ Public Class Issue10Tests
             Dim send = Sub(d As String)
                            Dim b() As Byte = Text.Encoding.ASCII.GetBytes(d)
                            udp.Send(b, b.Length, "127.0.0.1", port)
-                           Issue10Node.Pump(300)
+                           NodeFixture.Pump(300)
                        End Sub
             ' A scanner says HI again and again (the listener may not be bound yet).
             For i As Integer = 1 To 20
@@ -237,7 +237,7 @@ Public Class Issue10Tests
             t.Start()
             send("SCAN:1:SC-09:2:other")
             send("SCAN:1:SC-01:2:hello")
-            Issue10Node.Pump(500)
+            NodeFixture.Pump(500)
             t.Stop()
             Assert.Equal(1, boxes)
             f.btnListen.PerformClick()
@@ -250,7 +250,7 @@ Public Class Issue10Tests
     ''' </summary>
     <Fact>
     Public Sub Files_DriveTypesAndDirectory()
-        Using n As New Issue10Node
+        Using n As New NodeFixture
             ' Requests to node 24 from the program (FE, channel 15); answers from node 24 (CRIS 1) to
             ' the program carry the code Or &H10.
             Dim req = Function(code As Integer) (code << 21) + (&H24 << 13) + (&HFE << 5) + 30
@@ -268,7 +268,7 @@ Public Class Issue10Tests
             n.Send(ans(&H24), 0, 1, 2, 0, 0, 0, 1, 0)                  ' 2 files, 65536 free
             Assert.NotNull(n.WaitSent(req(&H25)))
             n.Send(ans(&H25), 0, 1)
-            Issue10Node.Pump(300)
+            NodeFixture.Pump(300)
 
             Dim tab As SyraVik.tabSyraVikFiles = f.TabPage_Files
             Assert.Equal(New Object() {"C:\"}, tab.cbDrives.Items.Cast(Of Object)().ToArray())
@@ -284,7 +284,7 @@ Public Class Issue10Tests
             Assert.Equal("C:\*.LOG" & Chr(0), Text.Encoding.ASCII.GetString(mask.ToArray()))
             n.Send(ans(&H2C), &H12, 0, 0, 0, 0, 8, 0, 0)               ' 00000012.LOG, 2048 bytes
             n.Send(ans(&H2C), 0)
-            Issue10Node.Pump(300)
+            NodeFixture.Pump(300)
             Assert.Equal("00000012.LOG", tab.lvFiles.Items(0).SubItems(1).Text)
             Assert.Equal("2048", tab.lvFiles.Items(0).SubItems(2).Text)
         End Using
@@ -296,7 +296,7 @@ Public Class Issue10Tests
     ''' </summary>
     <Fact>
     Public Sub WindowOptions_TransparentOnTopAndAutoClose()
-        Using n As New Issue10Node
+        Using n As New NodeFixture
             Dim f As SyraVik.frmNND = n.Open(&H20)
             f.ChB_Transparent.Checked = True
             f.ChB_OnTop.Checked = True
@@ -305,11 +305,11 @@ Public Class Issue10Tests
 
             f.ChB_AutoClose.Checked = True
             n.Send(&H4402, 1, 0)
-            Issue10Node.Pump(300)
+            NodeFixture.Pump(300)
             Assert.False(f.IsDisposed)
             f.ChB_AutoClose.Checked = False
             n.Send(&H4402, 1, 0)
-            Issue10Node.Pump(300)
+            NodeFixture.Pump(300)
             Assert.True(f.IsDisposed)
         End Using
     End Sub

@@ -8,11 +8,11 @@ Imports Xunit
 Imports SyraVik
 
 ''' <summary>
-''' Node objects (issue 9): object frames reach ctrlOBJ and frmOBJ as WM_VOBJ_EVENT through
+''' Node objects: object frames reach ctrlOBJ and frmOBJ as WM_VOBJ_EVENT through
 ''' modOBJ and user32's SendMessage (the stand-in stubs/user32, by the dllmap of SyraVik.exe.config).
 ''' Every control is created and disposed on the test's own thread, so SendMessage runs it there.
 ''' </summary>
-Public Class Issue9ObjTests
+Public Class ObjectsTests
 
     Private Const NND As Byte = &H20
     Private sent As New List(Of String)
@@ -27,7 +27,7 @@ Public Class Issue9ObjTests
         modCAN.g_can = 1
         modCC01.g_XAF.NND = &H21
         If modHwCAN.hwCAN Is Nothing Then
-            modSyraVikSock.PORT_NUM_CAN_SERVER = Issue11AppServiceTests.FreePort()
+            modSyraVikSock.PORT_NUM_CAN_SERVER = AppServiceTests.FreePort()
             modHwCAN.hwCAN = New clsHwCAN
         End If
         AddHandler modHwCAN.hwCAN.eventCANsend, AddressOf OnSend
@@ -62,6 +62,40 @@ Public Class Issue9ObjTests
             Assert.Equal(5D, ctrl.NumericUpDown_Status.Value)
             Receive(&H21FC400, &HFF, 2, 7, 0, typeOBJ._Value, 0, 0, 1)
             Assert.Equal(&H1234, ctrl.Value)
+        End Using
+    End Sub
+
+    ''' <summary>A registered window that tries the registrations' lock while it handles an object message.</summary>
+    Private Class LockProbe
+        Inherits Form
+        Friend LockFree As Boolean
+        Protected Overrides Sub WndProc(ByRef m As Message)
+            If m.Msg = WndMsg.WM_VOBJ_EVENT Then
+                LockFree = Threading.Monitor.TryEnter(modVOBJ.coll_hVOBJ, 1000)
+                If LockFree Then Threading.Monitor.Exit(modVOBJ.coll_hVOBJ)
+            End If
+            MyBase.WndProc(m)
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' An object frame from the gateway's thread is sent to its windows outside the registrations'
+    ''' lock: a window's thread may wait for that lock (re-registering its objects) while
+    ''' SendMessage waits for that thread.
+    ''' </summary>
+    <Fact>
+    Public Sub ObjectFrame_FromGatewayThread_SentOutsideTheLock()
+        Setup()
+        Using probe As New LockProbe
+            modVOBJ.OBJ_AddHandle(1, NND, 3, "probe", New modVOBJ.collHandler With {.handler = probe.Handle})
+            Try
+                Dim t As New Threading.Thread(Sub() Receive(&H21FC400, &HFF, 3, 5, 0, typeOBJ._Value, 0, &H12, &H34))
+                t.Start()
+                Do Until t.Join(10) : Application.DoEvents() : Loop
+                Assert.True(probe.LockFree)
+            Finally
+                modVOBJ.OBJ_RemoveHandle(1, NND, 3, "probe")
+            End Try
         End Using
     End Sub
 
@@ -167,7 +201,7 @@ Public Class Issue9ObjTests
     <Fact>
     Public Sub NodeWindow_ObjTab_MarkButton_AndObjsFileSavedAndLoaded()
         Setup()
-        Dim dir As String = Issue11UpdateTests.LoadCopy()
+        Dim dir As String = UpdateCheckTests.LoadCopy()
         Dim objs As String = Path.Combine(dir, "n20.objs")
         Dim row As XElement = modStartUp.xdocDB.Root.Element("NND").Elements("Element").First(Function(x) x.Element("NND_Number").Value = "32")
         row.Element("NND_PathOBJ").Value = objs

@@ -2,12 +2,12 @@ Imports System.IO
 Imports System.Xml.Linq
 Imports Xunit
 
-Public Class Issue11PropertiesTests
+Public Class PropertiesWindowTests
 
     ''' <summary>tsbPref's frmProperties lists this machine's addresses; checking one saves Host_IP and reconnects.</summary>
     <Fact>
     Public Sub Properties_CheckedAddressBecomesHostIpAndReconnects()
-        Dim dir As String = Issue11UpdateTests.LoadCopy()
+        Dim dir As String = UpdateCheckTests.LoadCopy()
         Dim ids As New List(Of Integer)
         Dim onReconnect As SyraVik.clsEventsCAN.evReconnectCANEventHandler = Sub(id As Integer) ids.Add(id)
         AddHandler SyraVik.modStartUp.evCAN.evReconnectCAN, onReconnect

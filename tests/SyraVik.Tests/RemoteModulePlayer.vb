@@ -3,11 +3,11 @@ Imports System.Net.Sockets
 Imports System.Threading
 
 ''' <summary>
-''' Issue 10: plays the remote module of the Remote tab, a TCP client of the program's file server
+''' The remote-module player: plays the remote module of the Remote tab, a TCP client of the program's file server
 ''' (TCP 10003), with the FS_HEAD frames of modFileSOCK: pd = FS_RS, pc, comm, mask, info (4 bytes,
 ''' little-endian), len (2 bytes), the data, FS_RS, and one more FS_RS when that makes the length odd.
 ''' </summary>
-Friend Class Issue10Module
+Friend Class RemoteModulePlayer
     Implements IDisposable
 
     Friend ReadOnly Client As New TcpClient
@@ -65,7 +65,7 @@ Friend Class Issue10Module
                 Dim n As Integer = s.Read(chunk, 0, chunk.Length)
                 buf.AddRange(chunk.Take(n))
             Else
-                Issue10Node.Pump(10)
+                NodeFixture.Pump(10)
             End If
         Loop
     End Function
@@ -78,7 +78,7 @@ Friend Class Issue10Module
                 Dim chunk(2047) As Byte
                 buf.AddRange(chunk.Take(Client.GetStream().Read(chunk, 0, chunk.Length)))
             Else
-                Issue10Node.Pump(10)
+                NodeFixture.Pump(10)
             End If
         Loop
         Return buf.Take(count).ToArray()

@@ -19,7 +19,7 @@ Public Class SyraVikServerTests
     ''' </summary>
     <Fact>
     Public Sub SendCanMsg_BuildsGatewayFrame()
-        Dim port As Integer = Issue11AppServiceTests.FreePort()
+        Dim port As Integer = AppServiceTests.FreePort()
         SyraVik.modSyraVikSock.PORT_NUM_CAN_SERVER = port
         ' The server greets a new client with a balloon posted to the tray form (BeginInvoke).
         Dim tray As IntPtr = SyraVik.modStartUp.TrayForm.Handle

@@ -4,11 +4,11 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
 
-Public Class Issue11UpdateTests
+Public Class UpdateCheckTests
 
     ''' <summary>Copies the data files beside the tests to a new folder and loads them from there.</summary>
     Friend Shared Function LoadCopy() As String
-        Dim src As String = Path.GetDirectoryName(GetType(Issue11UpdateTests).Assembly.Location)
+        Dim src As String = Path.GetDirectoryName(GetType(UpdateCheckTests).Assembly.Location)
         Dim dir As String = Path.Combine(Path.GetTempPath(), "syravik11-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         For Each f As String In {"Registry.xml", "TBus-5.0.xml", "MessDB.xml", "PGNDB.xml"}
@@ -38,7 +38,7 @@ Public Class Issue11UpdateTests
     <Fact>
     Public Sub CheckForUpdates_OffersOnlyANewerRelease()
         Dim dir As String = LoadCopy()
-        Dim port As Integer = Issue11AppServiceTests.FreePort()
+        Dim port As Integer = AppServiceTests.FreePort()
         Dim version As String = "0.1.25", requests As Integer = 0
         Dim server As New HttpListener
         server.Prefixes.Add("http://127.0.0.1:" & port & "/")
