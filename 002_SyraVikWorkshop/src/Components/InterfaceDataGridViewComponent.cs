@@ -69,7 +69,9 @@ namespace SyraVik.Workshop.Components
             }
             _selectionHandle = false;
             // Restores the remembered row after a refill, but not during the first fill from
-            // Initialize.
+            // Initialize; after the last row is removed the row before it is selected, none after
+            // the only row.
+            if (_isInitialized && RowSelectedIndex >= RowCount) RowSelectedIndex = RowCount - 1;
             if (RowSelectedIndex == -1 || !_isInitialized) return;
             CurrentCell = Rows[RowSelectedIndex].Cells[0];
             CurrentCell.Selected = true;
