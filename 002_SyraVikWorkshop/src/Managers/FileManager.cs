@@ -274,7 +274,7 @@ namespace SyraVik.Workshop.Managers
             foreach (var column in SettingsManager.Settings.LogSettings.ControlGridColumnsCustomized)
             {
                 // Excel columns are 1-based, so column index 0 goes to column 1.
-                sheet.Cell(row, column.Index + 1).Value = data[column.Index];
+                sheet.Cell(row, column.Index + 1).SetValue(data[column.Index]);
             }
         }
 
