@@ -132,6 +132,17 @@ namespace SyraVik.Workshop.Logs
             Updated?.Invoke();
         }
 
+        /// <summary>
+        /// Empties the log list: its positions, ranges and count.
+        /// </summary>
+        public void Clear()
+        {
+            Manager.Dispose();
+            Ranges.Clear();
+            _lastCount = 0;
+            Updated?.Invoke();
+        }
+
         #region Initialize and Events
         private void InitializeEvents()
         {

@@ -172,6 +172,7 @@ namespace SyraVik.Workshop.Views
             _project.FileManager.Repository.Clear();
             _project.MessageManager.RemoveAllUniqueMessage();
             _project.MessageManager.PositionDateTimeMessages.Clear();
+            _project.LogTest.Clear();
 
             foreach (System.Windows.Forms.TabPage tabPage in _controlsTabControl.TabPages)
                 foreach (var view in tabPage.Controls.OfType<UniqueMessagesCanInterfaceView>())
