@@ -43,6 +43,9 @@ namespace SyraVik.Workshop.Components
             _isInitialized = true;
 
             InitializeUI();
+            // Made here, on the UI thread, so that OnUIThread passes the server's events to it
+            // (the timer among them) before the tab is first opened.
+            CreateHandle();
             InitializeEvents();
         }
 
