@@ -3,6 +3,7 @@ using System.IO;
 using System.Linq;
 using System.Net;
 using System.Net.Sockets;
+using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using SyraVik.Workshop.BufferManagement;
 using SyraVik.Workshop.Components;
@@ -70,6 +71,9 @@ namespace SyraVik.Workshop.Tests.Workshop
                 {
                     Click(window, "AddButtonOnClick");
                     Click(window, "AddButtonOnClick");
+                    Click(window, "AddButtonOnClick");
+                    Field<InterfaceDataGridViewComponent>(window, "_interfaceDataGridViewComponent").SelectLast();
+                    Click(window, "RemoveButtonOnClick");
                     Field<Button>(window, "_applySettingsButton").PerformClick();
                 });
                 Field<Button>(dialog, "_canInterfacesSettingsButton").PerformClick();
@@ -86,7 +90,7 @@ namespace SyraVik.Workshop.Tests.Workshop
         }
 
         [Fact]
-        public void CaptureWritesGatewayFramesAndSendsEnabledRows()
+        public void CaptureWritesGatewayFramesFillsTheTablesAndSendsEnabledRows()
         {
             var (main, project, view) = NewProject();
             project.Settings = new ProjectSettings(project.Settings) {Port = FreePort(), CanInterfaces = new[] {new CanInterface {Number = 0}}};
@@ -116,6 +120,9 @@ namespace SyraVik.Workshop.Tests.Workshop
                 Assert.Equal(48, new FileInfo(Directory.GetFiles(folder, "*.CAN").Single()).Length);
                 Assert.Equal(Start.Ticks, project.MessageManager.PositionDateTimeMessages[0]);
                 Assert.Equal(2, project.MessageManager.Repositories[0].GetByKey(0x123).Count);
+                var table = All(view).OfType<UniqueMessagesCanInterfaceView>().Single();
+                Pump(() => table.RowCount == 2);
+                Assert.Equal(2, table.RowCount);
                 Assert.Equal(0x7FF, BitConverter.ToInt32(answer, 4));
                 Assert.Equal(0xAA, answer[14]);
             }
@@ -171,14 +178,18 @@ namespace SyraVik.Workshop.Tests.Workshop
             {
                 var folder = path + ".unzipped";
                 System.IO.Compression.ZipFile.ExtractToDirectory(path, folder);
-                Assert.Contains("<x:t>FF 31 09 15 00 14 03 21</x:t>", File.ReadAllText(Path.Combine(folder, "xl", "sharedStrings.xml")));
-                Assert.Contains("<x:row r=\"11\"", File.ReadAllText(Path.Combine(folder, "xl", "worksheets", "sheet1.xml")));
+                var strings = File.ReadAllText(Path.Combine(folder, "xl", "sharedStrings.xml"));
+                var sheet = File.ReadAllText(Path.Combine(folder, "xl", "worksheets", "sheet1.xml"));
+                Assert.Contains("<x:t>FF 31 09 15 00 14 03 21</x:t>", strings);
+                Assert.Contains("<x:t>00000102</x:t>", strings);
+                Assert.Contains("<x:row r=\"11\"", sheet);
+                Assert.Equal(Regex.Matches(sheet, "<x:c ").Count, Regex.Matches(sheet, "<x:c [^>]*t=\"s\"").Count);
             }
             main.Dispose();
         }
 
         [Fact]
-        public void ClearEmptiesTheFileAndTheTables()
+        public void ClearEmptiesTheFileTheTablesAndTheLogList()
         {
             var (main, project, view) = NewProject();
             project.Settings = new ProjectSettings(project.Settings) {CanInterfaces = new[] {new CanInterface {Number = 0}}};
@@ -192,6 +203,14 @@ namespace SyraVik.Workshop.Tests.Workshop
             Assert.Equal(0, project.FileManager.Repository.Stream.Length);
             Assert.Empty(project.MessageManager.Repositories[0].Get());
             Assert.Equal(0, table.RowCount);
+            var log = Field<LogListView>(view, "_logListView");
+            Assert.Equal(0, project.LogTest.Count);
+            Assert.Equal(0, log.VirtualListSize);
+
+            AnswerFileWindow("_allRadioButton");
+            project.FileManager.Load(TenRecords());
+            Pump(() => log.VirtualListSize == 10);
+            Assert.Equal(10, project.LogTest.Count);
             main.Dispose();
         }
 
