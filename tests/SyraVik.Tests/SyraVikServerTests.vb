@@ -41,7 +41,8 @@ Public Class SyraVikServerTests
             st(&HD) = 64
             st(0) = SyraVik.modSyraVikSock.CalculateCRC8_TAB(st, 0, 1, 15)
             s.Write(st, 0, 16)
-            Threading.Thread.Sleep(300)
+            Dim ack(1) As Byte
+            s.Read(ack, 0, 2)       ' the server's receipt (FF FF): the status answer is taken
 
             SyraVik.modHwCAN.hwCAN.SendCanMsg(1, &H10002020UI, &H80, 3, New Byte() {&HA1, &HB2, &HC3, 0, 0, 0, 0, 0})
 
