@@ -123,6 +123,7 @@ Public Class clsSyraVikServer
                 Dim bytesRead As Integer = mSC.socket.EndReceive(ar)
                 If bytesRead = 0 Then
                     ' The gateway closed the link: the listener takes its next connection.
+                    mSC.rx_id = 0
                     mSC.socket.Close()
                     mEvConnect.Set()
                     Exit Sub
@@ -332,7 +333,9 @@ _END_PACK_CHK:
                     If (send_len > 0) Then
                         mSC.socket.NoDelay = True
                         mSC.socket.DontFragment = False
-                        mSC.socket.BeginSend(mSC.tx_arr, tx_out, send_len, 0, New AsyncCallback(AddressOf SendCallback), mSC)
+                        ' A copy: once counted as sent, tx_arr is written again from 0, maybe before
+                        ' the asynchronous send has read it.
+                        mSC.socket.BeginSend(mSC.tx_arr.Skip(tx_out).Take(send_len).ToArray, 0, send_len, 0, New AsyncCallback(AddressOf SendCallback), mSC)
                         tx_len -= send_len
                         tx_out += send_len
                         k += send_len

@@ -18,13 +18,14 @@ Public Class BusJobsTests
 
         Sub New()
             Dim tray As IntPtr = TrayForm.Handle   ' the accept posts a balloon to the tray form
-            ' clsBoot's timers synchronize on frmMain's default instance; with no window made yet
-            ' (none is pumped here) they run on their own threads.
+            ' clsBoot's timers synchronize on frmMain's default instance: a new one each test, with no
+            ' window until a test makes it (Job 7, whose Read serves it).
             If SyraVik.My.MyProject.Forms.frmMain.IsHandleCreated Then SyraVik.My.MyProject.Forms.frmMain = Nothing
             Dim l As New TcpListener(IPAddress.Loopback, 0)
             l.Start()
             PORT_NUM_CAN_SERVER = CType(l.LocalEndpoint, IPEndPoint).Port
             l.Stop()
+            hwCAN = Nothing     ' the server joins the hwCAN it finds, so it waits for this one
             hwCAN = New clsHwCAN
             evCAN.CauseEvent_evReconnectCAN(0)
             Threading.Thread.Sleep(300)     ' the server's teardown of the last link closes its shared socket
@@ -77,6 +78,8 @@ Public Class BusJobsTests
             Try
                 Do While n < 16
                     If (Now - t0).TotalMilliseconds > ms Then Return Nothing
+                    ' Meanwhile this thread's windows are served (clsBoot's timers, when its main window is here).
+                    If Not s.DataAvailable Then Application.DoEvents() : Threading.Thread.Sleep(5) : Continue Do
                     Dim r As Integer = s.Read(fr, n, 16 - n)
                     If r = 0 Then Return Nothing
                     n += r
@@ -318,6 +321,7 @@ Public Class BusJobsTests
         AddHandler evBoot_Finish, AddressOf OnBootFinish
         Try
             Using gw As New Gateway, form As New frmMain
+                Dim main As IntPtr = SyraVik.My.MyProject.Forms.frmMain.Handle     ' clsBoot's timers tick on this thread, as in the program
                 gw.Status(64)
                 DirectCast(Ctl(form, "CheckedListBox_NND"), CheckedListBox).Items.Add("20 - Battery")
                 GetType(frmMain).GetMethod("Button_LoadAllNND_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {Nothing, EventArgs.Empty})

@@ -23,6 +23,7 @@ Public Class SyraVikServerTests
         SyraVik.modSyraVikSock.PORT_NUM_CAN_SERVER = port
         ' The server greets a new client with a balloon posted to the tray form (BeginInvoke).
         Dim tray As IntPtr = SyraVik.modStartUp.TrayForm.Handle
+        SyraVik.modHwCAN.hwCAN = Nothing     ' the server joins the hwCAN it finds, so it waits for this one
         SyraVik.modHwCAN.hwCAN = New SyraVik.clsHwCAN
         Using gw As New TcpClient
             Dim t0 As DateTime = Now
