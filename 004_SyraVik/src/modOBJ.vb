@@ -266,22 +266,16 @@ Public Module modOBJ
     Public Sub SendCommandAllOBJ(_comm As lP_comm)
         ' Sends one window command to every registered object window on bus g_can: nodes 0 to 254
         ' by objects 0 to 127, 32640 slots. wParam is zero, so receivers get only the command in
-        ' lParam. The lock is taken per slot, so registrations can change between slots; each slot's
-        ' handlers are copied under it and sent to after it, since a window's thread may wait for it.
+        ' lParam. The lock is taken per slot, so registrations can change between slots.
         Dim i_nnd As Byte
         Dim i_obj As Byte
         Dim collH As collHandler
-        Dim hands() As collHandler
 
         i_nnd = 0
         Do
             i_obj = 0
             Do
-                hands = {}
-                SyncLock coll_hVOBJ
-                    If coll_hVOBJ(g_can, i_nnd, i_obj) IsNot Nothing Then hands = coll_hVOBJ(g_can, i_nnd, i_obj).Cast(Of collHandler).ToArray
-                End SyncLock
-                For Each collH In hands
+                For Each collH In OBJ_Handlers(g_can, i_nnd, i_obj)
                     SendMessage(collH.handler, WndMsg.WM_VOBJ_EVENT, 0, _comm)
                 Next
                 i_obj += 1
@@ -462,13 +456,7 @@ Public Module modOBJ
         Try
             Marshal.StructureToPtr(OBJs, Pnt_OBJs, False)
 
-            ' The handlers are copied under the lock and sent to after it: the window's thread may
-            ' be waiting for the lock (modVOBJ) while SendMessage waits for that thread.
-            Dim hands() As collHandler = {}
-            SyncLock coll_hVOBJ
-                If coll_hVOBJ(can, nnd, arr(0)) IsNot Nothing Then hands = coll_hVOBJ(can, nnd, arr(0)).Cast(Of collHandler).ToArray
-            End SyncLock
-            For Each VOBJ_hand As collHandler In hands
+            For Each VOBJ_hand As collHandler In OBJ_Handlers(can, nnd, arr(0))
                 ' The same buffer is reused for every receiver. Only index and extra are
                 ' rewritten; everything else stays as first marshaled.
                 Marshal.WriteInt32(Pnt_OBJs, 0, VOBJ_hand.index)
@@ -548,11 +536,7 @@ Public Module modOBJ
                 SendMessage(StartForm.CheckListOBJ_messHandle, WndMsg.WM_VOBJ_EVENT, Pnt_OBJs, MAX_OBJ)
             End If
 
-            Dim hands() As collHandler = {}     ' copied under the lock, sent to after it (see OBJ_WM_MM_Info)
-            SyncLock coll_hVOBJ
-                If coll_hVOBJ(OBJs.can, OBJs.nnd_sour, OBJs.obj_sour) IsNot Nothing Then hands = coll_hVOBJ(OBJs.can, OBJs.nnd_sour, OBJs.obj_sour).Cast(Of collHandler).ToArray
-            End SyncLock
-            For Each VOBJ_hand As collHandler In hands
+            For Each VOBJ_hand As collHandler In OBJ_Handlers(OBJs.can, OBJs.nnd_sour, OBJs.obj_sour)
                 Marshal.WriteInt32(Pnt_OBJs, 0, VOBJ_hand.index)
                 Marshal.WriteInt32(Pnt_OBJs, 4, VOBJ_hand.extra)
 

@@ -38,6 +38,17 @@ Public Module modVOBJ
         Return New collHandler
     End Function
 
+    ''' <summary>
+    ''' A copy of a cell's records, taken under the lock, so that SendMessage is called after it:
+    ''' the window's thread may be waiting for the lock while SendMessage waits for that thread.
+    ''' </summary>
+    Friend Function OBJ_Handlers(ByVal _can As Byte, ByVal _nnd As Byte, ByVal _obj As Byte) As collHandler()
+        SyncLock coll_hVOBJ
+            If coll_hVOBJ(_can, _nnd, _obj) Is Nothing Then Return {}
+            Return coll_hVOBJ(_can, _nnd, _obj).Cast(Of collHandler).ToArray
+        End SyncLock
+    End Function
+
     Friend Sub OBJ_AddHandle(ByVal _can As Byte, ByVal _nnd As Byte, ByVal _obj As Byte, ByVal _key As String, ByVal _hndl As collHandler)
         SyncLock coll_hVOBJ
             If _key IsNot Nothing Then
