@@ -368,6 +368,14 @@ Partial Public Class frmMain
 
         ReDim arrNNDopen(4, 255)
 
+        ' arr CAN
+        ReDim arrCAN(4)
+
+        For i As Integer = 1 To 4
+            ' arrCAN has indexes 0 to 4; only buses 1 to 4 get arrNND with 256 entries, 0 to 255.
+            ReDim arrCAN(i).arrNND(255)
+        Next
+
         ' This second pass runs only after ComboBox_CRIS is filled, because SELECT_CRIS needs its
         ' items.
         For Each xelement1 As XElement In xdoc.Element("Table").Elements("Element")
@@ -399,14 +407,6 @@ Partial Public Class frmMain
         TimerHalfSEC.SynchronizingObject = Me
         TimerHalfSEC.Interval = 500
         TimerHalfSEC.Start()
-
-        ' arr CAN
-        ReDim arrCAN(4)
-
-        For i As Integer = 1 To 4
-            ' arrCAN has indexes 0 to 4; only buses 1 to 4 get arrNND with 256 entries, 0 to 255.
-            ReDim arrCAN(i).arrNND(255)
-        Next
 
         '  evente_CAN
 

@@ -255,23 +255,33 @@ Public Class BusJobsTests
     End Sub
 
     ''' <summary>
-    ''' Job 6: choosing a CRIS group, after another one, fills the node combo and NND box with its
-    ''' nodes; its MCU list sets the group's MCU and the MCU of its nodes in TBus-5.0.xml (the CC01
-    ''' node sits in the Service group and keeps its own).
+    ''' Job 6: the start restores the CRIS group of Registry.xml, and choosing a group, after another
+    ''' one, fills the node combo and NND box with its nodes; its MCU list sets the group's MCU and the
+    ''' MCU of its nodes in TBus-5.0.xml (the CC01 node sits in the Service group and keeps its own).
     ''' </summary>
     <Fact>
     Public Sub Job6_McuPerCrisUpdatesTBus()
         Dim dir As String = LoadDataCopy()
-        Using form As New frmMain
-            Dim cris As ComboBox = Ctl(form, "ComboBox_CRIS")
-            cris.Items.AddRange({"00 - Drive", "01 - Power", "02 - Service"})
-            cris.SelectedIndex = 0
-            cris.SelectedIndex = 1
-            Dim nnd As ComboBox = Ctl(form, "ComboBox_NND")
-            Assert.Equal({"20", "3F"}, {nnd.Items(0), nnd.Items(nnd.Items.Count - 1)})
-            Assert.Equal(32D, DirectCast(Ctl(form, "NumericUpDown_NND"), NumericUpDown).Value)
-            DirectCast(Ctl(form, "TSComboBox_MCU"), ToolStripComboBox).SelectedIndex = 2    ' STM32F2xxxE
-        End Using
+        Dim events As clsEventsCAN = evCAN, start As frmMain = StartForm
+        evCAN = New clsEventsCAN    ' the handlers that Load adds stay with this window
+        arrCAN = Nothing            ' as at the start: Load makes the node table
+        Try
+            Using form As New frmMain
+                ' its settings' Load (the other Load handler asks for the Nina font): Registry.xml's CRIS 1, Power
+                GetType(frmMain).GetMethod("frmMain_Load", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {form, EventArgs.Empty})
+                DirectCast(Ctl(form, "TimerHalfSEC"), Timers.Timer).Stop()
+                Dim cris As ComboBox = Ctl(form, "ComboBox_CRIS"), nnd As ComboBox = Ctl(form, "ComboBox_NND")
+                Dim nud As NumericUpDown = Ctl(form, "NumericUpDown_NND")
+                Dim shown As Func(Of Object()) = Function() {nnd.Items(0), nnd.Items(nnd.Items.Count - 1), nud.Value}
+                Assert.Equal({"20", "3F", 32D}, shown())
+                cris.SelectedIndex = 0
+                cris.SelectedIndex = 1
+                Assert.Equal({"20", "3F", 32D}, shown())
+                DirectCast(Ctl(form, "TSComboBox_MCU"), ToolStripComboBox).SelectedIndex = 2    ' STM32F2xxxE
+            End Using
+        Finally
+            evCAN = events : StartForm = start : hwCAN = Nothing
+        End Try
         Dim db As XDocument = XDocument.Load(IO.Path.Combine(dir, "TBus-5.0.xml"))
         Assert.Equal("STM32F2xxxE", db...<CRIS>.<Element>(1).<CRIS_MCU_name>.Value)
         Assert.Equal({"1", "1", "1", "4", "4", "3", "4", "4"}, db...<NND>.<Element>.<NND_MCU>.Select(Function(x) x.Value).ToArray)
