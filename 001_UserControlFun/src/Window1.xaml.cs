@@ -156,7 +156,11 @@ namespace UserControlFun {
                     // output file. A start past the end is clamped to the last 16-byte record.
                     if (txtBoxAddressFrom.Text.Length > 0 && txtBoxAddressFrom.Visibility == Visibility.Visible)
                     {
-                        _baddr = Int64.Parse(txtBoxAddressFrom.Text, System.Globalization.NumberStyles.HexNumber);
+                        if (!Int64.TryParse(txtBoxAddressFrom.Text, System.Globalization.NumberStyles.HexNumber, null, out _baddr))
+                        {
+                            MessageBox.Show("Неверный адрес", "Ошибка");
+                            return;
+                        }
                         if (_baddr <= filelength)
                         {
                             offs = _baddr;
@@ -171,7 +175,11 @@ namespace UserControlFun {
 
                     if (txtBoxAddressTo.Text.Length > 0 && txtBoxAddressTo.Visibility == Visibility.Visible)
                     {
-                        _baddr = Int64.Parse(txtBoxAddressTo.Text, System.Globalization.NumberStyles.HexNumber);
+                        if (!Int64.TryParse(txtBoxAddressTo.Text, System.Globalization.NumberStyles.HexNumber, null, out _baddr))
+                        {
+                            MessageBox.Show("Неверный адрес", "Ошибка");
+                            return;
+                        }
                         // An end past the file is clamped to the file length, and the box shows
                         // the clamped value.
                         if (_baddr <= filelength)
@@ -591,8 +599,10 @@ namespace UserControlFun {
                 long middle = (left + right) / 2;
                 while (datetmp == new DateTime())
                 {
+                    if (middle < 0) { mbr.Close(); return -1; }
                     mbr.BaseStream.Position = (middle) * mpage;
-                    mbr.BaseStream.Read(arrtmp, 0, mpage);
+                    int nread = mbr.BaseStream.Read(arrtmp, 0, mpage);
+                    System.Array.Clear(arrtmp, nread, mpage - nread);
                     I1 = searchoffsetfromdate(searchedValue);
                     // -1 means the block has no valid time record at or after the target. The
                     // search steps one block back, and dummy counts the steps. The inner loop ends
