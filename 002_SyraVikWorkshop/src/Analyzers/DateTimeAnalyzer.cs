@@ -136,9 +136,9 @@ namespace SyraVik.Workshop.Analyzers
 
                 stream.Read(bytes, 0, 16);
 
-                // This subtracts 32, not 16, so the index it returns is one record before the
-                // record that matched.
-                if (_project.MessageConverter.ConvertPackageToBinaryDateTime(bytes) != 0) return (int)((stream.Position - 32) / 16);
+                // The position has already moved past the record, so 16 is subtracted before
+                // dividing.
+                if (_project.MessageConverter.ConvertPackageToBinaryDateTime(bytes) != 0) return (int)((stream.Position - 16) / 16);
 
                 stream.Position -= 32;
             }
