@@ -121,7 +121,7 @@ namespace SyraVik.Workshop.Analyzers
             // 16-byte records.
             for (int i = 0; i < _fileManager.CountPositionMessages; i += 65536)
             {
-                byte[] data = _fileManager.Read(_fileManager.PositionMessageList[i], _fileManager.PositionMessageList[i] + 65536 <= _fileManager.PositionMessageList[_fileManager.CountPositionMessages - 1] ? 65536 : _fileManager.PositionMessageList[_fileManager.CountPositionMessages - 1] - _fileManager.PositionMessageList[i]);
+                byte[] data = _fileManager.Read(_fileManager.PositionMessageList[i], _fileManager.PositionMessageList[i] + 65536 <= _fileManager.PositionMessageList[_fileManager.CountPositionMessages - 1] + 1 ? 65536 : _fileManager.PositionMessageList[_fileManager.CountPositionMessages - 1] + 1 - _fileManager.PositionMessageList[i]);
                 
                 for (int j = 0; j < data.Length; j += 16)
                 {
