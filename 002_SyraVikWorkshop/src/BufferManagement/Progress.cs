@@ -43,9 +43,9 @@ namespace SyraVik.Workshop.BufferManagement
             _minValue = min;
             _maxValue = max;
             _value = value;
-            // BeginInvoke runs the handlers asynchronously, so Change returns before subscribers
-            // see the values; a delegate with more than one subscriber makes BeginInvoke throw.
-            ProgressChanged?.BeginInvoke(_minValue, _maxValue, _value, null, null);
+            // The handlers run synchronously, so Change returns after subscribers
+            // see the values.
+            ProgressChanged?.Invoke(_minValue, _maxValue, _value);
         }
 
         public void Reset() { Resetted?.Invoke(); }
