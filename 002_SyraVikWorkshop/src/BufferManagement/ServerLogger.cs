@@ -15,6 +15,7 @@ namespace SyraVik.Workshop.BufferManagement
     {
         private Thread _saveThread;
         private ServerLoggerSettings _settings;
+        private readonly object _saveLock = new object();
 
         public event Action<Exception> Error;
 
@@ -46,20 +47,21 @@ namespace SyraVik.Workshop.BufferManagement
         /// </summary>
         protected override void Save()
         {
-            var messages = new List<string>();
-            lock (LogQueue)
+            lock (_saveLock)
             {
-                // The queue is copied and replaced under the lock so writes that come after are
+                var messages = new List<string>();
+                // Entries are taken out of the queue one at a time so writes that come after are
                 // kept for the next save.
-                messages = LogMessages.ToList();
-                Clear();
+                string message;
+                while (LogQueue.TryDequeue(out message))
+                    messages.Add(message);
+                messages.ForEach(x =>
+                {
+                    var buffer = Encoding.UTF8.GetBytes(x);
+                    _settings.Stream.Write(buffer, 0, buffer.Length);
+                });
+                _settings.Stream.Flush();
             }
-            messages.ForEach(x =>
-            {
-                var buffer = Encoding.UTF8.GetBytes(x);
-                _settings.Stream.Write(buffer, 0, buffer.Length);
-            });
-            _settings.Stream.Flush();
         }
 
         private bool CheckFlushQuantity()
