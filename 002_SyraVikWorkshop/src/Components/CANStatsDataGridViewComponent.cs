@@ -16,8 +16,8 @@ namespace SyraVik.Workshop.Components
     {
         #region VARIABLES
 
-        private int _firstIndexReorder;
-        private int _secondIndexReorder;
+        private int _firstIndexReorder = -1;
+        private int _secondIndexReorder = -1;
         private Timer _timer;
         private InterfaceStats.InterfaceStats _interfaceStats;
         private IContainer components = null;
@@ -161,8 +161,7 @@ namespace SyraVik.Workshop.Components
                 _firstIndexReorder = index;
             else
                 _secondIndexReorder = index;
-            // Both indexes begin at 0 and not -1, so the first call after construction fills the
-            // second slot.
+            // Both indexes begin at -1, so the first call after construction fills the first slot.
             if (_firstIndexReorder != -1 && _secondIndexReorder != -1)
             {
                 var temp = _interfaceStats.Settings.Columns[_firstIndexReorder];
