@@ -108,6 +108,7 @@ namespace SyraVik.Workshop.Components
 
         protected override void OnSelectionChanged(EventArgs e)
         {
+            base.OnSelectionChanged(e);
             // Ignored while there is no current cell.
             if(CurrentCell == null) return;
             RowSelectedIndex = SelectedRows.Count == 0 ? -1 : CurrentCell.RowIndex;
