@@ -60,10 +60,12 @@ namespace SyraVik.Workshop.Components
             _startDateTimePicker.Value 
                 = _startDateTimePicker.MinDate
                 = MinDateTime;
+            _startDateTimePicker.MaxDate = MaxDateTime;
 
             _endDateTimePicker.Value
                 = _endDateTimePicker.MaxDate
                 = MaxDateTime;
+            _endDateTimePicker.MinDate = MinDateTime;
         }
 
         /// <summary>
