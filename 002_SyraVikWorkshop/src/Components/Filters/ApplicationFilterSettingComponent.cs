@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.Globalization;
 using System.Windows.Forms;
 using SyraVik.Workshop.Filters;
 
@@ -188,6 +189,9 @@ namespace SyraVik.Workshop.Components.Filters
             _commandFilterMaskedTextBox.Text = ((ApplicationFilter)Filter).EnabledCommand
                 ? ((ApplicationFilter)Filter).Command.ToString(@"X2")
                 : @"XX";
+            // Включение элементов управления фильтра
+            _resetSourceNndFilterButton.Enabled = _sourceNndFilterMaskedTextBox.Enabled = true;
+            _resetCommandFilterButton.Enabled = _commandFilterMaskedTextBox.Enabled = true;
             // Включение обновление компонентов
             _tableLayoutPanel.ResumeLayout();
             // The parameterless ResumeLayout performs any pending layout itself, so no separate
@@ -214,8 +218,8 @@ namespace SyraVik.Workshop.Components.Filters
             _commandFilterMaskedTextBox.Text = @"XX";
             // Выключение элементов управления фильтро
             _resetSourceNndFilterButton.Enabled = _sourceNndFilterMaskedTextBox.Enabled = false;
-            // Both entries and both reset buttons are left disabled after a reset; nothing shown
-            // in this class re-enables them.
+            // Both entries and both reset buttons are left disabled after a reset; SetUI
+            // re-enables them when a filter is loaded.
             _resetCommandFilterButton.Enabled = _commandFilterMaskedTextBox.Enabled = false;
             // Включение обновление компонентов
             _tableLayoutPanel.ResumeLayout();
@@ -268,10 +272,12 @@ namespace SyraVik.Workshop.Components.Filters
             // Если не инициализирован объект фильтрации, то ексайт
             if (Filter == null) return;
             // Если значение не дефолтное, то меняем источник
-            if (_sourceNndFilterMaskedTextBox.Text != @"XX" && _sourceNndFilterMaskedTextBox.Text != @"")
+            byte sourceNnd;
+            if (_sourceNndFilterMaskedTextBox.Text != @"XX" && _sourceNndFilterMaskedTextBox.Text != @"" &&
+                byte.TryParse(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out sourceNnd))
             {
                 ((ApplicationFilter)Filter).EnabledSourceNnd = true;
-                ((ApplicationFilter)Filter).SourceNnd = Convert.ToByte(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+                ((ApplicationFilter)Filter).SourceNnd = sourceNnd;
             }
             // Иначе отключаем фильтрацию по источнику
             else
@@ -289,10 +295,12 @@ namespace SyraVik.Workshop.Components.Filters
             // Если не инициализирован объект фильтрации, то ексайт
             if (Filter == null) return;
             // Если значение не дефолтное, то меняем команду
-            if (_commandFilterMaskedTextBox.Text != @"XX" && _commandFilterMaskedTextBox.Text != @"")
+            byte command;
+            if (_commandFilterMaskedTextBox.Text != @"XX" && _commandFilterMaskedTextBox.Text != @"" &&
+                byte.TryParse(_commandFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out command))
             {
                 ((ApplicationFilter)Filter).EnabledCommand = true;
-                ((ApplicationFilter)Filter).Command = Convert.ToByte(_commandFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+                ((ApplicationFilter)Filter).Command = command;
             }
             // Иначе отключаем фильтрацию по команде
             else
