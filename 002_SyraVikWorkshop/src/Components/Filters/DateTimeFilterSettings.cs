@@ -115,7 +115,7 @@ namespace SyraVik.Workshop.Components.Filters
 			// 
 			// _startDateTimePicker
 			// 
-			_startDateTimePicker.CustomFormat = "hh:mm:ss";
+			_startDateTimePicker.CustomFormat = "dd.MM.yyyy HH:mm:ss";
 			_startDateTimePicker.Dock = System.Windows.Forms.DockStyle.Fill;
 			_startDateTimePicker.Format = System.Windows.Forms.DateTimePickerFormat.Custom;
 			_startDateTimePicker.Name = "StartDateTimePicker";
@@ -141,7 +141,7 @@ namespace SyraVik.Workshop.Components.Filters
 			// 
 			// _endDateTimePicker
 			// 
-			_endDateTimePicker.CustomFormat = "hh:mm:ss";
+			_endDateTimePicker.CustomFormat = "dd.MM.yyyy HH:mm:ss";
 			_endDateTimePicker.Dock = System.Windows.Forms.DockStyle.Fill;
 			_endDateTimePicker.Format = System.Windows.Forms.DateTimePickerFormat.Custom;
 			_endDateTimePicker.Name = "EndDateTimePicker";
