@@ -66,6 +66,15 @@ namespace SyraVik.Workshop.Components.Filters
         }
 
         /// <summary>
+        /// Releases the filter's subscription; ResetUI is not run, so the filter keeps its values.
+        /// </summary>
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing && filter != null) filter.PropertyChanged -= FilterOnPropertyChanged;
+            base.Dispose(disposing);
+        }
+
+        /// <summary>
         /// Обработчик изменения значения свойства фильтра
         /// </summary>
         /// <param name="sender">Объект, в котором происходит изменение значения свойства</param>

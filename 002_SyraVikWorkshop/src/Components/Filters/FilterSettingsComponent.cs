@@ -94,9 +94,9 @@ namespace SyraVik.Workshop.Components.Filters
         private void SetUISpecialSettings()
         {
             SuspendLayout();
-            // A new settings control is made every time; the old one is replaced without Reset, so
-            // it stays subscribed to its filter. A type with no case here keeps the previous
-            // control.
+            // A new settings control is made every time; the old one is disposed once replaced. A
+            // type with no case here keeps the previous control.
+            var previousSettings = _specialFilterSettings;
             switch (Filter.Type)
             {
                 case EFilterType.Application:
@@ -148,6 +148,8 @@ namespace SyraVik.Workshop.Components.Filters
                     _specialSettingsExpander.Content = _specialFilterSettings;
                     break;
             }
+            if (previousSettings != null && previousSettings != _specialFilterSettings)
+                previousSettings.Dispose();
             // Collapsing and expanding again fires ExpandedChanged, which reruns the height
             // calculation for the new content.
             _specialSettingsExpander.IsExpanded = false; _specialSettingsExpander.IsExpanded = true;
