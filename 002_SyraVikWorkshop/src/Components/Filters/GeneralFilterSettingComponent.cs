@@ -467,12 +467,12 @@ namespace SyraVik.Workshop.Components.Filters
         private void AddressTemplateFilterMaskedTextBoxOnTextChanged(object sender, EventArgs e)
         {
             if (Filter == null) return;
-            ((GeneralFilter)Filter).TemplateAddress = Convert.ToUInt32(_addressTemplateFilterMaskedTextBox.Text.Replace(@" ", @""), 16);
+            ((GeneralFilter)Filter).TemplateAddress = _addressTemplateFilterMaskedTextBox.Text.Replace(@" ", @"").Replace(@"_", @"").Length == 0 ? 0 : Convert.ToUInt32(_addressTemplateFilterMaskedTextBox.Text.Replace(@" ", @"").Replace(@"_", @""), 16);
         }
         private void AddressValueFilterMaskedTextBoxOnTextChanged(object sender, EventArgs e)
         {
             if (Filter == null) return;
-            ((GeneralFilter)Filter).ValueAddress = Convert.ToUInt32(_addressValueFilterMaskedTextBox.Text.Replace(@" ", @""), 16);
+            ((GeneralFilter)Filter).ValueAddress = _addressValueFilterMaskedTextBox.Text.Replace(@" ", @"").Replace(@"_", @"").Length == 0 ? 0 : Convert.ToUInt32(_addressValueFilterMaskedTextBox.Text.Replace(@" ", @"").Replace(@"_", @""), 16);
         }
         /// <summary>
         /// ReversBySegments(2) mirrors the transform applied when the value is shown in SetUI.
@@ -480,7 +480,7 @@ namespace SyraVik.Workshop.Components.Filters
         private void DataTemplateFilterMaskedTextBoxOnTextChanged(object sender, EventArgs e)
         {
             if (Filter == null) return;
-            ((GeneralFilter)Filter).TemplateData = Convert.ToUInt64(_dataTemplateFilterMaskedTextBox.Text.Replace(@" ", @"").ReversBySegments(2), 16);
+            ((GeneralFilter)Filter).TemplateData = Convert.ToUInt64(_dataTemplateFilterMaskedTextBox.MaskedTextProvider.ToString(true, false).Replace(_dataTemplateFilterMaskedTextBox.PromptChar, '0').ReversBySegments(2), 16);
         }
         /// <summary>
         /// ReversBySegments(2) mirrors the transform applied when the value is shown in SetUI.
@@ -488,7 +488,7 @@ namespace SyraVik.Workshop.Components.Filters
         private void DataValueFilterMaskedTextBoxOnTextChanged(object sender, EventArgs e)
         {
             if (Filter == null) return;
-            ((GeneralFilter)Filter).ValueData = Convert.ToUInt64(_dataValueFilterMaskedTextBox.Text.Replace(@" ", @"").ReversBySegments(2), 16);
+            ((GeneralFilter)Filter).ValueData = Convert.ToUInt64(_dataValueFilterMaskedTextBox.MaskedTextProvider.ToString(true, false).Replace(_dataValueFilterMaskedTextBox.PromptChar, '0').ReversBySegments(2), 16);
         }
 
         #endregion
