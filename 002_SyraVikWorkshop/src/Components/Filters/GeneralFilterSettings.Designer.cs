@@ -157,8 +157,10 @@ namespace SyraVik.Workshop.Components.Filters
       //Шаблон и значение принимаются только при включённой фильтрации
       if (!_enabledAddressFilterCheckBox.Checked) return;
       
-      ((GeneralFilter)filter).TemplateAddress = Convert.ToUInt32(_addressTemplateFilterMaskedTextBox.Text.Replace(" ", ""), 16);
-      ((GeneralFilter)filter).ValueAddress    = Convert.ToUInt32(_addressValueFilterMaskedTextBox.Text.Replace(" ", ""), 16);
+      ((GeneralFilter)filter).TemplateAddress = string.IsNullOrWhiteSpace(_addressTemplateFilterMaskedTextBox.Text) ? 0 :
+        Convert.ToUInt32(_addressTemplateFilterMaskedTextBox.Text.Replace(" ", ""), 16);
+      ((GeneralFilter)filter).ValueAddress    = string.IsNullOrWhiteSpace(_addressValueFilterMaskedTextBox.Text) ? 0 :
+        Convert.ToUInt32(_addressValueFilterMaskedTextBox.Text.Replace(" ", ""), 16);
     }
 
     /// <summary>
@@ -177,8 +179,10 @@ namespace SyraVik.Workshop.Components.Filters
       //Шаблон и значение принимаются только при включённой фильтрации
       if (!_enabledDataFilterCheckBox.Checked) return;
 
-      ((GeneralFilter)filter).TemplateData = Convert.ToUInt64(StringHelper.ReversBySegments(_dataTemplateFilterMaskedTextBox.Text.Replace(" ", ""), 2), 16);
-      ((GeneralFilter)filter).ValueData    = Convert.ToUInt64(StringHelper.ReversBySegments(_dataValueFilterMaskedTextBox.Text.Replace(" ", ""), 2), 16);
+      ((GeneralFilter)filter).TemplateData = string.IsNullOrWhiteSpace(_dataTemplateFilterMaskedTextBox.Text) ? 0ul :
+        Convert.ToUInt64(StringHelper.ReversBySegments(_dataTemplateFilterMaskedTextBox.Text.Replace(" ", ""), 2), 16);
+      ((GeneralFilter)filter).ValueData    = string.IsNullOrWhiteSpace(_dataValueFilterMaskedTextBox.Text) ? 0ul :
+        Convert.ToUInt64(StringHelper.ReversBySegments(_dataValueFilterMaskedTextBox.Text.Replace(" ", ""), 2), 16);
 
     }
 
