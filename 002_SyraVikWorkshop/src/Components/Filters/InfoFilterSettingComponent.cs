@@ -135,6 +135,7 @@ namespace SyraVik.Workshop.Components.Filters
 		    _sourceNndFilterMaskedTextBox.Text = ((InfoFilter) Filter).EnabledSourceNnd
 				? ((InfoFilter) Filter).SourceNnd.ToString("X2")
 				: "XX";
+		    _sourceNndFilterMaskedTextBox.Enabled = true;
 
 		    _tableLayoutPanel.ResumeLayout();
 		    _infoExpander.ResumeLayout();
@@ -193,7 +194,7 @@ namespace SyraVik.Workshop.Components.Filters
 		/// <summary>
 		/// Keeps the model in step with the box. "XX" and "" disable the filter. Any other text
 		/// enables it and is parsed as base-16 with each 'X' replaced by '0', so "X5" becomes 0x05.
-		/// Non-hex characters make Convert.ToByte throw.
+		/// Text that does not parse as hex disables the filter.
 		/// </summary>
 		private void SourceNndFilterMaskedTextBoxOnTextChanged(object sender, EventArgs e)
 		{
@@ -204,8 +205,15 @@ namespace SyraVik.Workshop.Components.Filters
 
 			if (_sourceNndFilterMaskedTextBox.Text != "XX" && _sourceNndFilterMaskedTextBox.Text != "")
 			{
-				((InfoFilter) Filter).EnabledSourceNnd = true;
-				((InfoFilter) Filter).SourceNnd = Convert.ToByte(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+				try
+				{
+					((InfoFilter) Filter).SourceNnd = Convert.ToByte(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+					((InfoFilter) Filter).EnabledSourceNnd = true;
+				}
+				catch (FormatException)
+				{
+					((InfoFilter) Filter).EnabledSourceNnd = false;
+				}
 			}
 			else
 			{
