@@ -338,6 +338,11 @@ namespace SyraVik.Workshop.Components.Filters
       _targetNndFilterMaskedTextBox.Text                     = ((ObjectFilter)Filter).EnabledTargetNnd ? ((ObjectFilter)Filter).TargetNnd.ToString("X2") : "XX";
       _targetObjectFilterMaskedTextBox.Text = ((ObjectFilter)Filter).EnabledTargetObject ? ((ObjectFilter)Filter).TargetObject.ToString("X2") : "XX";
 
+      _sourceNndFilterMaskedTextBox.Enabled = _resetSourceNndFilterButton.Enabled                 = true;
+      _sourceObjectFilterMaskedTextBox.Enabled = _resetSourceObjectFilterButton.Enabled           = true;
+      _targetNndFilterMaskedTextBox.Enabled = _resetTargetNndFilterButton.Enabled                 = true;
+      _targetObjectFilterMaskedTextBox.Enabled = _resetTargetObjectFilterButton.Enabled         = true;
+
       _tableLayoutPanel.ResumeLayout();
       _objectExpander.ResumeLayout();
       ResumeLayout();
