@@ -88,6 +88,12 @@ namespace SyraVik.Workshop.Components.Filters{
         ? ((ObjectFilter) filter).TargetObject.ToString("X2")
         : "XX";
       //
+      _sourceNndFilterMaskedTextBox.Enabled = _resetSourceNndFilterButton.Enabled = true;
+      _sourceObjectFilterMaskedTextBox.Enabled = _resetSourceObjectFilterButton.Enabled = true;
+
+      _targetNndFilterMaskedTextBox.Enabled = _resetTargetNndFilterButton.Enabled = true;
+      _targetObjectFilterMaskedTextBox.Enabled = _resetTargetObjectFilterButton.Enabled = true;
+      //
       TableLayoutPanel.ResumeLayout(false);
       TableLayoutPanel.PerformLayout();
       ResumeLayout(false);
