@@ -75,7 +75,7 @@ namespace SyraVik.Workshop.Components.Filters
                 Text = "Тип сообщения"
             };
             // Mask "&&" takes exactly two ASCII characters; the text is read as hex only in the
-            // TextChanged handler, so non-hex input reaches Convert.ToByte there.
+            // TextChanged handler, which switches the criterion off for non-hex input.
             _messageTypeFilterMaskedTextBox = new System.Windows.Forms.MaskedTextBox
             {
                 AllowPromptAsInput = true,
@@ -233,7 +233,7 @@ namespace SyraVik.Workshop.Components.Filters
 
         /// <summary>
         /// Turns the field text into the filter's message type criterion; any text other than "XX"
-        /// or empty switches it on.
+        /// or empty that parses as hex switches it on.
         /// </summary>
         private void MessageTypeFilterMaskedTextBoxOnTextChanged(object sender, EventArgs e)
         {
@@ -241,11 +241,14 @@ namespace SyraVik.Workshop.Components.Filters
             if (Filter == null) return;
             // A half-filled field such as "X5" reads as 0x05, since every remaining 'X' is read as
             // '0' before hex parsing.
-            if (_messageTypeFilterMaskedTextBox.Text != "XX" && _messageTypeFilterMaskedTextBox.Text != "")
+            byte messageType;
+            if (_messageTypeFilterMaskedTextBox.Text != "XX" && _messageTypeFilterMaskedTextBox.Text != "" &&
+                byte.TryParse(_messageTypeFilterMaskedTextBox.Text.Replace('X', '0'),
+                    System.Globalization.NumberStyles.AllowHexSpecifier,
+                    System.Globalization.CultureInfo.InvariantCulture, out messageType))
             {
                 ((SystemFilter)Filter).EnabledMessageType = true;
-                ((SystemFilter)Filter).MessageType =
-                    Convert.ToByte(_messageTypeFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+                ((SystemFilter)Filter).MessageType = messageType;
             }
             else { ((SystemFilter)Filter).EnabledMessageType = false; }
         }
