@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 
 using static System.Windows.Forms.AutoSizeMode;
 using static System.Windows.Forms.BorderStyle;
@@ -88,17 +89,18 @@ namespace SyraVik.Workshop.Components.Filters
         }
 
         /// <summary>
-        /// Any text other than "XX" or empty switches message type filtering on; a leftover 'X'
-        /// counts as 0, so "1X" parses as 0x10.
+        /// Any text other than "XX" or empty that parses as hex switches message type filtering on;
+        /// a leftover 'X' counts as 0, so "1X" parses as 0x10.
         /// </summary>
         private void MessageTypeFilterMaskedTextBoxOnTextChanged(object sender, EventArgs e)
         {
             if (filter == null) return;
-            if (_messageTypeFilterMaskedTextBox.Text != "XX" && _messageTypeFilterMaskedTextBox.Text != "")
+            byte messageType;
+            if (_messageTypeFilterMaskedTextBox.Text != "XX" && _messageTypeFilterMaskedTextBox.Text != "" &&
+                byte.TryParse(_messageTypeFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out messageType))
             {
                 ((SystemFilter)filter).EnabledMessageType = true;
-                ((SystemFilter)filter).MessageType =
-                    Convert.ToByte(_messageTypeFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+                ((SystemFilter)filter).MessageType = messageType;
             }
             else { ((SystemFilter)filter).EnabledMessageType = false; }
         }
@@ -113,11 +115,12 @@ namespace SyraVik.Workshop.Components.Filters
         private void SourceNndFilterMaskedTextBoxOnTextChanged(object sender, EventArgs e)
         {
             if (filter == null) return;
-            if (_sourceNndFilterMaskedTextBox.Text != "XX" && _sourceNndFilterMaskedTextBox.Text != "")
+            byte sourceNnd;
+            if (_sourceNndFilterMaskedTextBox.Text != "XX" && _sourceNndFilterMaskedTextBox.Text != "" &&
+                byte.TryParse(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out sourceNnd))
             {
                 ((SystemFilter)filter).EnabledSourceNnd = true;
-                ((SystemFilter)filter).SourceNnd =
-                    Convert.ToByte(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+                ((SystemFilter)filter).SourceNnd = sourceNnd;
             }
             else { ((SystemFilter)filter).EnabledSourceNnd = false; }
         }
