@@ -131,7 +131,7 @@ namespace SyraVik.Workshop.Components
                 if (_log.IndexList.Count - e.ItemIndex - 1 >= 0)
                     FillListViewItem(item, _log.IndexList[_log.IndexList.Count - e.ItemIndex - 1]);
             }
-            else if (_log.IndexList.Count - e.ItemIndex >= 0)
+            else if (_log.IndexList.Count - e.ItemIndex > 0)
                 FillListViewItem(item, _log.IndexList[e.ItemIndex]);
 
             e.Item = item;
