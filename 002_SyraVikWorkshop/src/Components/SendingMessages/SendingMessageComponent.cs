@@ -73,6 +73,8 @@ namespace SyraVik.Workshop.Components.SendingMessages
 			if (_message != null)
 				_message.PropertyChanged -= MessageOnPropertyChanged;
 
+			_message = null;
+
 			ResetUI();
 		}
 
@@ -129,6 +131,8 @@ namespace SyraVik.Workshop.Components.SendingMessages
 		{
 			SuspendLayout();
 
+			Enabled = true;
+
 			// X8 gives 8 hex digits to fill the 4-pair mask, e.g. Id 0x1A2 shows as "00 00 01 A2".
 			_identifierSendingMessageMaskedTextBox.Text                          = _message.Id.ToString("X8");
 			_dataSendingMessageMaskedTextBox.Text                                = _message.Data.ToString("X16");
@@ -161,7 +165,10 @@ namespace SyraVik.Workshop.Components.SendingMessages
 				return;
 
 			// Mask spaces are removed before parsing as base 16; a partly filled mask leaves
-			// prompt characters that this parse cannot read.
+			// prompt characters that this parse cannot read, so it is skipped until complete.
+			if (!_dataSendingMessageMaskedTextBox.MaskCompleted)
+				return;
+
 			_message.Data = Convert.ToUInt64(_dataSendingMessageMaskedTextBox.Text.Replace(" ", ""), 16);
 		}
 
@@ -184,6 +191,9 @@ namespace SyraVik.Workshop.Components.SendingMessages
 		private void IdentifierSendingMessageMaskedTextBoxOnTextChanged(Object sender, EventArgs e)
 		{
 			if (_message == null)
+				return;
+
+			if (!_identifierSendingMessageMaskedTextBox.MaskCompleted)
 				return;
 
 			_message.Id = Convert.ToUInt32(_identifierSendingMessageMaskedTextBox.Text.Replace(" ", ""), 16);
