@@ -75,8 +75,6 @@ namespace SyraVik.Workshop.Components
             if (SeparatorPanel == null)
             {
                 SeparatorPanel = new Panel { Cursor = Cursors.SizeWE };
-                SeparatorPanel.MouseDown += SeparatorPanelOnMouseDown;
-                SeparatorPanel.MouseUp += SeparatorPanelOnMouseUp;
                 Controls.Add(SeparatorPanel, columnIndex, 0);
             }
             else
