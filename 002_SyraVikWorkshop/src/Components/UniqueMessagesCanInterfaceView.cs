@@ -103,7 +103,8 @@ namespace SyraVik.Workshop.Components
 
         private void Fill(bool clear = false)
         {
-            if (clear) Rows.Clear();
+            // Without an Identifier column rows can't be matched to messages, so they are rebuilt.
+            if (clear || !Columns.Contains("Identifier")) Rows.Clear();
             
             if (_canInterface.UniqueMessages == null) return;
             foreach (var item in _canInterface.UniqueMessages)
@@ -124,7 +125,7 @@ namespace SyraVik.Workshop.Components
                 if (SettingsManager.Settings.UniqueMessagesCanInterfacesSettings.ControlGridColumnsCustomized[indexColumn].Name == "Identifier")
                     break;
             
-            for (var i = 0; i < RowCount; i++)
+            for (var i = 0; indexColumn < ColumnCount && i < RowCount; i++)
                 if (this[indexColumn, i].Value.ToString() != row[indexColumn]) continue;
                 else
                 {
