@@ -87,6 +87,7 @@ namespace SyraVik.Workshop.Files
             // Clear runs after the new path is set? No: Clear runs before opening, so it truncates
             // the current output stream and empties both position lists.
             _inputStream?.Close();
+            _inputStream = null;
             Clear();
             _path = path;
             _inputStream = new FileStream(_path, FileMode.Open);
@@ -170,11 +171,11 @@ namespace SyraVik.Workshop.Files
                 lock (_positionMessageSyncContext)
                     _positionMessageList = dialog.Current.GetConfirmed(_inputStream).ToList();
 
+                // Reads go to the loaded file from now on; ServerOnStarted switches them back to the
+                // output stream.
+                _currentStream = _inputStream;
                 Loaded?.Invoke(true);
             }
-            // Reads go to the loaded file from now on; ServerOnStarted switches them back to the
-            // output stream.
-            _currentStream = _inputStream;
         }
 
         /// <summary>
