@@ -336,9 +336,11 @@ namespace SyraVik.Workshop.Filters
             }
             else
             {
-                // In append mode the enabled list is not rebuilt, so enabled filters loaded from
-                // the file stay out of it until an Enabled change.
+                // In append mode the enabled list is rebuilt, so enabled filters loaded from
+                // the file join it at once.
                 _filters.AddRange(list);
+                GetEnabledFilters();
+                EnabledFiltersChanged?.Invoke();
                 Update?.Invoke();
             }
 
