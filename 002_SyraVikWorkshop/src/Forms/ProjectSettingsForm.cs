@@ -88,7 +88,11 @@ namespace SyraVik.Workshop.Forms
                     args.Handled = true;
             };
             // The selected index is stored as the interface number, so it stays zero-based.
-            TimeInterfaceComboBox.SelectedIndexChanged += (sender, args) => TimeInterface = (byte)TimeInterfaceComboBox.SelectedIndex;
+            TimeInterfaceComboBox.SelectedIndexChanged += (sender, args) =>
+            {
+                if (TimeInterfaceComboBox.SelectedIndex >= 0)
+                    TimeInterface = (byte)TimeInterfaceComboBox.SelectedIndex;
+            };
 
             OpenCANInterfaceCollectionSettingsButton.Click += (sender, args) =>
             {
