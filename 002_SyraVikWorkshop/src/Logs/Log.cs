@@ -155,12 +155,12 @@ namespace SyraVik.Workshop.Logs
                 averageIndex = 0,
                 foundIndex = 0;
             // Binary search for the last range whose start offset is at most positionInList.
-            // Ranges [10..12],[20..24] give offsets 0,3; row 4 gives 4 - 3 + 20 = 24.
+            // Ranges [10..12],[20..24] give offsets 0,3; row 4 gives 4 - 3 + 20 = 21.
             while (true)
             {
                 if (finishIndex - startIndex == 1)
                 {
-                    foundIndex = _sumRangesList[startIndex] <= positionInList ? startIndex : finishIndex;
+                    foundIndex = _sumRangesList[finishIndex] <= positionInList ? finishIndex : startIndex;
                     break;
                 }
                 averageIndex = startIndex + (finishIndex - startIndex) / 2;
