@@ -194,13 +194,16 @@ namespace SyraVik.Workshop.Managers
             // добавить ranges
             foreach (var range in positionRanges)
             {
-                // The second argument of GetRange is a count, yet range.End is passed here, while
-                // SaveToCan passes End - Start + 1.
-                repository.AddRange(Repository.GetRange(range.Start, range.End));
+                // The second argument of GetRange is a count, so End - Start + 1 is passed here,
+                // as in SaveToCan.
+                repository.AddRange(Repository.GetRange(range.Start, range.End - range.Start + 1));
 
                 // Увеличение прогресса на 1
                 _project.Progress.ChangeValue(_project.Progress.Value + 1);
             }
+
+            // Disposing closes the file stream so the output is flushed.
+            repository.Dispose();
 
             // This overload resets progress itself; the dialog path does not.
             _project.Progress.Reset();
