@@ -14,7 +14,7 @@ namespace SyraVik.Workshop
 
         public void AddTab(string projectName)
         {
-            this.TabPages.Add(new TabPage());
+            this.TabPages.Add(new TabPage(projectName));
         }
 
         public void DeleteTab()
