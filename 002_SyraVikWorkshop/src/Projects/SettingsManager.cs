@@ -46,6 +46,7 @@ namespace SyraVik.Workshop.Projects
             get
             {
                 if (_settings == null)
+                {
                     if (File.Exists(Path))
                     {
                         try
@@ -69,6 +70,9 @@ namespace SyraVik.Workshop.Projects
                         XmlManager.Save(Path, _settings);
                         File.SetAttributes(Path, FileAttributes.Hidden);
                     }
+
+                    _settings.PropertyChanged += SettingsOnPropertyChanged;
+                }
 
                 return _settings;
             }
