@@ -112,34 +112,36 @@ namespace SyraVik.Workshop.Repositories
 
         /// <summary>
         /// Walks upward with wrap-around from the number after the one given; for 255 it checks 0
-        /// first. The loop ends on reaching 255, so the result can be a used number.
+        /// first. The loop ends on returning to the given number, which is returned only when every number is used.
         /// </summary>
         public byte GetNextAvailableNumber(byte number)
         {
+            var start = number;
             do
             {
                 number = (byte) (number == 255 ? 0 : number + 1);
 
                 if (!ContainsByKey(number))
                     break;
-            } while (number < 255);
+            } while (number != start);
 
             return number;
         }
 
         /// <summary>
         /// Walks downward with wrap-around; for 0 it checks 255 first, and the loop ends on
-        /// reaching 0.
+        /// returning to the given number.
         /// </summary>
         public byte GetPreviousAvailableNumber(byte number)
         {
+            var start = number;
             do
             {
                 number = (byte) (number == 0 ? 255 : number - 1);
 
                 if (!ContainsByKey(number))
                     break;
-            } while (number > 0);
+            } while (number != start);
 
             return number;
         }
