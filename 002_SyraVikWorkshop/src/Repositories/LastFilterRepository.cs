@@ -30,12 +30,12 @@ namespace SyraVik.Workshop.Repositories
 
             if (!ContainsByKey(entity))
             {
-                // At the cap of ten, the tenth entry is dropped before the new path is appended,
-                // so the count never exceeds ten.
+                // At the cap of ten, the tenth (oldest) entry is dropped before the new path is put
+                // first, so the count never exceeds ten.
                 if (Settings.Default.LastFilters.Count == 10)
                     Settings.Default.LastFilters.RemoveAt(9);
 
-                Settings.Default.LastFilters.Add(entity);
+                Settings.Default.LastFilters.Insert(0, entity);
             }
 
             // Saves on every call, so the folder change persists even for a duplicate.
