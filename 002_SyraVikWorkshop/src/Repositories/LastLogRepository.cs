@@ -31,12 +31,12 @@ namespace SyraVik.Workshop.Repositories
 
             if (!Settings.Default.LastLogs.Contains(entity))
             {
-                // At ten entries, index 9 is removed before the new path is appended, so the list
-                // stays at ten.
+                // At ten entries, index 9 (the oldest) is removed before the new path is put first, so
+                // the list stays at ten.
                 if (Settings.Default.LastLogs.Count == 10)
                     Settings.Default.LastLogs.RemoveAt(9);
 
-                Settings.Default.LastLogs.Add(entity);
+                Settings.Default.LastLogs.Insert(0, entity);
             }
 
             // Settings are persisted on every add, including duplicates.
