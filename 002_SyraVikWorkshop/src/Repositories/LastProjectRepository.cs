@@ -30,12 +30,12 @@ namespace SyraVik.Workshop.Repositories
 
             if (!ContainsByKey(entity))
             {
-                // With ten entries, index 9 is removed, then the path is appended; the list never
-                // grows past ten.
+                // With ten entries, index 9 (the oldest) is removed, then the path is put first; the
+                // list never grows past ten.
                 if (Settings.Default.LastProjects.Count == 10)
                     Settings.Default.LastProjects.RemoveAt(9);
 
-                Settings.Default.LastProjects.Add(entity);
+                Settings.Default.LastProjects.Insert(0, entity);
             }
 
             // Saves on every call so the folder is kept.
