@@ -112,7 +112,8 @@ namespace SyraVik.Workshop.Servers
         /// </summary>
         public void AddSend(SendMessage message)
         {
-            _sendBuffer.AddRange(_project.MessageConverter.ConvertSendingMessageToByteArray(message));
+            lock (_sendSyncContext)
+                _sendBuffer.AddRange(_project.MessageConverter.ConvertSendingMessageToByteArray(message));
             _sendAutoResetEvent.Set();
         }
 
@@ -144,16 +145,19 @@ namespace SyraVik.Workshop.Servers
         public void Start() => _server.Start();
 
         /// <summary>
-        /// Requires an accepted session; the handlers are detached before stopping so the closing
+        /// With an accepted session, the handlers are detached before stopping so the closing
         /// session raises no more events here.
         /// </summary>
         public void Stop()
         {
-            _session.Received -= SessionOnReceived;
-            _session.Sended -= SessionOnSended;
-            _session.CommunicationError -= SessionOnCommunicationError;
+            if (_session != null)
+            {
+                _session.Received -= SessionOnReceived;
+                _session.Sended -= SessionOnSended;
+                _session.CommunicationError -= SessionOnCommunicationError;
 
-            _session.Stop();
+                _session.Stop();
+            }
 
             _server.Stop();
         }
