@@ -29,13 +29,13 @@ namespace SyraVik.Workshop.Settings
         }
 
         /// <summary>
-        /// Requires the source FontSettings to be non-null; a default-constructed instance has
+        /// The source FontSettings may be null; a default-constructed instance has
         /// none. The grid visibility flag is not copied.
         /// </summary>
         public LogSettings1(LogSettings1 settings)
         {
             BackgroundColor = settings.BackgroundColor;
-            FontSettings = (FontSettings) settings.FontSettings.Clone();
+            FontSettings = (FontSettings) settings.FontSettings?.Clone();
             ForegroundColor = settings.ForegroundColor;
             Inherit = settings.Inherit;
             RefreshPeriod = settings.RefreshPeriod;
