@@ -84,19 +84,21 @@ namespace SyraVik.Workshop.Settings
             // one and not the object Create built.
             using (var fileStream = new FileStream(_path, FileMode.Open))
                 _settings = (Settings) _formatter.Deserialize(fileStream);
+            InitEvents();
         }
 
         public static void Save()
         {
             // The file is stored hidden, and a hidden file cannot be opened with FileMode.Create,
             // so its attributes are reset before writing.
+            // Goes through the property, so if nothing is loaded yet this loads or creates the
+            // file first.
+            var settings = Settings;
             if (File.Exists(_path))
                 File.SetAttributes(_path, FileAttributes.Normal);
             using (var fileStream = new FileStream(_path, FileMode.Create, FileAccess.ReadWrite))
             {
-                // Goes through the property, so if nothing is loaded yet this loads or creates the
-                // file first.
-                _formatter.Serialize(fileStream, Settings);
+                _formatter.Serialize(fileStream, settings);
             }
 
             File.SetAttributes(_path, FileAttributes.Hidden);
