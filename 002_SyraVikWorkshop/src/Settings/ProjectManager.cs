@@ -34,18 +34,22 @@ namespace SyraVik.Workshop.Settings
 
         public static void Save(string path, ProjectSettings settings)
         {
-            using (var fileStream = new FileStream(path, FileMode.Create, FileAccess.ReadWrite))
+            using (var buffer = new MemoryStream())
             {
-                // Serialization errors are only shown to the user; FileMode.Create has already
-                // emptied the file by then.
+                // Serialization errors are shown to the user and passed on to the caller; the
+                // project is serialized to memory first, so the file is left untouched then.
                 try
                 {
-                    _formatter.Serialize(fileStream, settings);
+                    _formatter.Serialize(buffer, settings);
                 }
                 catch (Exception ex)
                 {
                     MessageBox.Show(ex.Message + "\n" + ex.StackTrace);
+                    throw;
                 }
+
+                using (var fileStream = new FileStream(path, FileMode.Create, FileAccess.ReadWrite))
+                    buffer.WriteTo(fileStream);
             }
         }
 
