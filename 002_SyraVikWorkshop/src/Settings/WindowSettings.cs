@@ -27,7 +27,7 @@ namespace SyraVik.Workshop.Settings
         }
 
         /// <summary>
-        /// Name and UserName can only be set here. They identify the window and its display title.
+        /// Name and UserName can only be set through the constructors. They identify the window and its display title.
         /// </summary>
         public WindowSettings(string name, string userName)
         {
@@ -36,11 +36,12 @@ namespace SyraVik.Workshop.Settings
         }
 
         /// <summary>
-        /// Copies geometry and the save flags only. Name and UserName are not copied, so the clone
-        /// has both null.
+        /// Copies Name, UserName, geometry and the save flags.
         /// </summary>
         public WindowSettings(WindowSettings settings)
         {
+            Name = settings.Name;
+            UserName = settings.UserName;
             Position = settings.Position;
             SavePosition = settings.SavePosition;
             SaveSize = settings.SaveSize;
