@@ -45,7 +45,7 @@ namespace SyraVik.Workshop.Units
                 var result = new byte[16];
                 // Absolute indices are shifted by StartIndex, and each read copies 16 bytes into a
                 // new array.
-                Array.Copy(_cache, index - StartIndex, result, 0, 16);
+                Array.Copy(_cache, (index - StartIndex) * 16, result, 0, 16);
                 return result;
             }
         }
