@@ -107,7 +107,8 @@ namespace SyraVik.Workshop.Units
             }
         }
 
-        public byte[] Message { get; set; }
+        [System.Xml.Serialization.XmlIgnore]
+        public byte[] Message { get => _message; set => _message = value; }
 
         public event PropertyChangedEventHandler PropertyChanged;
 
