@@ -583,7 +583,7 @@ namespace SyraVik.Workshop.Views
             tableLayoutPanel1.ColumnCount = 2;
             tableLayoutPanel1.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100F));
             tableLayoutPanel1.ColumnStyles.Add(new ColumnStyle(SizeType.Absolute, 200F));
-            tableLayoutPanel1.Controls.Add(SettingsPanel, 0, 0);
+            tableLayoutPanel1.Controls.Add(SettingsPanel, 1, 0);
             tableLayoutPanel1.Controls.Add(FilterTableLayoutPanel, 0, 0);
             tableLayoutPanel1.Dock = DockStyle.Fill;
             tableLayoutPanel1.Location = new Point(0, 24);
