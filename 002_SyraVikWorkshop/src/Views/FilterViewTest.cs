@@ -32,8 +32,8 @@ namespace SyraVik.Workshop.Views
                 // Pinning restores the remembered width; unpinning collapses column 2 to 0 at
                 // once, not waiting for the next selection reset.
                 _tableLayoutPanelWithSeparator.ColumnStyles[2].Width = value
-                    ? _percentWidthFilterSettingsPanel
-                    : 0.0f;
+                    ? 0.0f
+                    : _percentWidthFilterSettingsPanel;
             }
         }
         
