@@ -19,12 +19,11 @@ namespace SyraVik.Workshop.Views
                     value
                         ? Properties.Resources.UnpushPin16x16
                         : Properties.Resources.PushPin16x16;
-                // Turning auto-hide on restores the last saved width of column 2, and turning it
-                // off collapses the column to 0. A panel collapsed while hidden therefore comes
+                // Turning auto-hide on collapses column 2 when nothing is selected, and turning it
+                // off restores the last saved width. A panel collapsed while hidden therefore comes
                 // back when the pin is toggled.
-                _tableLayoutPanelWithSeparator.ColumnStyles[2].Width = value
-                    ? _percentWidthFilterSettingsPanel
-                    : 0;
+                if (value && _sendMessagesDataGridView.RowSelectedIndex == -1) HideSettingsPanel();
+                else ShowSettingsPanel();
             }
         }
         private bool _autoHideSettingsPanel;
@@ -66,8 +65,9 @@ namespace SyraVik.Workshop.Views
         {
             // The current width is saved before collapsing, so ShowSettingsPanel can restore a
             // width the user dragged. It is saved even when auto-hide is off, so the saved value
-            // tracks the live column.
-            _percentWidthFilterSettingsPanel = _tableLayoutPanelWithSeparator.ColumnStyles[2].Width;
+            // tracks the live column. A collapsed width of 0 is not saved.
+            if (_tableLayoutPanelWithSeparator.ColumnStyles[2].Width > 0)
+                _percentWidthFilterSettingsPanel = _tableLayoutPanelWithSeparator.ColumnStyles[2].Width;
             if (AutoHideSettingsPanel) _tableLayoutPanelWithSeparator.ColumnStyles[2].Width = 0;
         }
 
