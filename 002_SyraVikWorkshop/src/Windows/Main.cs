@@ -16,7 +16,7 @@ namespace SyraVik.Workshop.Windows
         /// Looks the project up by the selected tab's Text, which CreateTab sets to the project
         /// name, so tab text and project name must stay equal.
         /// </summary>
-        public Project CurrentProject => ProjectManager.GetProject(ProjectsTabControl.SelectedTab.Text);
+        public Project CurrentProject => ProjectsTabControl.SelectedTab == null ? null : ProjectManager.GetProject(ProjectsTabControl.SelectedTab.Text);
         private Workshop.Settings.Settings _settingsView;
 
         public Main()
@@ -168,9 +168,11 @@ namespace SyraVik.Workshop.Windows
 
         private Project CreateProject()
         {
-            // The default name comes from the current tab count, e.g. with 2 tabs open the new
-            // project is "Project 3".
-            var project = new Project("Project " + (ProjectsTabControl.TabPages.Count + 1));
+            // The default name starts from the current tab count, e.g. with 2 tabs open the new
+            // project is "Project 3", and skips names already in use.
+            var number = ProjectsTabControl.TabPages.Count + 1;
+            while (ProjectsTabControl.TabPages.ContainsKey("Project " + number)) number++;
+            var project = new Project("Project " + number);
             AddProject(project);
             return project;
         }
@@ -231,6 +233,7 @@ namespace SyraVik.Workshop.Windows
             // The project is captured before the tab is closed, since CurrentProject reads the
             // selected tab and would no longer find it afterwards.
             var project = CurrentProject;
+            if (project == null) return;
             RemoveProjectDropDownItem(project.Name);
             CloseSelectedTab();
             ProjectManager.RemoveProject(project);
@@ -265,6 +268,7 @@ namespace SyraVik.Workshop.Windows
 
         private void SaveLog()
         {
+            if (CurrentProject == null) return;
             using (var sfd = SaveFileDialogManager.SaveFileDialogs[Properties.Resources.ExtensionCan])
             {
                 sfd.InitialDirectory = Properties.Settings.Default.LogPath;
