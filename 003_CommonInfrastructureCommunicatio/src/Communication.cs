@@ -1,5 +1,6 @@
 using System;
 using System.Net.Sockets;
+using System.Threading.Tasks;
 
 namespace CommonInfrastructure.Communication.Sockets
 {
@@ -37,7 +38,10 @@ namespace CommonInfrastructure.Communication.Sockets
         /// </summary>
         protected void OnCommunicationError(SocketException exception)
         {
-            CommunicationError?.BeginInvoke(Socket, exception, null, null);
+            var handler = CommunicationError;
+            var socket = Socket;
+            if (handler != null)
+                Task.Run(() => handler(socket, exception));
         }
 
         public abstract void Start();
