@@ -102,16 +102,17 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp.Send
             while (true)
             {
                 _manualResetEventSlim.Wait();
-                var data = PackageSize > 0
-                    ? _data.Count >= PackageSize
-                        ? _data.GetRange(0, PackageSize)
-                        : _data.GetRange(0, _data.Count)
-                    : _data.GetRange(0, _data.Count > Socket.SendBufferSize ? Socket.SendBufferSize : _data.Count);
+                List<byte> data;
 
                 lock (SyncRoot)
                 {
                     if (!Socket.Connected)
                         return;
+                    data = PackageSize > 0
+                        ? _data.Count >= PackageSize
+                            ? _data.GetRange(0, PackageSize)
+                            : _data.GetRange(0, _data.Count)
+                        : _data.GetRange(0, _data.Count > Socket.SendBufferSize ? Socket.SendBufferSize : _data.Count);
                     Send(data.ToArray());
                 }
 
