@@ -64,7 +64,19 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp
         /// </summary>
         public void Start()
         {
-            _clientThread = new Thread(Open);
+            _clientThread = new Thread(() =>
+            {
+                try
+                {
+                    Open();
+                }
+                catch (SocketException)
+                {
+                }
+                catch (ObjectDisposedException)
+                {
+                }
+            });
 
             _clientThread.Start();
         }
@@ -75,7 +87,16 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp
         /// </summary>
         public void Stop()
         {
-            Socket.Shutdown(SocketShutdown.Both);
+            try
+            {
+                Socket?.Shutdown(SocketShutdown.Both);
+            }
+            catch (SocketException)
+            {
+            }
+            catch (ObjectDisposedException)
+            {
+            }
             Socket?.Close();
 
             if (_clientThread == null)
