@@ -20,6 +20,9 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp.Units
 
         protected override TcpReceiveCommunication CreateTcpClientCommunicator(Socket socket, int packageSize = 0)
         {
+            if (_receiveTimeout > 0)
+                socket.ReceiveTimeout = _receiveTimeout;
+
             var communicator = new TcpReceiveCommunication(socket, packageSize);
 
             return communicator;
