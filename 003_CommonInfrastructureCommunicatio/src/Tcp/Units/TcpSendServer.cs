@@ -19,6 +19,8 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp.Units
 
         protected override TcpSendCommunication CreateTcpClientCommunicator(Socket socket, int packageSize = 0)
         {
+            if (_sendTimeout > 0)
+                socket.SendTimeout = _sendTimeout;
             var communicator = new TcpSendCommunication(socket, packageSize);
 
             return communicator;
