@@ -81,7 +81,7 @@ namespace CommonInfrastructure.Common.Helpers
             result[0] = (byte)(result[0] >> (start % 8));
 
             //Усекаем лишнии биты с конца
-            result[result.Length - 1] &= (byte)((2 << ((count - (count / 8) * 8)) - 1));
+            result[result.Length - 1] &= (byte)((count - (count / 8) * 8) == 0 ? 0xFF : (1 << (count - (count / 8) * 8)) - 1);
             return result;
         }
 
