@@ -22,8 +22,10 @@ namespace CommonInfrastructure.Common.Helpers
                 Swap(array, i, i + count);
             }
 
-            // Clears the vacated start slot. start must be a valid index even when nothing moved.
+            // Clears the vacated slots from start. start must be a valid index even when nothing moved.
             array[start] = default;
+            for (int i = start + 1; i < start + count && i < array.Length; i++)
+                array[i] = default;
         }
 
         public static void Swap<T>(T[] array, int index1, int index2)
