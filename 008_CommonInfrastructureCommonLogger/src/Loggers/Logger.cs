@@ -39,13 +39,14 @@ namespace CommonInfrastructure.Common.Loggers.Loggers
         ~Logger() => ReleaseUnmanagedResources();
 
         /// <summary>
-        /// Drops the queue without calling Save, so still-queued messages are discarded;
+        /// Drops the queue without calling Save; Dispose saves before it, the finalizer does not.
         /// LogMessages must not be read afterwards.
         /// </summary>
         private void ReleaseUnmanagedResources() => LogQueue = null;
 
         public void Dispose()
         {
+            Save();
             ReleaseUnmanagedResources();
             // Dispose has already released the queue, so the finalizer is skipped.
             GC.SuppressFinalize(this);
