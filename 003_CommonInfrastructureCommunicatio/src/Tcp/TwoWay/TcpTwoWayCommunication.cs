@@ -69,10 +69,13 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp.TwoWay
             if (data.Length == 0)
                 return;
 
-            _sendingBuffer.AddRange(data);
+            lock (SyncRoot)
+            {
+                _sendingBuffer.AddRange(data);
 
-            if (_sendingBuffer.Count >= SendPackageSize)
-                _sendManualResetEventSlim.Set();
+                if (_sendingBuffer.Count >= SendPackageSize)
+                    _sendManualResetEventSlim.Set();
+            }
         }
 
         /// <summary>
@@ -167,19 +170,22 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp.TwoWay
 
                     // Sends one package per loop. The event stays set while at least a full
                     // package remains, so the loop runs again without a new Enqueue.
-                    if (SendPackageSize > 0)
+                    lock (SyncRoot)
                     {
-                        data = _sendingBuffer.GetRange(0, SendPackageSize).ToArray();
-                        _sendingBuffer.RemoveRange(0, SendPackageSize);
+                        if (SendPackageSize > 0)
+                        {
+                            data = _sendingBuffer.GetRange(0, SendPackageSize).ToArray();
+                            _sendingBuffer.RemoveRange(0, SendPackageSize);
 
-                        if (_sendingBuffer.Count < SendPackageSize)
+                            if (_sendingBuffer.Count < SendPackageSize)
+                                _sendManualResetEventSlim.Reset();
+                        }
+                        else
+                        {
+                            data = _sendingBuffer.ToArray();
+                            _sendingBuffer.Clear();
                             _sendManualResetEventSlim.Reset();
-                    }
-                    else
-                    {
-                        data = _sendingBuffer.ToArray();
-                        _sendingBuffer.Clear();
-                        _sendManualResetEventSlim.Reset();
+                        }
                     }
 
                     Send(data);
