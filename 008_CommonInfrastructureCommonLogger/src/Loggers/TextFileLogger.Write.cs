@@ -10,6 +10,7 @@ namespace CommonInfrastructure.Common.Loggers.Loggers
     public sealed partial class TextFileLogger
     {
         private readonly int _flushQuantity = new DefaultLoggerSettings().FlushQuantity;
+        private readonly object _saveLock = new object();
 
         public TextFileLogger() : this(new TextFileLoggerSettings()) { }
 
@@ -35,25 +36,27 @@ namespace CommonInfrastructure.Common.Loggers.Loggers
 
         protected override void Save()
         {
-            List<string> messages;
-            lock (LogQueue)
+            lock (_saveLock)
             {
-                messages = LogMessages.ToList();
-                LogQueue = new ConcurrentQueue<string>();
-            }
+                // Dequeued one by one, so a message written meanwhile waits for the next save.
+                var messages = new List<string>();
+                string queued;
+                while (LogQueue.TryDequeue(out queued))
+                    messages.Add(queued);
 
-            try
-            {
-                foreach (var message in messages)
+                try
                 {
-                    var buffer = Encoding.UTF8.GetBytes(message + Environment.NewLine);
-                    _settings.Stream.Write(buffer, 0, buffer.Length);
+                    foreach (var message in messages)
+                    {
+                        var buffer = Encoding.UTF8.GetBytes(message + Environment.NewLine);
+                        _settings.Stream.Write(buffer, 0, buffer.Length);
+                    }
+                    _settings.Stream.Flush();
                 }
-                _settings.Stream.Flush();
-            }
-            catch (Exception exception)
-            {
-                Error?.Invoke(exception);
+                catch (Exception exception)
+                {
+                    Error?.Invoke(exception);
+                }
             }
         }
     }
