@@ -189,6 +189,22 @@ namespace SyraVik.Workshop.Tests.Workshop
         }
 
         [Fact]
+        public void SavedFilteredLogHoldsTheShownRecordsOnce()
+        {
+            var (main, project, _) = Loaded("_allRadioButton");
+            project.FilterManager.CreateFilter(EFilterType.System);
+            project.FilterManager.Repository.Get().Single().Enabled = true;
+            var path = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".CAN");
+
+            AnswerFileWindow("_allRadioButton");
+            project.FileManager.Save(path);
+
+            var log = File.ReadAllBytes(((FileStream) project.FileManager.Repository.Stream).Name);
+            Assert.Equal(log.Skip(16).Take(16).Concat(log.Skip(96).Take(16)), File.ReadAllBytes(path));
+            main.Dispose();
+        }
+
+        [Fact]
         public void ClearEmptiesTheFileTheTablesAndTheLogList()
         {
             var (main, project, view) = NewProject();
