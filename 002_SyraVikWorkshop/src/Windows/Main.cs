@@ -212,6 +212,7 @@ namespace SyraVik.Workshop.Windows
 
         private void SaveProject()
         {
+            if (CurrentProject == null) return;
             using (var sfd = SaveFileDialogManager.SaveFileDialogs[Properties.Resources.ExtensionProject])
             {
                 sfd.InitialDirectory = Properties.Settings.Default.ProjectPath;
