@@ -64,11 +64,12 @@ namespace SyraVik.Workshop.Projects
 
         public static void SaveSettings(string path, ProjectSettings settings)
         {
-            // FileMode.Create truncates an existing file, so a failed serialize leaves it partly
-            // written.
-            using (var fs = new FileStream(path, FileMode.Create))
+            // Serialized to memory first, so a failed serialize leaves an existing file untouched.
+            using (var buffer = new MemoryStream())
             {
-                _formatter.Serialize(fs, settings);
+                _formatter.Serialize(buffer, settings);
+                using (var fs = new FileStream(path, FileMode.Create))
+                    buffer.WriteTo(fs);
             }
         }
     }
