@@ -54,5 +54,34 @@ namespace SyraVik.Workshop.Tests.Workshop
                 Assert.Equal(Field<Projects.Project>(view, "_project").Settings.CanInterfaces.Length, controls.OfType<UniqueMessagesCanInterfaceView>().Count());
             }
         }
+
+        [Fact]
+        public void CloseWithNoProjectOpenDoesNothing()
+        {
+            using (var main = new Main())
+            {
+                main.Show();
+                Click(main, "CloseMenuToolStripMenuItem_Click");
+
+                Assert.Equal(0, Field<System.Windows.Forms.TabControl>(main, "ProjectsTabControl").TabCount);
+            }
+        }
+
+        [Fact]
+        public void CreateProjectAfterClosingTheFirstTakesAFreeName()
+        {
+            using (var main = new Main())
+            {
+                var tabs = Field<System.Windows.Forms.TabControl>(main, "ProjectsTabControl");
+                Click(main, "CreateProjectToolStripMenuItem_Click");
+                Click(main, "CreateProjectToolStripMenuItem_Click");
+                tabs.SelectedIndex = 0;
+                Click(main, "CloseMenuToolStripMenuItem_Click");
+
+                Click(main, "CreateProjectToolStripMenuItem_Click");
+
+                Assert.Equal(new[] {"Project 2", "Project 3"}, tabs.TabPages.Cast<TabPage>().Select(x => x.Text));
+            }
+        }
     }
 }
