@@ -7,6 +7,7 @@ using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using SyraVik.Workshop.BufferManagement;
 using SyraVik.Workshop.Components;
+using SyraVik.Workshop.Components.SendingMessages;
 using SyraVik.Workshop.Filters;
 using SyraVik.Workshop.Projects;
 using SyraVik.Workshop.Units;
@@ -266,6 +267,68 @@ namespace SyraVik.Workshop.Tests.Workshop
             Assert.Equal(new uint[] {0x321, 0x321}, project.SendMessageManager.Repository.Get().Select(x => x.Id));
             project.SendMessageManager.Load(path, true);
             Assert.Single(project.SendMessageManager.Repository.Get());
+            main.Dispose();
+        }
+
+        [Fact]
+        public void SendPanelStaysWhenThePinIsPushedBack()
+        {
+            var (main, _, view) = NewProject();
+            var sending = Field<SendingView>(view, "_sendingView");
+
+            Click(sending, "AutoHideSettingsPanelButtonOnClick");
+            Click(sending, "AutoHideSettingsPanelButtonOnClick");
+
+            Assert.NotEqual(0, Field<TableLayoutPanelWithSeparator>(sending, "_tableLayoutPanelWithSeparator").ColumnStyles[2].Width);
+            main.Dispose();
+        }
+
+        [Fact]
+        public void SendPanelComesBackAfterTheSelectionIsClearedTwice()
+        {
+            var (main, _, view) = NewProject();
+            var sending = Field<SendingView>(view, "_sendingView");
+            var grid = Field<SendMessagesDataGridView>(sending, "_sendMessagesDataGridView");
+            Click(sending, "AddToolStripButtonOnClick");
+            Click(sending, "AutoHideSettingsPanelButtonOnClick");
+
+            grid.ResetSelection();
+            grid.ResetSelection();
+            grid.SelectFirst();
+
+            Assert.NotEqual(0, Field<TableLayoutPanelWithSeparator>(sending, "_tableLayoutPanelWithSeparator").ColumnStyles[2].Width);
+            main.Dispose();
+        }
+
+        [Fact]
+        public void SendIdentifierKeepsItsValueWhileItsFieldIsCleared()
+        {
+            var (main, project, view) = NewProject();
+            var sending = Field<SendingView>(view, "_sendingView");
+            Click(sending, "AddToolStripButtonOnClick");
+            Field<SendMessagesDataGridView>(sending, "_sendMessagesDataGridView").SelectFirst();
+            var identifier = Field<MaskedTextBox>(Field<SendingMessageComponent>(sending, "_sendingMessageComponent"), "_identifierSendingMessageMaskedTextBox");
+
+            identifier.Text = "00000321";
+            identifier.Text = "";
+
+            Assert.Equal(0x321u, project.SendMessageManager.Repository.Get().Single().Id);
+            main.Dispose();
+        }
+
+        [Fact]
+        public void SendPanelSeparatorMovesByTheDraggedAmount()
+        {
+            var (main, _, view) = NewProject();
+            var sending = Field<SendingView>(view, "_sendingView");
+            Click(sending, "AddToolStripButtonOnClick");
+            var table = Field<TableLayoutPanelWithSeparator>(Field<SendingMessageComponent>(sending, "_sendingMessageComponent"), "_tableLayoutPanel");
+            var pixelsPerPercent = (table.Width - 4) / 100f;
+
+            typeof(Control).GetMethod("OnMouseUp", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+                .Invoke(table.SeparatorPanel, new object[] {new MouseEventArgs(MouseButtons.Left, 1, 2 + (int) (10 * pixelsPerPercent), 5, 0)});
+
+            Assert.Equal(50 + (int) (10 * pixelsPerPercent) / pixelsPerPercent, table.ColumnStyles[0].Width, 3);
             main.Dispose();
         }
 
