@@ -440,8 +440,8 @@ namespace SyraVik.Workshop.Components.Filters
             // matches what the user sees. The spaces from the mask are stripped first, so "00 00
             // 00 1F" parses as hex 0x1F.
             if (!_enabledAddressFilterCheckBox.Checked) return;
-            ((GeneralFilter)Filter).TemplateAddress = Convert.ToUInt32(_addressTemplateFilterMaskedTextBox.Text.Replace(@" ", @""), 16);
-            ((GeneralFilter) Filter).ValueAddress = Convert.ToUInt32(_addressValueFilterMaskedTextBox.Text.Replace(@" ", @""), 16);
+            ((GeneralFilter)Filter).TemplateAddress = _addressTemplateFilterMaskedTextBox.Text.Replace(@" ", @"").Length == 0 ? 0 : Convert.ToUInt32(_addressTemplateFilterMaskedTextBox.Text.Replace(@" ", @""), 16);
+            ((GeneralFilter) Filter).ValueAddress = _addressValueFilterMaskedTextBox.Text.Replace(@" ", @"").Length == 0 ? 0 : Convert.ToUInt32(_addressValueFilterMaskedTextBox.Text.Replace(@" ", @""), 16);
         }
         /// <summary>
         /// Data counterpart of the address handler above.
@@ -456,8 +456,8 @@ namespace SyraVik.Workshop.Components.Filters
             // only on enabling. The data text is reversed with ReversBySegments(2) to mirror
             // SetUI.
             if (!_enabledDataFilterCheckBox.Checked) return;
-            ((GeneralFilter)Filter).TemplateData = Convert.ToUInt64(_dataTemplateFilterMaskedTextBox.Text.Replace(@" ", @"").ReversBySegments(2), 16);
-            ((GeneralFilter)Filter).ValueData = Convert.ToUInt64(_dataValueFilterMaskedTextBox.Text.Replace(@" ", @"").ReversBySegments(2), 16);
+            ((GeneralFilter)Filter).TemplateData = Convert.ToUInt64(_dataTemplateFilterMaskedTextBox.MaskedTextProvider.ToString(true, false).Replace(_dataTemplateFilterMaskedTextBox.PromptChar, '0').ReversBySegments(2), 16);
+            ((GeneralFilter)Filter).ValueData = Convert.ToUInt64(_dataValueFilterMaskedTextBox.MaskedTextProvider.ToString(true, false).Replace(_dataValueFilterMaskedTextBox.PromptChar, '0').ReversBySegments(2), 16);
         }
 
         /// <summary>
