@@ -104,8 +104,8 @@ namespace SyraVik.Workshop.Components.Filters
       if (filter == null) return;
 
       ((GeneralFilter)filter).TemplateAddress = 
-        string.IsNullOrWhiteSpace (_addressTemplateFilterMaskedTextBox.Text) ? 0 :  
-      Convert.ToUInt32(_addressTemplateFilterMaskedTextBox.Text.Replace(" ", ""), 16);
+        string.IsNullOrWhiteSpace (_addressTemplateFilterMaskedTextBox.Text.Replace("_", "")) ? 0 :  
+      Convert.ToUInt32(_addressTemplateFilterMaskedTextBox.Text.Replace(" ", "").Replace("_", ""), 16);
     }
 
     /// <summary>
@@ -115,8 +115,8 @@ namespace SyraVik.Workshop.Components.Filters
     {
       if (filter == null) return;
 
-      ((GeneralFilter)filter).ValueAddress =   string.IsNullOrWhiteSpace (_addressValueFilterMaskedTextBox.Text) ? 0:  
-        Convert.ToUInt32(_addressValueFilterMaskedTextBox.Text.Replace(" ", ""), 16);
+      ((GeneralFilter)filter).ValueAddress =   string.IsNullOrWhiteSpace (_addressValueFilterMaskedTextBox.Text.Replace("_", "")) ? 0:  
+        Convert.ToUInt32(_addressValueFilterMaskedTextBox.Text.Replace(" ", "").Replace("_", ""), 16);
     }
 
     /// <summary>
@@ -127,7 +127,7 @@ namespace SyraVik.Workshop.Components.Filters
       if (filter == null) return;
 
       ((GeneralFilter)filter).TemplateData =  string.IsNullOrWhiteSpace (_dataTemplateFilterMaskedTextBox.Text) ? 0ul:  
-        Convert.ToUInt64(StringHelper.ReversBySegments(_dataTemplateFilterMaskedTextBox.Text.Replace(" ", ""), 2), 16);
+        Convert.ToUInt64(StringHelper.ReversBySegments(_dataTemplateFilterMaskedTextBox.MaskedTextProvider.ToString(true, false).Replace(_dataTemplateFilterMaskedTextBox.PromptChar, '0'), 2), 16);
     }
 
     /// <summary>
@@ -138,7 +138,7 @@ namespace SyraVik.Workshop.Components.Filters
       if (filter == null) return;
 
       ((GeneralFilter)filter).ValueData = string.IsNullOrWhiteSpace (_dataValueFilterMaskedTextBox.Text) ? 0ul : 
-        Convert.ToUInt64(StringHelper.ReversBySegments(_dataValueFilterMaskedTextBox.Text.Replace(" ", ""), 2), 16);
+        Convert.ToUInt64(StringHelper.ReversBySegments(_dataValueFilterMaskedTextBox.MaskedTextProvider.ToString(true, false).Replace(_dataValueFilterMaskedTextBox.PromptChar, '0'), 2), 16);
     }
 
     /// <summary>
@@ -180,9 +180,9 @@ namespace SyraVik.Workshop.Components.Filters
       if (!_enabledDataFilterCheckBox.Checked) return;
 
       ((GeneralFilter)filter).TemplateData = string.IsNullOrWhiteSpace(_dataTemplateFilterMaskedTextBox.Text) ? 0ul :
-        Convert.ToUInt64(StringHelper.ReversBySegments(_dataTemplateFilterMaskedTextBox.Text.Replace(" ", ""), 2), 16);
+        Convert.ToUInt64(StringHelper.ReversBySegments(_dataTemplateFilterMaskedTextBox.MaskedTextProvider.ToString(true, false).Replace(_dataTemplateFilterMaskedTextBox.PromptChar, '0'), 2), 16);
       ((GeneralFilter)filter).ValueData    = string.IsNullOrWhiteSpace(_dataValueFilterMaskedTextBox.Text) ? 0ul :
-        Convert.ToUInt64(StringHelper.ReversBySegments(_dataValueFilterMaskedTextBox.Text.Replace(" ", ""), 2), 16);
+        Convert.ToUInt64(StringHelper.ReversBySegments(_dataValueFilterMaskedTextBox.MaskedTextProvider.ToString(true, false).Replace(_dataValueFilterMaskedTextBox.PromptChar, '0'), 2), 16);
 
     }
 

@@ -44,7 +44,7 @@ namespace SyraVik.Workshop.Components.Filters
 
     /// <summary>
     /// Parsed as a 64-bit hex value after ReversBySegments with segment size 2, the same call SetUI
-    /// uses to display it.
+    /// uses to display it; a blank digit reads as 0.
     /// </summary>
     private MaskedTextBox _dataTemplateFilterMaskedTextBox;
 
