@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using System.Windows.Forms;
 using SyraVik.Workshop.Filters;
 
@@ -81,11 +82,13 @@ namespace SyraVik.Workshop.Components.Filters
             if (filter == null) return;
 
             // Any partially filled value has its X characters read as zero, so "AX" stores 0xA0
-            // and "XA" stores 0x0A. Characters outside hex make Convert.ToByte throw.
-            if (_commandFilterMaskedTextBox.Text != "XX" && _commandFilterMaskedTextBox.Text != "")
+            // and "XA" stores 0x0A. Characters outside hex switch the field off.
+            byte command;
+            if (_commandFilterMaskedTextBox.Text != "XX" && _commandFilterMaskedTextBox.Text != "" &&
+                byte.TryParse(_commandFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out command))
             {
                 ((ApplicationFilter) filter).EnabledCommand = true;
-                ((ApplicationFilter) filter).Command = Convert.ToByte(_commandFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+                ((ApplicationFilter) filter).Command = command;
             }
             else
             {
@@ -111,10 +114,12 @@ namespace SyraVik.Workshop.Components.Filters
 
             // Same rule as the command field: "XX" or empty disables the field, otherwise X counts
             // as 0 and the text is parsed as hex into one byte.
-            if (_sourceNndFilterMaskedTextBox.Text != "XX" && _sourceNndFilterMaskedTextBox.Text != "")
+            byte sourceNnd;
+            if (_sourceNndFilterMaskedTextBox.Text != "XX" && _sourceNndFilterMaskedTextBox.Text != "" &&
+                byte.TryParse(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out sourceNnd))
             {
                 ((ApplicationFilter) filter).EnabledSourceNnd = true;
-                ((ApplicationFilter) filter).SourceNnd = Convert.ToByte(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+                ((ApplicationFilter) filter).SourceNnd = sourceNnd;
             }
             else
             {
