@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.Globalization;
 using System.Windows.Forms;
 using SyraVik.Workshop.Filters;
 
@@ -96,16 +97,18 @@ namespace SyraVik.Workshop.Components.Filters
 
         /// <summary>
         /// "XX" or empty switches the source address off. Otherwise a leftover 'X' counts as '0',
-        /// so "X5" becomes 0x05. Text that is not hex makes ToByte throw.
+        /// so "X5" becomes 0x05. Text that is not hex switches it off too.
         /// </summary>
         private new void SourceNndFilterMaskedTextBoxOnTextChanged(object sender, EventArgs e)
         {
             if (filter == null) return;
             
-            if ((_sourceNndFilterMaskedTextBox.Text != "XX") && (_sourceNndFilterMaskedTextBox.Text != ""))
+            byte sourceNnd;
+            if ((_sourceNndFilterMaskedTextBox.Text != "XX") && (_sourceNndFilterMaskedTextBox.Text != "") &&
+                byte.TryParse(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out sourceNnd))
             {
                 ((BootFilter)filter).EnabledSourceNnd = true;
-                ((BootFilter)filter).SourceNnd = Convert.ToByte(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+                ((BootFilter)filter).SourceNnd = sourceNnd;
             }
             else
             {
@@ -120,10 +123,12 @@ namespace SyraVik.Workshop.Components.Filters
         {
             if (filter == null) return;
             
-            if ((_targetNndFilterMaskedTextBox.Text != "XX") && (_targetNndFilterMaskedTextBox.Text != ""))
+            byte targetNnd;
+            if ((_targetNndFilterMaskedTextBox.Text != "XX") && (_targetNndFilterMaskedTextBox.Text != "") &&
+                byte.TryParse(_targetNndFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out targetNnd))
             {
                 ((BootFilter)filter).EnabledTargetNnd = true;
-                ((BootFilter)filter).TargetNnd = Convert.ToByte(_targetNndFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+                ((BootFilter)filter).TargetNnd = targetNnd;
             }
             else
             {
