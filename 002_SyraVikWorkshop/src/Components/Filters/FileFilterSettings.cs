@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using System.Windows.Forms;
 using SyraVik.Workshop.Filters;
 
@@ -144,15 +145,16 @@ namespace SyraVik.Workshop.Components.Filters
                 return;
 
             // Both "XX" and the empty string mean the field is cleared and matches every message
-            // type; any other text turns the filter on.
-            if (_messageTypeFilterMaskedTextBox.Text != "XX" && _messageTypeFilterMaskedTextBox.Text != "")
+            // type; any other text that reads as hex turns the filter on.
+            byte messageType;
+            if (_messageTypeFilterMaskedTextBox.Text != "XX" && _messageTypeFilterMaskedTextBox.Text != "" &&
+                byte.TryParse(_messageTypeFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out messageType))
             {
                 CurrentFilter.EnabledMessageType = true;
                 // A half-filled entry keeps its 'X' placeholder, so "3X" is read as 0x30 and "X3"
-                // as 0x03. The two-character mask keeps the value within 0x00..0xFF, but a non-hex
-                // character such as 'G' makes Convert.ToByte throw.
-                CurrentFilter.MessageType = Convert.ToByte(_messageTypeFilterMaskedTextBox.Text.
-                        Replace('X', '0'),16);
+                // as 0x03. The two-character mask keeps the value within 0x00..0xFF, and a non-hex
+                // character such as 'G' turns the filter off.
+                CurrentFilter.MessageType = messageType;
             }
             else
             {
@@ -182,11 +184,12 @@ namespace SyraVik.Workshop.Components.Filters
                 return;
 
             // Same rule as the message type field: "XX" or empty matches any source node.
-            if (_sourceNndFilterMaskedTextBox.Text != "XX" && _sourceNndFilterMaskedTextBox.Text != "")
+            byte sourceNnd;
+            if (_sourceNndFilterMaskedTextBox.Text != "XX" && _sourceNndFilterMaskedTextBox.Text != "" &&
+                byte.TryParse(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out sourceNnd))
             {
                 CurrentFilter.EnabledSourceNnd = true;
-                CurrentFilter.SourceNnd = Convert.ToByte(_sourceNndFilterMaskedTextBox.Text.
-                        Replace('X', '0'),16);
+                CurrentFilter.SourceNnd = sourceNnd;
             }
             else
             {
@@ -200,11 +203,12 @@ namespace SyraVik.Workshop.Components.Filters
                 return;
 
             // Same rule as the message type field: "XX" or empty matches any target node.
-            if (_targetNndFilterMaskedTextBox.Text != "XX" && _targetNndFilterMaskedTextBox.Text != "")
+            byte targetNnd;
+            if (_targetNndFilterMaskedTextBox.Text != "XX" && _targetNndFilterMaskedTextBox.Text != "" &&
+                byte.TryParse(_targetNndFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out targetNnd))
             {
                 CurrentFilter.EnabledTargetNnd = true;
-                CurrentFilter.TargetNnd = Convert.ToByte(_targetNndFilterMaskedTextBox.Text.
-                        Replace('X', '0'),16);
+                CurrentFilter.TargetNnd = targetNnd;
             }
             else
             {
