@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.Globalization;
 using System.Windows.Forms;
 using SyraVik.Workshop.Filters;
 using CommonInfrastructure.Common.Helpers;
@@ -74,11 +75,13 @@ namespace SyraVik.Workshop.Components.Filters
 				return;
 
 			// "XX" or empty disables the filter. Other text is read as hex with 'X' treated as
-			// '0', so "1X" becomes 0x10. A non-hex character makes Convert.ToByte throw.
-			if (_sourceNndFilterMaskedTextBox.Text != "XX" && _sourceNndFilterMaskedTextBox.Text != "")
+			// '0', so "1X" becomes 0x10. A non-hex character disables it too.
+			byte sourceNnd;
+			if (_sourceNndFilterMaskedTextBox.Text != "XX" && _sourceNndFilterMaskedTextBox.Text != "" &&
+				byte.TryParse(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out sourceNnd))
 			{
 				((InfoFilter)filter).EnabledSourceNnd = true;
-				((InfoFilter)filter).SourceNnd = Convert.ToByte(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+				((InfoFilter)filter).SourceNnd = sourceNnd;
 			}
 			else
 			{
