@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using System.Windows.Forms;
 using SyraVik.Workshop.Filters;
 
@@ -130,10 +131,12 @@ namespace SyraVik.Workshop.Components.Filters
             // Если не инициализирован объект фильтрации, то ексайт
             if (filter == null) return;
             // Если значение не дефолтное, то меняем команду
-            if (_commandFilterMaskedTextBox.Text != @"XX" && _commandFilterMaskedTextBox.Text != @"")
+            byte command;
+            if (_commandFilterMaskedTextBox.Text != @"XX" && _commandFilterMaskedTextBox.Text != @"" &&
+                byte.TryParse(_commandFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out command))
             {
                 ((MotorFilter)filter).EnabledCommand = true;
-                ((MotorFilter)filter).Command = Convert.ToByte(_commandFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+                ((MotorFilter)filter).Command = command;
             }
             // Иначе отключаем фильтрацию по команде
             else
@@ -171,10 +174,12 @@ namespace SyraVik.Workshop.Components.Filters
             // Если не инициализирован объект фильтрации, то ексайт
             if (filter == null) return;
             // Если значение не дефолтное, то меняем источник
-            if (_sourceNndFilterMaskedTextBox.Text != @"XX" && _sourceNndFilterMaskedTextBox.Text != @"")
+            byte sourceNnd;
+            if (_sourceNndFilterMaskedTextBox.Text != @"XX" && _sourceNndFilterMaskedTextBox.Text != @"" &&
+                byte.TryParse(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out sourceNnd))
             {
                 ((MotorFilter)filter).EnabledSourceNnd = true;
-                ((MotorFilter)filter).SourceNnd = Convert.ToByte(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+                ((MotorFilter)filter).SourceNnd = sourceNnd;
             }
             // Иначе отключаем фильтрацию по источнику
             else
