@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using System.Drawing;
 using System.Windows.Forms;
 using SyraVik.Workshop.Filters;
@@ -160,9 +161,11 @@ namespace SyraVik.Workshop.Components.Filters{
       // Returns early when no filter is attached, because ResetUI also sets the text and the cast
       // below would fail.
       if(filter == null) return;
-      if(_sourceNndFilterMaskedTextBox.Text != "XX" && _sourceNndFilterMaskedTextBox.Text != ""){
+      byte sourceNnd;
+      if(_sourceNndFilterMaskedTextBox.Text != "XX" && _sourceNndFilterMaskedTextBox.Text != "" &&
+          byte.TryParse(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out sourceNnd)){
         ((ObjectFilter) filter).EnabledSourceNnd = true;
-        ((ObjectFilter) filter).SourceNnd = Convert.ToByte(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+        ((ObjectFilter) filter).SourceNnd = sourceNnd;
       } else{
         ((ObjectFilter) filter).EnabledSourceNnd = false;
       }
@@ -173,10 +176,11 @@ namespace SyraVik.Workshop.Components.Filters{
     /// </summary>
     private void SourceObjectFilterMaskedTextBoxOnTextChanged(object sender, EventArgs e){
       if(filter == null) return;
-      if(_sourceObjectFilterMaskedTextBox.Text != "XX" && _sourceObjectFilterMaskedTextBox.Text != ""){
+      byte sourceObject;
+      if(_sourceObjectFilterMaskedTextBox.Text != "XX" && _sourceObjectFilterMaskedTextBox.Text != "" &&
+          byte.TryParse(_sourceObjectFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out sourceObject)){
         ((ObjectFilter) filter).EnabledSourceObject = true;
-        ((ObjectFilter) filter).SourceObject =
-          Convert.ToByte(_sourceObjectFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+        ((ObjectFilter) filter).SourceObject = sourceObject;
       } else{
         ((ObjectFilter) filter).EnabledSourceObject = false;
       }
@@ -187,9 +191,11 @@ namespace SyraVik.Workshop.Components.Filters{
     /// </summary>
     private void TargetNndFilterMaskedTextBoxOnTextChanged(object sender, EventArgs e){
       if(filter == null) return;
-      if(_targetNndFilterMaskedTextBox.Text != "XX" && _targetNndFilterMaskedTextBox.Text != ""){
+      byte targetNnd;
+      if(_targetNndFilterMaskedTextBox.Text != "XX" && _targetNndFilterMaskedTextBox.Text != "" &&
+          byte.TryParse(_targetNndFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out targetNnd)){
         ((ObjectFilter) filter).EnabledTargetNnd = true;
-        ((ObjectFilter) filter).TargetNnd = Convert.ToByte(_targetNndFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+        ((ObjectFilter) filter).TargetNnd = targetNnd;
       } else{
         ((ObjectFilter) filter).EnabledTargetNnd = false;
       }
@@ -200,10 +206,11 @@ namespace SyraVik.Workshop.Components.Filters{
     /// </summary>
     private void TargetObjectFilterMaskedTextBoxOnTextChanged(object sender, EventArgs e){
       if(filter == null) return;
-      if(_targetObjectFilterMaskedTextBox.Text != "XX" && _targetObjectFilterMaskedTextBox.Text != ""){
+      byte targetObject;
+      if(_targetObjectFilterMaskedTextBox.Text != "XX" && _targetObjectFilterMaskedTextBox.Text != "" &&
+          byte.TryParse(_targetObjectFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out targetObject)){
         ((ObjectFilter) filter).EnabledTargetObject = true;
-        ((ObjectFilter) filter).TargetObject =
-          Convert.ToByte(_targetObjectFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+        ((ObjectFilter) filter).TargetObject = targetObject;
       } else{
         ((ObjectFilter) filter).EnabledTargetObject = false;
       }
