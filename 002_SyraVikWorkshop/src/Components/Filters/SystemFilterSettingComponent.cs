@@ -254,17 +254,20 @@ namespace SyraVik.Workshop.Components.Filters
         }
 
         /// <summary>
-        /// Same rule as for message type: "XX" or empty switches the source node criterion off,
-        /// anything else is parsed as a hex byte with 'X' read as '0'.
+        /// Same rule as for message type: "XX", empty or non-hex text switches the source node
+        /// criterion off, anything else is parsed as a hex byte with 'X' read as '0'.
         /// </summary>
         private void SourceNndFilterMaskedTextBoxOnTextChanged(object sender, EventArgs e)
         {
             if (Filter == null) return;
-            if (_sourceNndFilterMaskedTextBox.Text != "XX" && _sourceNndFilterMaskedTextBox.Text != "")
+            byte sourceNnd;
+            if (_sourceNndFilterMaskedTextBox.Text != "XX" && _sourceNndFilterMaskedTextBox.Text != "" &&
+                byte.TryParse(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'),
+                    System.Globalization.NumberStyles.AllowHexSpecifier,
+                    System.Globalization.CultureInfo.InvariantCulture, out sourceNnd))
             {
                 ((SystemFilter)Filter).EnabledSourceNnd = true;
-                ((SystemFilter)Filter).SourceNnd =
-                    Convert.ToByte(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+                ((SystemFilter)Filter).SourceNnd = sourceNnd;
             }
             else { ((SystemFilter)Filter).EnabledSourceNnd = false; }
         }
