@@ -1,6 +1,7 @@
 using System;
 using System.ComponentModel;
 using System.Drawing;
+using System.Globalization;
 using System.Windows.Forms;
 using SyraVik.Workshop.Filters;
 
@@ -240,17 +241,19 @@ namespace SyraVik.Workshop.Components.Filters
 
         /// <summary>
         /// "XX" or an empty field switches target filtering off and keeps the last TargetNnd. Any
-        /// other text enables it. A remaining 'X' becomes '0', so "3X" parses as 0x30. ToByte
-        /// throws on text that is not hex.
+        /// other text enables it. A remaining 'X' becomes '0', so "3X" parses as 0x30. Text that
+        /// is not hex switches it off.
         /// </summary>
         private new void TargetNndFilterMaskedTextBoxOnTextChanged(object sender, EventArgs e)
         {
             if (Filter == null) return;
             
-            if ((_targetNndFilterMaskedTextBox.Text != "XX") && (_targetNndFilterMaskedTextBox.Text != ""))
+            byte targetNnd;
+            if ((_targetNndFilterMaskedTextBox.Text != "XX") && (_targetNndFilterMaskedTextBox.Text != "") &&
+                byte.TryParse(_targetNndFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out targetNnd))
             {
                 ((BootFilter)Filter).EnabledTargetNnd = true;
-                ((BootFilter)Filter).TargetNnd = Convert.ToByte(_targetNndFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+                ((BootFilter)Filter).TargetNnd = targetNnd;
             }
             else
             {
@@ -266,10 +269,12 @@ namespace SyraVik.Workshop.Components.Filters
         {
             if (Filter == null) return;
             
-            if ((_sourceNndFilterMaskedTextBox.Text != "XX") && (_sourceNndFilterMaskedTextBox.Text != ""))
+            byte sourceNnd;
+            if ((_sourceNndFilterMaskedTextBox.Text != "XX") && (_sourceNndFilterMaskedTextBox.Text != "") &&
+                byte.TryParse(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out sourceNnd))
             {
                 ((BootFilter)Filter).EnabledSourceNnd = true;
-                ((BootFilter)Filter).SourceNnd = Convert.ToByte(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+                ((BootFilter)Filter).SourceNnd = sourceNnd;
             }
             else
             {
