@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.Globalization;
 using System.Windows.Forms;
 using SyraVik.Workshop.Filters;
 
@@ -339,10 +340,12 @@ namespace SyraVik.Workshop.Components.Filters {
 			// Any other text is read as base-16 with each 'X' taken as 0, so a half-typed "7X"
 			// becomes 0x70 and enables the test. Two mask characters keep the value within
 			// 0x00–0xFF, so the parse does not overflow a byte. A non-hex character such as 'G'
-			// would throw from Convert.ToByte here.
-			if(_messageTypeFilterMaskedTextBox.Text!="XX"&&_messageTypeFilterMaskedTextBox.Text!="") {
+			// turns the test off.
+			byte messageType;
+			if(_messageTypeFilterMaskedTextBox.Text!="XX"&&_messageTypeFilterMaskedTextBox.Text!=""&&
+				byte.TryParse(_messageTypeFilterMaskedTextBox.Text.Replace('X','0'),NumberStyles.HexNumber,CultureInfo.InvariantCulture,out messageType)) {
 				((FileFilter)Filter).EnabledMessageType=true;
-				((FileFilter)Filter).MessageType=Convert.ToByte(_messageTypeFilterMaskedTextBox.Text.Replace('X','0'),16);
+				((FileFilter)Filter).MessageType=messageType;
 			} else {
 				((FileFilter)Filter).EnabledMessageType=false;
 			}
@@ -353,9 +356,11 @@ namespace SyraVik.Workshop.Components.Filters {
 			// This follows the same rule as the message type box. "XX" or empty turns the source
 			// node test off, and anything else is parsed as hex with 'X' read as 0, so "X5"
 			// becomes 0x05.
-			if(_sourceNndFilterMaskedTextBox.Text!="XX"&&_sourceNndFilterMaskedTextBox.Text!="") {
+			byte sourceNnd;
+			if(_sourceNndFilterMaskedTextBox.Text!="XX"&&_sourceNndFilterMaskedTextBox.Text!=""&&
+				byte.TryParse(_sourceNndFilterMaskedTextBox.Text.Replace('X','0'),NumberStyles.HexNumber,CultureInfo.InvariantCulture,out sourceNnd)) {
 				((FileFilter)Filter).EnabledSourceNnd=true;
-				((FileFilter)Filter).SourceNnd=Convert.ToByte(_sourceNndFilterMaskedTextBox.Text.Replace('X','0'),16);
+				((FileFilter)Filter).SourceNnd=sourceNnd;
 			} else {
 				((FileFilter)Filter).EnabledSourceNnd=false;
 			}
@@ -366,9 +371,11 @@ namespace SyraVik.Workshop.Components.Filters {
 			// This follows the same rule as the message type box. "XX" or empty turns the target
 			// node test off, and anything else is parsed as hex with 'X' read as 0, so "AX"
 			// becomes 0xA0.
-			if(_targetNndFilterMaskedTextBox.Text!="XX"&&_targetNndFilterMaskedTextBox.Text!="") {
+			byte targetNnd;
+			if(_targetNndFilterMaskedTextBox.Text!="XX"&&_targetNndFilterMaskedTextBox.Text!=""&&
+				byte.TryParse(_targetNndFilterMaskedTextBox.Text.Replace('X','0'),NumberStyles.HexNumber,CultureInfo.InvariantCulture,out targetNnd)) {
 				((FileFilter)Filter).EnabledTargetNnd=true;
-				((FileFilter)Filter).TargetNnd=Convert.ToByte(_targetNndFilterMaskedTextBox.Text.Replace('X','0'),16);
+				((FileFilter)Filter).TargetNnd=targetNnd;
 			} else {
 				((FileFilter)Filter).EnabledTargetNnd=false;
 			}
