@@ -3,6 +3,7 @@ namespace SyraVik.Workshop.Components.Filters
   #region Usings
 
   using System;
+  using System.Globalization;
   using System.Windows.Forms;
   using SyraVik.Workshop.Filters;
 
@@ -391,8 +392,8 @@ namespace SyraVik.Workshop.Components.Filters
 
     /// <summary>
     /// Keeps the SourceNnd filter in step with its entry. Without a filter attached, edits only
-    /// change the text. "XX" and the empty string turn the field off; any other text turns it on
-    /// and is parsed as hex.
+    /// change the text. "XX", the empty string and non-hex text turn the field off; any other
+    /// text turns it on and is parsed as hex.
     /// </summary>
     private void SourceNndFilterMaskedTextBoxOnTextChanged(object sender, EventArgs e)
     {
@@ -400,10 +401,12 @@ namespace SyraVik.Workshop.Components.Filters
 
       // A half-typed entry still counts as set: each remaining 'X' becomes '0' before parsing, so
       // "1X" gives 0x10 = 16 and "X7" gives 0x07 = 7.
-      if (_sourceNndFilterMaskedTextBox.Text != "XX" && _sourceNndFilterMaskedTextBox.Text != "")
+      byte sourceNnd;
+      if (_sourceNndFilterMaskedTextBox.Text != "XX" && _sourceNndFilterMaskedTextBox.Text != "" &&
+          byte.TryParse(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out sourceNnd))
       {
         ((ObjectFilter)Filter).EnabledSourceNnd = true;
-        ((ObjectFilter)Filter).SourceNnd = Convert.ToByte(_sourceNndFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+        ((ObjectFilter)Filter).SourceNnd = sourceNnd;
       }
       else
         ((ObjectFilter)Filter).EnabledSourceNnd = false;
@@ -417,10 +420,12 @@ namespace SyraVik.Workshop.Components.Filters
     {
       if (Filter == null) return;
 
-      if (_sourceObjectFilterMaskedTextBox.Text != "XX" && _sourceObjectFilterMaskedTextBox.Text != "")
+      byte sourceObject;
+      if (_sourceObjectFilterMaskedTextBox.Text != "XX" && _sourceObjectFilterMaskedTextBox.Text != "" &&
+          byte.TryParse(_sourceObjectFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out sourceObject))
       {
         ((ObjectFilter)Filter).EnabledSourceObject = true;
-        ((ObjectFilter)Filter).SourceObject = Convert.ToByte(_sourceObjectFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+        ((ObjectFilter)Filter).SourceObject = sourceObject;
       }
       else
         ((ObjectFilter)Filter).EnabledSourceObject = false;
@@ -434,10 +439,12 @@ namespace SyraVik.Workshop.Components.Filters
     {
       if (Filter == null) return;
 
-      if (_targetNndFilterMaskedTextBox.Text != "XX" && _targetNndFilterMaskedTextBox.Text != "")
+      byte targetNnd;
+      if (_targetNndFilterMaskedTextBox.Text != "XX" && _targetNndFilterMaskedTextBox.Text != "" &&
+          byte.TryParse(_targetNndFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out targetNnd))
       {
         ((ObjectFilter)Filter).EnabledTargetNnd = true;
-        ((ObjectFilter)Filter).TargetNnd = Convert.ToByte(_targetNndFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+        ((ObjectFilter)Filter).TargetNnd = targetNnd;
       }
       else
         ((ObjectFilter)Filter).EnabledTargetNnd = false;
@@ -450,10 +457,12 @@ namespace SyraVik.Workshop.Components.Filters
     {
       if (Filter == null) return;
 
-      if (_targetObjectFilterMaskedTextBox.Text != "XX" && _targetObjectFilterMaskedTextBox.Text != "")
+      byte targetObject;
+      if (_targetObjectFilterMaskedTextBox.Text != "XX" && _targetObjectFilterMaskedTextBox.Text != "" &&
+          byte.TryParse(_targetObjectFilterMaskedTextBox.Text.Replace('X', '0'), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out targetObject))
       {
         ((ObjectFilter)Filter).EnabledTargetObject = true;
-        ((ObjectFilter)Filter).TargetObject = Convert.ToByte(_targetObjectFilterMaskedTextBox.Text.Replace('X', '0'), 16);
+        ((ObjectFilter)Filter).TargetObject = targetObject;
       }
       else
         ((ObjectFilter)Filter).EnabledTargetObject = false;
