@@ -55,6 +55,8 @@ namespace SyraVik.Workshop.Components.Filters
             // but hidden until the field is enabled again.
             _sourceNndFilterMaskedTextBox.Text = ((ApplicationFilter) filter).EnabledSourceNnd ? ((ApplicationFilter) filter).SourceNnd.ToString("X2") : "XX";
             _commandFilterMaskedTextBox.Text = ((ApplicationFilter) filter).EnabledCommand ? ((ApplicationFilter) filter).Command.ToString("X2") : "XX";
+            _sourceNndFilterMaskedTextBox.Enabled = _resetSourceNndFilterButton.Enabled =
+                _commandFilterMaskedTextBox.Enabled = _resetCommandFilterButton.Enabled = true;
             
             TableLayoutPanel.ResumeLayout(false);
             TableLayoutPanel.PerformLayout();
