@@ -108,6 +108,9 @@ namespace SyraVik.Workshop.Components.Filters
             _colorFilterButton.BackColor = filter.UseColor ? System.Drawing.Color.FromArgb((int) filter.Color) : System.Drawing.Color.Black;
             // The bus number shows as decimal here, and a disabled number shows "XX".
             _numberCanFilterTextBox.Text = filter.EnabledCan ? filter.NumberCan.ToString() : "XX";
+            _labelFilterTextBox.Enabled = true;
+            _enabledFilterCheckBox.Enabled = true;
+            _colorFilterButton.Enabled = true;
 
             TableLayoutPanel.Enabled = true;
             
