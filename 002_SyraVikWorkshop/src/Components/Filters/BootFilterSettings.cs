@@ -63,6 +63,8 @@ namespace SyraVik.Workshop.Components.Filters
             // filter.
             _sourceNndFilterMaskedTextBox.Text = ((BootFilter)filter).EnabledSourceNnd ? ((BootFilter)filter).SourceNnd.ToString("X2") : "XX";
             _targetNndFilterMaskedTextBox.Text = ((BootFilter)filter).EnabledTargetNnd ? ((BootFilter)filter).TargetNnd.ToString("X2") : "XX";
+            _sourceNndFilterMaskedTextBox.Enabled = _resetSourceNndFilterButton.Enabled = true;
+            _targetNndFilterMaskedTextBox.Enabled = _resetTargetNndFilterButton.Enabled = true;
             
             TableLayoutPanel.ResumeLayout(false);
             TableLayoutPanel.PerformLayout();
