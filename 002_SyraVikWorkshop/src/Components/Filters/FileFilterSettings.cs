@@ -86,6 +86,9 @@ namespace SyraVik.Workshop.Components.Filters
             _targetNndFilterMaskedTextBox.Text = CurrentFilter.EnabledTargetNnd
                 ? CurrentFilter.TargetNnd.ToString("X2")
                 : "XX";
+            _messageTypeFilterMaskedTextBox.Enabled = _resetMessageTypeFilterButton.Enabled = true;
+            _sourceNndFilterMaskedTextBox.Enabled = _resetSourceNndFilterButton.Enabled = true;
+            _targetNndFilterMaskedTextBox.Enabled = _resetTargetNndFilterButton.Enabled = true;
 
             TableLayoutPanel.ResumeLayout(false);
             TableLayoutPanel.PerformLayout();
