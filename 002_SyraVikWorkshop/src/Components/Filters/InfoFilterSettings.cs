@@ -48,6 +48,7 @@ namespace SyraVik.Workshop.Components.Filters
 			_sourceNndFilterMaskedTextBox.Text = ((InfoFilter)filter).EnabledSourceNnd
 				? ((InfoFilter) filter).SourceNnd.ToString("X2")
 				: "XX";
+			_sourceNndFilterMaskedTextBox.Enabled = _resetSourceNndFilterButton.Enabled = true;
 
 			TableLayoutPanel.ResumeLayout(false);
 			TableLayoutPanel.PerformLayout();
