@@ -62,8 +62,7 @@ namespace SyraVik.Workshop.Components.Filters
             _commandFilterMaskedTextBox.Text = @"XX";
             // Выключаем элементы управления фильтром
             _resetSourceNndFilterButton.Enabled = _sourceNndFilterMaskedTextBox.Enabled = false;
-            // ResetUI leaves both entries and both reset buttons disabled; this method never turns
-            // them back on.
+            // ResetUI leaves both entries and both reset buttons disabled; SetUI turns them back on.
             _resetCommandFilterButton.Enabled = _commandFilterMaskedTextBox.Enabled = false;
             // Возобновляем обновление компонента
             TableLayoutPanel.ResumeLayout(false);
@@ -93,6 +92,9 @@ namespace SyraVik.Workshop.Components.Filters
             _commandFilterMaskedTextBox.Text = ((MotorFilter)filter).EnabledCommand
                 ? ((MotorFilter)filter).Command.ToString(@"X2")
                 : @"XX";
+            // Включаем элементы управления фильтром
+            _resetSourceNndFilterButton.Enabled = _sourceNndFilterMaskedTextBox.Enabled = true;
+            _resetCommandFilterButton.Enabled = _commandFilterMaskedTextBox.Enabled = true;
             // Возобновляем обновление компонента
             TableLayoutPanel.ResumeLayout(false);
             TableLayoutPanel.PerformLayout();
