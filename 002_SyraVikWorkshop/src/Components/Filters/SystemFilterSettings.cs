@@ -66,6 +66,8 @@ namespace SyraVik.Workshop.Components.Filters
                 ((SystemFilter)filter).EnabledMessageType ? ((SystemFilter)filter).MessageType.ToString("X2") : "XX";
             _sourceNndFilterMaskedTextBox.Text =
                 ((SystemFilter)filter).EnabledSourceNnd ? ((SystemFilter)filter).SourceNnd.ToString("X2") : "XX";
+            _messageTypeFilterMaskedTextBox.Enabled = _resetMessageTypeFilterButton.Enabled = true;
+            _sourceNndFilterMaskedTextBox.Enabled = _resetSourceNndFilterButton.Enabled = true;
             TableLayoutPanel.ResumeLayout(false);
             TableLayoutPanel.PerformLayout();
             ResumeLayout(false);
