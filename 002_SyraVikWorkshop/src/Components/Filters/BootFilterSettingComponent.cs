@@ -172,6 +172,8 @@ namespace SyraVik.Workshop.Components.Filters
             // also fires TextChanged, which writes the same state back to the filter.
             _sourceNndFilterMaskedTextBox.Text = ((BootFilter)Filter).EnabledSourceNnd ? ((BootFilter)Filter).SourceNnd.ToString("X2") : "XX";
             _targetNndFilterMaskedTextBox.Text = ((BootFilter)Filter).EnabledTargetNnd ? ((BootFilter)Filter).TargetNnd.ToString("X2") : "XX";
+            _resetSourceNndFilterButton.Enabled = _sourceNndFilterMaskedTextBox.Enabled = true;
+            _resetTargetNndFilterButton.Enabled = _targetNndFilterMaskedTextBox.Enabled = true;
             
             _tableLayoutPanel.ResumeLayout();
             _bootExpander.ResumeLayout();
