@@ -264,6 +264,9 @@ namespace SyraVik.Workshop.Components.Filters {
 
 			_targetNndFilterMaskedTextBox.Text=((FileFilter)Filter).EnabledTargetNnd?
 			                                   ((FileFilter)Filter).TargetNnd.ToString("X2"):"XX";
+			_resetMessageTypeFilterButton.Enabled=_messageTypeFilterMaskedTextBox.Enabled=true;
+			_resetSourceNndFilterButton.Enabled=_sourceNndFilterMaskedTextBox.Enabled=true;
+			_resetTargetNndFilterButton.Enabled=_targetNndFilterMaskedTextBox.Enabled=true;
 
 			_tableLayoutPanel.ResumeLayout();
 			_fileExpander.ResumeLayout();
