@@ -209,6 +209,8 @@ namespace SyraVik.Workshop.Components.Filters
                 ((SystemFilter)Filter).EnabledSourceNnd ? ((SystemFilter)Filter).SourceNnd.ToString("X2") : "XX";
             _messageTypeFilterMaskedTextBox.Text =
                 ((SystemFilter)Filter).EnabledMessageType ? ((SystemFilter)Filter).MessageType.ToString("X2") : "XX";
+            _resetSourceNndFilterButton.Enabled = _sourceNndFilterMaskedTextBox.Enabled = true;
+            _messageTypeFilterMaskedTextBox.Enabled = _resetMessageTypeFilterButton.Enabled = true;
 
             _tableLayoutPanel.ResumeLayout();
             _systemExpander.ResumeLayout();
