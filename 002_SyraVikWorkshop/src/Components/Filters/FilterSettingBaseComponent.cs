@@ -366,6 +366,9 @@ namespace SyraVik.Workshop.Components.Filters
             // becomes -65536, which is opaque red.
             _colorFilterButton.BackColor = Filter.UseColor ? Color.FromArgb((int)Filter.Color): Color.Black;
             _numberCanFilterMaskedTextBox.Text = Filter.EnabledCan ? Filter.NumberCan.ToString() : "XX";
+            _labelFilterTextBox.Enabled = true;
+            _enabledFilterCheckBox.Enabled = true;
+            _colorFilterButton.Enabled = true;
             // Subscribe only after the controls are filled so the initial values do not come back
             // through FilterOnPropertyChanged. Every set adds one more subscription unless ResetUI
             // or Reset ran first.
