@@ -254,6 +254,73 @@ namespace SyraVik.Workshop.Tests.Workshop
         }
 
         [Fact]
+        public void SelectingAnotherFilterReleasesTheOldSettingsAndKeepsTheirFilter()
+        {
+            var (main, project, view) = NewProject();
+            var filters = Field<FilterViewTest>(view, "_filterView");
+            Click(filters, "ObjectFilterToolStripMenuItemOnClick");
+            Click(filters, "SystemFilterToolStripMenuItemOnClick");
+            var objectFilter = project.FilterManager.Repository.Get().OfType<ObjectFilter>().Single();
+            objectFilter.SourceNnd = 0x15;
+            objectFilter.EnabledSourceNnd = true;
+            var grid = Field<FilterDataGridView>(filters, "_filterDataGridView");
+            var settings = Field<Components.Filters.FilterSettingsComponent>(filters, "_filterSettingsComponent");
+
+            grid.SelectFirst();
+            var objectSettings = Field<Components.Filters.FilterSettings>(settings, "_specialFilterSettings");
+            grid.SelectLast();
+
+            Assert.True(objectSettings.IsDisposed);
+            Assert.DoesNotContain(typeof(Filter).GetField("PropertyChanged", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+                .GetValue(objectFilter) is Delegate handlers ? handlers.GetInvocationList() : new Delegate[0], x => x.Target == objectSettings);
+            Assert.True(objectFilter.EnabledSourceNnd);
+            Assert.Equal(0x15, objectFilter.SourceNnd);
+            main.Dispose();
+        }
+
+        /// <summary>A new project with one filter added from the filter menu and shown in the settings panel.</summary>
+        private static (Main, Project, Components.Filters.FilterSettings) NewFilterSettings(string menuItemHandler)
+        {
+            var (main, project, view) = NewProject();
+            var filters = Field<FilterViewTest>(view, "_filterView");
+            Click(filters, menuItemHandler);
+            Field<FilterDataGridView>(filters, "_filterDataGridView").SelectFirst();
+            return (main, project, Field<Components.Filters.FilterSettings>(Field<Components.Filters.FilterSettingsComponent>(filters, "_filterSettingsComponent"), "_specialFilterSettings"));
+        }
+
+        [Fact]
+        public void GeneralFilterBoxesAreClearedAndRetyped()
+        {
+            var (main, project, settings) = NewFilterSettings("GeneralFilterToolStripMenuItemOnClick");
+            var filter = project.FilterManager.Repository.Get().OfType<GeneralFilter>().Single();
+            var address = Field<CheckBox>(settings, "_enabledAddressFilterCheckBox");
+
+            Field<MaskedTextBox>(settings, "_addressTemplateFilterMaskedTextBox").Text = "";
+            address.Checked = !address.Checked;
+            address.Checked = !address.Checked;
+            Field<MaskedTextBox>(settings, "_dataTemplateFilterMaskedTextBox").Text = "";
+            Field<MaskedTextBox>(settings, "_dataTemplateFilterMaskedTextBox").Text = "F";
+
+            Assert.Equal(0u, filter.TemplateAddress);
+            Assert.Equal(0xF0ul, filter.TemplateData);
+            main.Dispose();
+        }
+
+        [Fact]
+        public void NonHexTextInAFilterBoxSwitchesTheCriterionOff()
+        {
+            var (main, project, settings) = NewFilterSettings("SystemFilterToolStripMenuItemOnClick");
+            var filter = project.FilterManager.Repository.Get().OfType<SystemFilter>().Single();
+            var box = Field<MaskedTextBox>(settings, "_messageTypeFilterMaskedTextBox");
+
+            box.Text = "1F";
+            box.Text = "G1";
+
+            Assert.False(filter.EnabledMessageType);
+            main.Dispose();
+        }
+
+        [Fact]
         public void SendRowsAreSavedAndLoaded()
         {
             var (main, project, view) = NewProject();
