@@ -1,5 +1,5 @@
 ''' <summary>
-''' A device heard on the UDP discovery port (frmNND.10: "HI:...:UUID:...:MODEL:...:VENDOR").
+''' A device heard on the UDP discovery port (frmNND.QRScanRegistration: "HI:...:UUID:...:MODEL:...:VENDOR").
 ''' </summary>
 Public Structure STRUCT_client
     Dim UUID As String
