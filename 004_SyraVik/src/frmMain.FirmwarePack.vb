@@ -154,9 +154,9 @@ Partial Public Class frmMain
 
     Private Sub CreateFirmwarePack(Optional ByVal nnd_srv As Byte = &HFE)
         Dim nnd_dev As Byte
-        Dim abin() As Byte
-        Dim _nnd_str As String = Nothing
-        Dim xmlpath As String = Nothing
+        Dim pack_bin() As Byte
+        Dim fw_dir As String = Nothing
+        Dim file_path As String = Nothing
         Dim searchedNode As XElement
         Dim idx As Integer = 1
 
@@ -164,14 +164,14 @@ Partial Public Class frmMain
             ' A missing or malformed configuration just leaves no start folder.
             For Each searchedNode In xdoc.Element("Table").Elements("Element")
                 If searchedNode.Element("Name").Value = "Path_FW" Then
-                    _nnd_str = searchedNode.Element("Value").Value
+                    fw_dir = searchedNode.Element("Value").Value
                 End If
             Next
         Catch ex As Exception
         End Try
-        If _nnd_str <> Nothing Then
+        If fw_dir <> Nothing Then
             Try
-                OpenFileDialog1.InitialDirectory = _nnd_str
+                OpenFileDialog1.InitialDirectory = fw_dir
             Catch ex As Exception
             End Try
         End If
@@ -180,17 +180,17 @@ Partial Public Class frmMain
         OpenFileDialog1.RestoreDirectory = True
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
             If Len(OpenFileDialog1.FileName.Length) Then
-                xmlpath = OpenFileDialog1.FileName
+                file_path = OpenFileDialog1.FileName
                 ' idx ends one past the last backslash, so the folder keeps its trailing
                 ' backslash. For example, "C:\fw\hex\a.txt" gives "C:\fw\hex\".
-                While InStr(idx, xmlpath, "\") <> 0
-                    idx = InStr(idx, xmlpath, "\") + 1
+                While InStr(idx, file_path, "\") <> 0
+                    idx = InStr(idx, file_path, "\") + 1
                 End While
-                _nnd_str = Mid(xmlpath, 1, idx - 1)
-                If _nnd_str.Length Then
+                fw_dir = Mid(file_path, 1, idx - 1)
+                If fw_dir.Length Then
                     For Each searchedNode In xdoc.Element("Table").Elements("Element")
                         If searchedNode.Element("Name").Value = "Path_FW" Then
-                            searchedNode.Element("Value").Value = _nnd_str
+                            searchedNode.Element("Value").Value = fw_dir
                         End If
                     Next
                     ' The folder of the chosen script is saved back to the configuration and
@@ -199,7 +199,7 @@ Partial Public Class frmMain
                 End If
                 Dim intfile = FreeFile()
                 Try
-                    FileOpen(intfile, xmlpath, OpenMode.Input)
+                    FileOpen(intfile, file_path, OpenMode.Input)
                 Catch ex As Exception
                     Exit Sub
                 End Try
@@ -211,24 +211,24 @@ Partial Public Class frmMain
                 Dim bin() As Byte = Nothing
                 Dim dev As BOOT_DEV_STRUCT
                 Dim str_dev As String
-                Dim ecn As Integer = 0
-                Dim test_idx = 0
+                Dim rec_count As Integer = 0
+                Dim line_num = 0
                 Dim offset As Integer = 0
                 Dim ostrerr = ""
                 Dim str_APPver = ""
                 Dim str_APPname = ""
-                Dim str_testtest = "FF"
+                Dim str_APPcode = "FF"
                 Dim _len As Integer
                 Dim _crc32 As UInt32
-                Dim vchr As Char
+                Dim first_chr As Char
                 Dim ver_byte As Byte
 
                 While EOF(intfile) = False
                     str_temp = LineInput(intfile)
-                    test_idx += 1
+                    line_num += 1
                     If Len(str_temp) Then
-                        vchr = CChar(Mid(str_temp, 1, 1))
-                        Select Case vchr
+                        first_chr = CChar(Mid(str_temp, 1, 1))
+                        Select Case first_chr
                             Case ";"C 'comment
                             Case "["C 'idx
                                 ' 255 means no device is set, and a quoted HEX line or © line is
@@ -238,26 +238,26 @@ Partial Public Class frmMain
                                 _str_APPname = str_temp
                                 ' Each section header takes one 16-byte record: up to 15 header
                                 ' characters, zero padded, with a zero 16th byte.
-                                Dim org_ecn = ecn * 16
-                                ecn += 1
-                                ReDim Preserve bndata(ecn * 16 - 1)
+                                Dim rec_pos = rec_count * 16
+                                rec_count += 1
+                                ReDim Preserve bndata(rec_count * 16 - 1)
                                 For i = 1 To 15
                                     If (i < (str_temp.Length + 1)) Then
                                         ' Header characters are stored one byte each, so they must
                                         ' be single-byte characters.
-                                        bndata(org_ecn) = AscW(Mid(str_temp, i, 1))
+                                        bndata(rec_pos) = AscW(Mid(str_temp, i, 1))
                                     Else
-                                        bndata(org_ecn) = 0
+                                        bndata(rec_pos) = 0
                                     End If
-                                    org_ecn += 1
+                                    rec_pos += 1
                                 Next
-                                bndata(org_ecn) = 0
+                                bndata(rec_pos) = 0
                                 Select Case Mid(str_temp, 2, 1)
                                     Case "@" '[@test]
                                         Try
-                                            str_testtest = Mid(str_temp, 3, 2)
+                                            str_APPcode = Mid(str_temp, 3, 2)
                                         Catch ex As Exception
-                                            ostrerr = "Error APP code in line: " & test_idx
+                                            ostrerr = "Error APP code in line: " & line_num
                                             GoTo breakproc
                                         End Try
                                     Case "#", "$", "%" 'dev
@@ -266,22 +266,22 @@ Partial Public Class frmMain
                                             ' and a non-hex value throws and is reported.
                                             nnd_dev = "&H" & Mid(str_temp, 3, 2)
                                         Catch ex As Exception
-                                            ostrerr = "Error NND in line: " & test_idx
+                                            ostrerr = "Error NND in line: " & line_num
                                             GoTo breakproc
                                         End Try
                                     Case "E"
                                         If (_str_APPname = "[END]") Then
                                             str_M = str_M & vbCrLf & _str_APPname & vbCrLf
-                                            org_ecn = ecn * 16
-                                            ecn += 1
-                                            ReDim Preserve bndata(ecn * 16 - 1)
+                                            rec_pos = rec_count * 16
+                                            rec_count += 1
+                                            ReDim Preserve bndata(rec_count * 16 - 1)
                                             ' [END] adds a further record of sixteen &HFF bytes
                                             ' after its own header record.
-                                            Dim _zero(15) As Byte
+                                            Dim ff_rec(15) As Byte
                                             For i = 0 To 15
-                                                _zero(i) = 255
+                                                ff_rec(i) = 255
                                             Next
-                                            System.Array.Copy(_zero, 0, bndata, org_ecn, 16)
+                                            System.Array.Copy(ff_rec, 0, bndata, rec_pos, 16)
                                         End If
                                     Case "A"
                                         If (_str_APPname = "[APP]") Then
@@ -296,7 +296,7 @@ Partial Public Class frmMain
                                 If _str_APPname = "[APP]" Then
                                     ' The line must be a space plus exactly four characters.
                                     If str_temp.Length <> 5 Then
-                                        ostrerr = "Error APP name format in line: " & test_idx
+                                        ostrerr = "Error APP name format in line: " & line_num
                                         GoTo breakproc
                                     Else
                                         str_APPname = Mid(str_temp, 2, 4)
@@ -304,7 +304,7 @@ Partial Public Class frmMain
                                     End If
                                 ElseIf _str_APPname = "[VER]" Then
                                     If str_temp.Length <> 5 Then
-                                        ostrerr = "Error VER format in line: " & test_idx
+                                        ostrerr = "Error VER format in line: " & line_num
                                         GoTo breakproc
                                     Else
                                         str_APPver = Mid(str_temp, 2, 4)
@@ -316,21 +316,21 @@ Partial Public Class frmMain
                             Case "%"C 'path
                                 ' The text between the first two % signs becomes the folder for
                                 ' the following HEX lines.
-                                Dim _spl4 = Split(str_temp, "%")
-                                If _spl4(1).Length Then
-                                    _nnd_str = ""
-                                    _nnd_str = _spl4(1)
+                                Dim path_parts = Split(str_temp, "%")
+                                If path_parts(1).Length Then
+                                    fw_dir = ""
+                                    fw_dir = path_parts(1)
                                 End If
                             Case """"C
                                 ' A trailing backslash is added so the file name can be joined
                                 ' directly.
-                                If (Mid(_nnd_str, _nnd_str.Length, 1) <> "\") Then _nnd_str = _nnd_str & "\"
+                                If (Mid(fw_dir, fw_dir.Length, 1) <> "\") Then fw_dir = fw_dir & "\"
                                 If nnd_dev = 255 Then
-                                    ostrerr = "Unknown NND in line: " & test_idx
+                                    ostrerr = "Unknown NND in line: " & line_num
                                     GoTo breakproc
                                 End If
-                                Dim _spl2 = Split(str_temp, """")
-                                xmlpath = _nnd_str & _spl2(1)
+                                Dim name_parts = Split(str_temp, """")
+                                file_path = fw_dir & name_parts(1)
                                 ReDim dev.idMCU(0)
                                 ' The marker of the current section picks the image kind: $ boot,
                                 ' # application, % data.
@@ -342,14 +342,14 @@ Partial Public Class frmMain
                                     Case "%"
                                         str_dev = "DATA"
                                     Case Else
-                                        ostrerr = "Unknown DEV for line: " & test_idx
+                                        ostrerr = "Unknown DEV for line: " & line_num
                                         GoTo breakproc
                                 End Select
-                                dev.pathHex = xmlpath
-                                Dim bbin() As Byte = arrFWfile(nnd_dev, str_dev, dev)
+                                dev.pathHex = file_path
+                                Dim img_bin() As Byte = arrFWfile(nnd_dev, str_dev, dev)
                                 ' An image shorter than 10 bytes counts as a failed load.
-                                If bbin.Length < 10 Then
-                                    ostrerr = "Error HEX in line: " & test_idx
+                                If img_bin.Length < 10 Then
+                                    ostrerr = "Error HEX in line: " & line_num
                                     GoTo breakproc
                                 End If
                                 str_M = str_M & vbCrLf & Mid(_str_APPname & "     ", 1, 5) & " «" & dev.NameMe & "» ver. " & dev.Version & " (" & dev.idMCU(0) & ")"
@@ -357,53 +357,53 @@ Partial Public Class frmMain
                                 ' on a © line, so a second quoted HEX line before a © line
                                 ' overwrites the first image.
                                 ReDim Preserve bin(offset + dev.size - 1)
-                                System.Array.Copy(bbin, 0, bin, offset, dev.size)
+                                System.Array.Copy(img_bin, 0, bin, offset, dev.size)
                             Case "!"C, "+"C, "-"C, "<"C, ">"C, "?"C, "^"C, "~"C
-                                If str_testtest = "" Then
-                                    ostrerr = "Undefine APP code (no [@xx] test APP) for line: " & test_idx
+                                If str_APPcode = "" Then
+                                    ostrerr = "Undefine APP code (no [@xx] test APP) for line: " & line_num
                                     GoTo breakproc
                                 End If
                                 ' "pp" in a command line is replaced by the test code from [@xx],
                                 ' "FF" when no such header came first.
-                                str_temp = str_temp.Replace("pp", str_testtest)
-                                Dim org_ecn = ecn * 16
-                                ecn += 1
-                                ReDim Preserve bndata(ecn * 16 - 1)
-                                Dim _dLS() As Byte = arrCANcmd(nnd_dev, str_temp, dev)
-                                If _dLS Is Nothing Then
-                                    ostrerr = "Unknown data in line: " & test_idx
+                                str_temp = str_temp.Replace("pp", str_APPcode)
+                                Dim rec_pos = rec_count * 16
+                                rec_count += 1
+                                ReDim Preserve bndata(rec_count * 16 - 1)
+                                Dim cmd_rec() As Byte = arrCANcmd(nnd_dev, str_temp, dev)
+                                If cmd_rec Is Nothing Then
+                                    ostrerr = "Unknown data in line: " & line_num
                                     GoTo breakproc
                                 Else
                                     ' arrCANcmd must return at least 16 bytes, because exactly 16
                                     ' are copied.
-                                    System.Array.Copy(_dLS, 0, bndata, org_ecn, 16)
+                                    System.Array.Copy(cmd_rec, 0, bndata, rec_pos, 16)
                                 End If
                             Case "©"C
                                 If nnd_dev = 255 Then
-                                    ostrerr = "Unknown NND in line: " & test_idx
+                                    ostrerr = "Unknown NND in line: " & line_num
                                     GoTo breakproc
                                 End If
                                 ' dev.size is reset by every header, so a © line needs a HEX line
                                 ' after the last header.
                                 If dev.size = 0 Then
-                                    ostrerr = "Unknown HEX in line: " & test_idx
+                                    ostrerr = "Unknown HEX in line: " & line_num
                                     GoTo breakproc
                                 End If
-                                Dim org_ecn = ecn * 16
-                                ecn += 1
-                                ReDim Preserve bndata(ecn * 16 - 1)
-                                Dim _dLS() As Byte = arrBOOTcmd(nnd_dev, str_temp, dev)
+                                Dim rec_pos = rec_count * 16
+                                rec_count += 1
+                                ReDim Preserve bndata(rec_count * 16 - 1)
+                                Dim cmd_rec() As Byte = arrBOOTcmd(nnd_dev, str_temp, dev)
                                 ' Bytes 4-7 get this image's position inside the image area,
                                 ' little endian, before offset is advanced past it.
-                                _dLS(4) = (offset >> 0) And &HFF
-                                _dLS(5) = (offset >> 8) And &HFF
-                                _dLS(6) = (offset >> 16) And &HFF
-                                _dLS(7) = (offset >> 24) And &HFF
-                                System.Array.Copy(_dLS, 0, bndata, org_ecn, 16)
+                                cmd_rec(4) = (offset >> 0) And &HFF
+                                cmd_rec(5) = (offset >> 8) And &HFF
+                                cmd_rec(6) = (offset >> 16) And &HFF
+                                cmd_rec(7) = (offset >> 24) And &HFF
+                                System.Array.Copy(cmd_rec, 0, bndata, rec_pos, 16)
                                 offset += dev.size
                                 str_M = str_M & " " & dev.size
                             Case Else
-                                ostrerr = "Unknown command in line: " & test_idx
+                                ostrerr = "Unknown command in line: " & line_num
                                 GoTo breakproc
                         End Select
                     End If
@@ -413,7 +413,7 @@ breakproc:
                 ' Later checks overwrite earlier messages, so only the last failing one is shown,
                 ' with a missing [END] taking priority.
                 If ostrerr = "" Then
-                    If ecn = 0 Then
+                    If rec_count = 0 Then
                         ostrerr = "Unknown file"
                     End If
                     If str_APPname = "" Then
@@ -435,78 +435,78 @@ breakproc:
                 str_M = str_M & vbCrLf
                 ' The first 16 characters of str_M become the header. Bytes 0-3, 8-11 and 12-15
                 ' are overwritten below, and bytes 4-7 keep the text "PACK".
-                ReDim Preserve abin(str_M.Length - 1)
-                abin(0) = &H20
+                ReDim Preserve pack_bin(str_M.Length - 1)
+                pack_bin(0) = &H20
                 For i = 1 To str_M.Length
-                    abin(i - 1) = AscW(Mid(str_M, i, 1))
+                    pack_bin(i - 1) = AscW(Mid(str_M, i, 1))
                 Next
                 ' This pads the text to a 16-byte boundary with at least one zero byte after it.
                 ' For example, 100 characters give _len 101 and 112 bytes.
-                _len = abin.Length + 1
-                ReDim Preserve abin(((_len + &H10) And &HFFFF0) - 1)
-                abin(_len) = 0
-                _len = abin.Length
+                _len = pack_bin.Length + 1
+                ReDim Preserve pack_bin(((_len + &H10) And &HFFFF0) - 1)
+                pack_bin(_len) = 0
+                _len = pack_bin.Length
                 If Not bndata Is Nothing Then
-                    ReDim Preserve abin(_len + bndata.Length - 1)
-                    Array.Copy(bndata, 0, abin, _len, bndata.Length)
+                    ReDim Preserve pack_bin(_len + bndata.Length - 1)
+                    Array.Copy(bndata, 0, pack_bin, _len, bndata.Length)
                 End If
                 ' _len is now the byte position where image data starts; it is stored in bytes
                 ' 8-11.
-                _len = abin.Length
+                _len = pack_bin.Length
                 If Not bndata Is Nothing Then
                     ' Trimming to offset drops any image bytes not followed by a © line, so only
                     ' images with a boot record reach the package.
                     ReDim Preserve bin(offset - 1)
-                    ReDim Preserve abin(_len + bin.Length - 1)
-                    Array.Copy(bin, 0, abin, _len, bin.Length)
+                    ReDim Preserve pack_bin(_len + bin.Length - 1)
+                    Array.Copy(bin, 0, pack_bin, _len, bin.Length)
                 End If
                 'size
-                ReDim Preserve abin(((abin.Length + &H10) And &HFFFF0) - 1)
-                abin(8) = (_len >> 0) And &HFF
-                abin(9) = (_len >> 8) And &HFF
-                abin(10) = (_len >> 16) And &HFF
-                abin(11) = (_len >> 24) And &HFF
+                ReDim Preserve pack_bin(((pack_bin.Length + &H10) And &HFFFF0) - 1)
+                pack_bin(8) = (_len >> 0) And &HFF
+                pack_bin(9) = (_len >> 8) And &HFF
+                pack_bin(10) = (_len >> 16) And &HFF
+                pack_bin(11) = (_len >> 24) And &HFF
                 ' The length field excludes the four CRC bytes at the start.
-                _len = abin.Length - 4
-                abin(12) = (_len >> 0) And &HFF
-                abin(13) = (_len >> 8) And &HFF
-                abin(14) = (_len >> 16) And &HFF
-                abin(15) = (_len >> 24) And &HFF
+                _len = pack_bin.Length - 4
+                pack_bin(12) = (_len >> 0) And &HFF
+                pack_bin(13) = (_len >> 8) And &HFF
+                pack_bin(14) = (_len >> 16) And &HFF
+                pack_bin(15) = (_len >> 24) And &HFF
                 ' Both size fields are written first so the CRC is taken on the final header;
                 ' bytes 0-3 are only filled after it.
-                _crc32 = CalculateCRC32(abin, 0, 4)
-                abin(0) = (_crc32 >> 0) And &HFF
-                abin(1) = (_crc32 >> 8) And &HFF
-                abin(2) = (_crc32 >> 16) And &HFF
-                abin(3) = (_crc32 >> 24) And &HFF
+                _crc32 = CalculateCRC32(pack_bin, 0, 4)
+                pack_bin(0) = (_crc32 >> 0) And &HFF
+                pack_bin(1) = (_crc32 >> 8) And &HFF
+                pack_bin(2) = (_crc32 >> 16) And &HFF
+                pack_bin(3) = (_crc32 >> 24) And &HFF
                 ' High nibble is the low 4 bits of version character 1, low nibble those of
                 ' character 3. For example, "2.3b" gives &H23.
                 ver_byte = (AscW(Mid(str_APPver, 1, 1)) And &HF) << 4
                 ver_byte = ver_byte + (AscW(Mid(str_APPver, 3, 1)) And &HF)
-                Dim _res_fname_BIN As String = "FF" & str_testtest & byteHEX(ver_byte)
+                Dim _res_fname_BIN As String = "FF" & str_APPcode & byteHEX(ver_byte)
                 ' The name is "FF", the test code, the version byte, then the byte of version
                 ' character 4.
                 _res_fname_BIN = _res_fname_BIN & byteHEX(CByte(AscW(Mid(str_APPver, 4, 1)))) & ".BIN"
-                If (_nnd_str.Length > 4) Then
+                If (fw_dir.Length > 4) Then
                     ' Packages built from a ...\HEX\ folder are written to the sibling ...\BIN\
                     ' folder.
-                    If (Strings.Right(_nnd_str, 5) = "\HEX\") Then
-                        _nnd_str = Mid(_nnd_str, 1, _nnd_str.Length - 5) & "\BIN\"
+                    If (Strings.Right(fw_dir, 5) = "\HEX\") Then
+                        fw_dir = Mid(fw_dir, 1, fw_dir.Length - 5) & "\BIN\"
                     End If
                 End If
-                If System.IO.Directory.Exists(_nnd_str) = False Then
-                    System.IO.Directory.CreateDirectory(_nnd_str)
+                If System.IO.Directory.Exists(fw_dir) = False Then
+                    System.IO.Directory.CreateDirectory(fw_dir)
                 Else
-                    If System.IO.File.Exists(_nnd_str & _res_fname_BIN) Then
+                    If System.IO.File.Exists(fw_dir & _res_fname_BIN) Then
                         ' Answering No leaves without writing anything.
-                        If MsgBox("Replace file:" & vbCrLf & _nnd_str & _res_fname_BIN, MsgBoxStyle.YesNo) = MsgBoxResult.No Then GoTo finish
-                        System.IO.File.Delete(_nnd_str & _res_fname_BIN)
+                        If MsgBox("Replace file:" & vbCrLf & fw_dir & _res_fname_BIN, MsgBoxStyle.YesNo) = MsgBoxResult.No Then GoTo finish
+                        System.IO.File.Delete(fw_dir & _res_fname_BIN)
                     End If
                 End If
-                System.IO.File.WriteAllBytes(_nnd_str & _res_fname_BIN, abin)
+                System.IO.File.WriteAllBytes(fw_dir & _res_fname_BIN, pack_bin)
                 ' The first 16 characters are the header placeholder, so they are left out of the
                 ' summary.
-                str_M = Mid(str_M, 17, str_M.Length - 16) & vbCrLf & _nnd_str & _res_fname_BIN
+                str_M = Mid(str_M, 17, str_M.Length - 16) & vbCrLf & fw_dir & _res_fname_BIN
                 MsgBox(str_M)
             End If
         End If
