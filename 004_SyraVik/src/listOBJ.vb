@@ -131,11 +131,11 @@ Public Class listOBJ
         idNND = 0
         ' The XML text is compared as a number. If several rows match, the last one wins, and
         ' idNND stays 0 when none does.
-        For Each operand As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
-            If operand.Elements("NND_Number").Value = myNND And _
-               operand.Elements("NND_CAN").Value = myCAN Then
+        For Each row As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
+            If row.Elements("NND_Number").Value = myNND And _
+               row.Elements("NND_CAN").Value = myCAN Then
 
-                idNND = CInt(operand.Elements("ID_NND").Value)
+                idNND = CInt(row.Elements("ID_NND").Value)
             End If
         Next
         ' A serial of all zeros marks a virtual node.
@@ -425,7 +425,7 @@ Public Class listOBJ
         Exit Sub
     End Sub
     Public Sub ViewList_OBJ(Optional ByVal selIndex As Integer = -1)
-        Dim operand As XElement
+        Dim row As XElement
         Dim bFiltr As Boolean
         ' ContextMenu1 is created in FirstStart, which must run before this and before Initialize.
         ContextMenu1.MenuItems.Clear()
@@ -455,9 +455,9 @@ Public Class listOBJ
             ' is not kept across a reload.
             For myOBJ = 0 To countOBJ - 1
                 tempstr = byteHEX(myOBJ) & " - "
-                For Each operand In xdocDB.Element("Table").Element("OBJ").Elements("Element")
-                    If operand.Elements("OBJ_NND").Value = idNND And _
-                       operand.Elements("OBJ_Number").Value = myOBJ Then
+                For Each row In xdocDB.Element("Table").Element("OBJ").Elements("Element")
+                    If row.Elements("OBJ_NND").Value = idNND And _
+                       row.Elements("OBJ_Number").Value = myOBJ Then
 
                         ' A virtual node can show more objects than allOBJ, so the help arrays
                         ' grow when a stored object lies beyond their end.
@@ -466,16 +466,16 @@ Public Class listOBJ
                             ReDim Preserve arrHelp(myOBJ)
 
                         End If
-                        arrHelpDB(myOBJ) = operand.Element("OBJ_Mark").Value
+                        arrHelpDB(myOBJ) = row.Element("OBJ_Mark").Value
                         tempstr &= arrHelpDB(myOBJ)
 
                         If bHelp Then
-                            arrHelp(myOBJ) = operand.Element("OBJ_Remark").Value
+                            arrHelp(myOBJ) = row.Element("OBJ_Remark").Value
                             If arrHelp(myOBJ).Length > 0 Then
                                 tempstr &= " " & char_slash & " " & arrHelp(myOBJ)
                             End If
 
-                            bFiltr = CBool(operand.Element("OBJ_Filter").Value)
+                            bFiltr = CBool(row.Element("OBJ_Filter").Value)
 
                         End If
 
@@ -563,11 +563,11 @@ Public Class listOBJ
                     Dim i As Integer = 0
                     ' Every stored row for this node and object gets the flag, and the file is
                     ' written after each match.
-                    For Each operand In xdocDB.Element("Table").Element("OBJ").Elements("Element")
-                        If operand.Elements("OBJ_NND").Value = idNND And _
-                            operand.Elements("OBJ_Number").Value = index Then
+                    For Each row In xdocDB.Element("Table").Element("OBJ").Elements("Element")
+                        If row.Elements("OBJ_NND").Value = idNND And _
+                            row.Elements("OBJ_Number").Value = index Then
                             i += 1
-                            operand.Elements("OBJ_Filter").Value = CStr(Check)
+                            row.Elements("OBJ_Filter").Value = CStr(Check)
                             xdocDB.Save(xdocDBfilename)
                         End If
 
@@ -576,11 +576,11 @@ Public Class listOBJ
                     If i = 0 Then
                         ' '' add to Table_NND new element
                         Dim myNewElem As New XElement("Element", "")  ' new element
-                        Dim operand As XElement       ' last element
+                        Dim row As XElement       ' last element
                         ' The new ID is one more than the ID of the last row, e.g. a last ID_OBJ
                         ' of 41 gives 42. This needs at least one row already in the OBJ table.
-                        operand = xdocDB.Element("Table").Element("OBJ").LastNode
-                        myNewElem.Add(New XElement("ID_OBJ", CDbl(operand.Elements("ID_OBJ").Value) + 1))
+                        row = xdocDB.Element("Table").Element("OBJ").LastNode
+                        myNewElem.Add(New XElement("ID_OBJ", CDbl(row.Elements("ID_OBJ").Value) + 1))
                         myNewElem.Add(New XElement("OBJ_NND", idNND))
                         myNewElem.Add(New XElement("OBJ_Number", index))
                         myNewElem.Add(New XElement("OBJ_Mark", ""))
@@ -623,7 +623,7 @@ Public Class listOBJ
     Private Sub CheckedListBox_OBJ_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim i As Integer
         Dim mesStr As String
-        Dim operand As XElement
+        Dim row As XElement
         Dim mycount As Integer
         ContextMenu1.MenuItems.Clear()
 
@@ -702,17 +702,17 @@ Public Class listOBJ
 
             End If
             mycount = 0
-            For Each operand In xdocDB.Element("Table").Element("OBJ").Elements("Element")
-                If operand.Elements("OBJ_NND").Value = idNND And _
-                        operand.Elements("OBJ_Number").Value = myOBJ Then
+            For Each row In xdocDB.Element("Table").Element("OBJ").Elements("Element")
+                If row.Elements("OBJ_NND").Value = idNND And _
+                        row.Elements("OBJ_Number").Value = myOBJ Then
                     mycount += 1
                     If arrCAN(myCAN).arrNND(myNND).[virtual] Then
 
-                        ControlOBJ.Mark = operand.Elements("OBJ_Mark").Value
+                        ControlOBJ.Mark = row.Elements("OBJ_Mark").Value
 
                     End If
 
-                    ControlOBJ.Help = operand.Elements("OBJ_Remark").Value
+                    ControlOBJ.Help = row.Elements("OBJ_Remark").Value
 
                     ' Remove is offered only when the object has a row in the database.
                     ContextMenu1.MenuItems.Add("Remove", AddressOf OBJ_Remove)
@@ -750,10 +750,10 @@ Public Class listOBJ
 
         If response = MsgBoxResult.Yes Then ' User chose Yes.
 
-            For Each operand In xdocDB.Element("Table").Element("OBJ").Elements("Element")
-                If operand.Elements("OBJ_NND").Value = idNND And _
-                   operand.Elements("OBJ_Number").Value = myOBJ Then
-                    operand.Remove()
+            For Each row In xdocDB.Element("Table").Element("OBJ").Elements("Element")
+                If row.Elements("OBJ_NND").Value = idNND And _
+                   row.Elements("OBJ_Number").Value = myOBJ Then
+                    row.Remove()
                     xdocDB.Save(xdocDBfilename)
                 End If
 
