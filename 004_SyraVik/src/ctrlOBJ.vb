@@ -815,7 +815,7 @@ Public Class ctrlOBJ
         Dim max As Integer = IIf(myOBJ.ValueModel._Vertical, height - 1, width - 1)
 
         'raw values
-        Dim Variable As Integer
+        Dim barLen As Integer
         Dim bEnabled As Boolean = False
 
 
@@ -823,14 +823,14 @@ Public Class ctrlOBJ
         If sender.tag = "H" Then
             ' Bar length scaled to the box. For a width of 111, max is 109, and HVal 128 of 255
             ' gives 109 * 128 / 255 ≈ 54.7, stored as 55.
-            Variable = max * myOBJ.HVal / PBH_MAX
+            barLen = max * myOBJ.HVal / PBH_MAX
             bEnabled = Not myOBJ.StatusModel._LockHighValue
         ElseIf sender.tag = "L" Then
             bEnabled = Not myOBJ.StatusModel._LockLowValue
             If myOBJ.ValueModel._Unit Then
-                Variable = max * myOBJ.Value / PBL_MAX
+                barLen = max * myOBJ.Value / PBL_MAX
             Else
-                Variable = max * myOBJ.LVal / PBL_MAX
+                barLen = max * myOBJ.LVal / PBL_MAX
             End If
 
         Else
@@ -849,18 +849,18 @@ Public Class ctrlOBJ
         End If
 
         ' The whole box is cleared before the bar is drawn, so a shorter bar leaves no remains.
-        Dim rctg As New Rectangle(0, 0, sender.Width, sender.Height)
-        Dim sbrush As New System.Drawing.SolidBrush(mColorBack)
-        e.Graphics.FillRectangle(sbrush, rctg)
+        Dim rect As New Rectangle(0, 0, sender.Width, sender.Height)
+        Dim fillBrush As New System.Drawing.SolidBrush(mColorBack)
+        e.Graphics.FillRectangle(fillBrush, rect)
 
         If myOBJ.ValueModel._Vertical Then
-            rctg = New Rectangle(1, height - Variable, width, height)
+            rect = New Rectangle(1, height - barLen, width, height)
         Else
-            rctg = New Rectangle(1, 1, Variable, height)
+            rect = New Rectangle(1, 1, barLen, height)
         End If
 
-        sbrush = New System.Drawing.SolidBrush(_clr)
-        e.Graphics.FillRectangle(sbrush, rctg)
+        fillBrush = New System.Drawing.SolidBrush(_clr)
+        e.Graphics.FillRectangle(fillBrush, rect)
         e.Graphics.DrawLine(myPen, 0, 0, width, 0)
         e.Graphics.DrawLine(myPen, 0, 0, 0, height)
         e.Graphics.DrawLine(myPen, 0, height, width, height)
