@@ -98,18 +98,18 @@ Partial Public Class clsUSB_SysTec
         ''' callers can fill m_bData by index without allocating it first.
         ''' </summary>
         Public Shared Function CreateInstance(Optional ByVal m_dwID_p As Integer = 0, Optional ByVal m_bFF_p As Byte = 0) As tCanMsgStruct
-            Dim instanceTckx As tCanMsgStruct
+            Dim instance As tCanMsgStruct
 
             ' Assigning Nothing zeroes every field, including m_dwTime, before the chosen fields
             ' are set.
-            instanceTckx = Nothing
-            instanceTckx.m_bData = CType(Array.CreateInstance(GetType(Byte), 8), Byte())
+            instance = Nothing
+            instance.m_bData = CType(Array.CreateInstance(GetType(Byte), 8), Byte())
 
-            instanceTckx.m_bDLC = CByte(8)
-            instanceTckx.m_bFF = m_bFF_p
-            instanceTckx.m_dwID = m_dwID_p
+            instance.m_bDLC = CByte(8)
+            instance.m_bFF = m_bFF_p
+            instance.m_dwID = m_dwID_p
 
-            CreateInstance = instanceTckx
+            CreateInstance = instance
         End Function
     End Structure
 
@@ -151,7 +151,7 @@ Partial Public Class clsUSB_SysTec
                 If Me.m_fHwIsInitialized Then
                     Try
                         UcanDeinitHardware(Me.m_UcanHandle)
-                    Catch NullExceptionTckx As NullReferenceException
+                    Catch nullEx As NullReferenceException
                         Console.WriteLine("catched NullReferenceException while executing UcanDeinithardware")
                     End Try
                     Dim howmany As Integer

@@ -508,7 +508,7 @@ Partial Public Class clsUSB_SysTec
             m_gchUcanCallback = GCHandle.Alloc(m_pfnUcanCallback, GCHandleType.Normal)
             Try
                 tCanStatus = UcanInitHardwareEx(m_UcanHandle, bDeviceNr_p, m_pfnUcanCallback, IntPtr.Zero)
-            Catch Handletckx As System.Runtime.InteropServices.SEHException
+            Catch sehEx As System.Runtime.InteropServices.SEHException
                 tCanStatus = 192
             Catch NullHandle As NullReferenceException
                 m_fHwIsInitialized = True
@@ -833,7 +833,7 @@ Partial Public Class clsUSB_SysTec
             If Me.m_fHwIsInitialized Then
                 Try
                     retVal += CType(UcanDeinitHardware(Me.m_UcanHandle), Byte)
-                Catch NullExceptionTckx As NullReferenceException
+                Catch nullEx As NullReferenceException
                     Console.WriteLine("catched NullReferenceException while executing UcanDeinithardware")
                 End Try
                 Me.m_fHwIsInitialized = False
