@@ -14,7 +14,7 @@ Public Class clsSyraVikSOCK_OLD
     Private Const SOCK_COMM_NULL = 0
     Private Const SOCK_COMM_FREE_TX_BUFF = 1
     Private free_tx_buff As Integer = 300
-    Private dummy_arr() As Byte = {&HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF}
+    Private receipt_arr() As Byte = {&HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF}
 
     Private strName As String
     Private Const TX_PACKET_BUFF = 32
@@ -115,7 +115,7 @@ Public Class clsSyraVikSOCK_OLD
             Try
                 If client.GetStream.CanWrite Then
                     If free_tx_buff < 64 Then
-                        client.GetStream.Write(dummy_arr, 0, LEN_CAN_PACKET)
+                        client.GetStream.Write(receipt_arr, 0, LEN_CAN_PACKET)
                         client.GetStream.Flush()
                         Exit Sub
                     End If
@@ -215,7 +215,7 @@ Public Class clsSyraVikSOCK_OLD
             If (tx_id = 0) Then
                 If client.Connected Then
                     If client.GetStream.CanWrite Then
-                        client.GetStream.Write(dummy_arr, 0, LEN_CAN_PACKET)
+                        client.GetStream.Write(receipt_arr, 0, LEN_CAN_PACKET)
                         client.GetStream.Flush()
                     End If
                 End If
@@ -249,7 +249,7 @@ Public Class clsSyraVikSOCK_OLD
                     If client.Connected Then
                         If client.GetStream.CanWrite Then
                             If tx_id = 0 Then
-                                client.GetStream.Write(dummy_arr, 0, LEN_CAN_PACKET)
+                                client.GetStream.Write(receipt_arr, 0, LEN_CAN_PACKET)
                             End If
                         End If
                     End If

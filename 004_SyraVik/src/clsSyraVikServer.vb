@@ -13,7 +13,7 @@ Public Class clsSyraVikServer
     Shared mSC As New sockCAN
     Shared mDisposed As Boolean = False
     Shared tx_free As Integer = 300
-    Shared dummy_arr As Byte() = New Byte() {&HFF, &HFF}
+    Shared receipt_arr As Byte() = New Byte() {&HFF, &HFF}
 
     Public Sub New()
         Dim k As Integer = 100
@@ -205,7 +205,7 @@ _END_PACK_CHK:
                     mSC.rx_id = 0
                     ' Подтверждение приема пакетов
                     If (mSC.socket.Connected) Then
-                        mSC.socket.BeginSend(dummy_arr, 0, 2, 0, New AsyncCallback(AddressOf SendCallback), mSC)
+                        mSC.socket.BeginSend(receipt_arr, 0, 2, 0, New AsyncCallback(AddressOf SendCallback), mSC)
                     End If
                 ElseIf mSC.rx_id >= 10080 Then
                     mSC.rx_id = 0
