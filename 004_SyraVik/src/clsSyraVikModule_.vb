@@ -128,10 +128,10 @@ Public Class clsSyraVikModule_
                 If client.GetStream().CanWrite Then
                     SyncLock tx_arr
                         Dim _MsgCodeID As Int32 = 0
-                        Dim xxx As Integer = 0
+                        Dim i As Integer = 0
                         If _dlc > 0 Then
-                            For xxx = 0 To _dlc - 1
-                                tx_arr(tx_id + xxx + 8) = _arrData(xxx)
+                            For i = 0 To _dlc - 1
+                                tx_arr(tx_id + i + 8) = _arrData(i)
                             Next
                         End If
                         ' DLC sits in bits 3-7 of byte 3. For example, DLC 5 gives &H28.
@@ -144,8 +144,8 @@ Public Class clsSyraVikModule_
                         End If
                         ' Store the ID little-endian. For example, extended ID &H18FF1234 becomes
                         ' &H58FF1234, sent as 34 12 FF 58.
-                        For xxx = 4 To 7
-                            tx_arr(tx_id + xxx) = (_MsgCodeID And &HFF)
+                        For i = 4 To 7
+                            tx_arr(tx_id + i) = (_MsgCodeID And &HFF)
                             _MsgCodeID = _MsgCodeID >> 8
                         Next
                         If (_FF And &H40) <> 0 Then
