@@ -38,12 +38,12 @@ Partial Public Class MapForm
     ''' Runs only once. Later calls return False and keep the existing controls. The map is created
     ''' first because the list view takes it in its constructor.
     ''' </summary>
-    Public Shadows Function Initilize(cashpath As String, TrackLayerSize As Integer) As Boolean
+    Public Shadows Function Initilize(cachePath As String, TrackLayerSize As Integer) As Boolean
         If (m_IsInitilized) Then
             Return False
         End If
 
-        m_mapcontrol = New map.TrackViewMap(cashpath, TrackLayerSize)
+        m_mapcontrol = New map.TrackViewMap(cachePath, TrackLayerSize)
         m_mapcontrol.Name = "Map"
 
         m_mapcontrol.Dock = DockStyle.Fill

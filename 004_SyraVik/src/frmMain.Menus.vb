@@ -463,14 +463,14 @@ Partial Public Class frmMain
         Dim info1 As FileInfo = New FileInfo(System.Windows.Forms.Application.ExecutablePath)
         ' Directory.Name is only the last folder name, not the full path, so this path resolves
         ' against the current working directory.
-        Dim x_cashe_path As String = info1.Directory.Name & System.IO.Path.DirectorySeparatorChar & "FileCache"
+        Dim cache_path As String = info1.Directory.Name & System.IO.Path.DirectorySeparatorChar & "FileCache"
 
-        If Not System.IO.Directory.Exists(x_cashe_path) Then
-            System.IO.Directory.CreateDirectory(x_cashe_path)
+        If Not System.IO.Directory.Exists(cache_path) Then
+            System.IO.Directory.CreateDirectory(cache_path)
         End If
 
         Using wnd_maps As New MapForm
-            If wnd_maps.Initilize(x_cashe_path, 20000) Then
+            If wnd_maps.Initilize(cache_path, 20000) Then
                 wnd_maps.ShowDialog(Me)
             End If
         End Using
