@@ -447,9 +447,9 @@ End Sub
 ''' &amp;H05 becomes &amp;H50 and &amp;H3A becomes &amp;HA3.
 ''' </summary>
 Friend Sub SWAP(ByRef byte1 As Byte)
-    Dim buface As String
-    buface = Right("0" + Hex(byte1), 2)
-    byte1 = Val("&H" + Mid(buface, 2, 1) + Mid(buface, 1, 1))
+    Dim hexStr As String
+    hexStr = Right("0" + Hex(byte1), 2)
+    byte1 = Val("&H" + Mid(hexStr, 2, 1) + Mid(hexStr, 1, 1))
 End Sub
 
 
