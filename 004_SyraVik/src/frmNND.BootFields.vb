@@ -13,18 +13,18 @@ Partial Public Class frmNND
                 .ReadOnly = True : .BackColor = System.Drawing.Color.FromName("Control")
 
                 Try
-                    For Each xml1 As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
+                    For Each nndRow As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
 
-                        If xml1.Elements("NND_Number").Value = CStr(nndfilter) Then
+                        If nndRow.Elements("NND_Number").Value = CStr(nndfilter) Then
                             Try
-                                ID_HW = xml1.Elements("NND_HW").Value
+                                ID_HW = nndRow.Elements("NND_HW").Value
 
-                                For Each xml2 As XElement In xdocDB.Element("Table").Element("HW").Elements("Element")
-                                    If xml1.Elements("NND_HW").Value = xml2.Elements("ID_HW").Value Then
+                                For Each hwRow As XElement In xdocDB.Element("Table").Element("HW").Elements("Element")
+                                    If nndRow.Elements("NND_HW").Value = hwRow.Elements("ID_HW").Value Then
                                         Try
                                             ' Every HW element with a matching ID is updated, and
                                             ' the file is saved after each one.
-                                            xml2.Elements("HW_Rev").Value = mtbBootRevHW.Text : xdocDB.Save(xdocDBfilename)
+                                            hwRow.Elements("HW_Rev").Value = mtbBootRevHW.Text : xdocDB.Save(xdocDBfilename)
                                         Catch ex As Exception : End Try
                                     End If
                                 Next
@@ -294,18 +294,18 @@ Partial Public Class frmNND
                 .ReadOnly = True : .BackColor = System.Drawing.Color.FromName("Control")
 
                 Try
-                    For Each xml1 As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
+                    For Each nndRow As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
 
-                        If xml1.Elements("NND_Number").Value = CStr(nndfilter) Then
+                        If nndRow.Elements("NND_Number").Value = CStr(nndfilter) Then
                             Try
-                                ID_HW = xml1.Elements("NND_HW").Value
+                                ID_HW = nndRow.Elements("NND_HW").Value
 
-                                For Each xml2 As XElement In xdocDB.Element("Table").Element("HW").Elements("Element")
-                                    If xml1.Elements("NND_HW").Value = xml2.Elements("ID_HW").Value Then
+                                For Each hwRow As XElement In xdocDB.Element("Table").Element("HW").Elements("Element")
+                                    If nndRow.Elements("NND_HW").Value = hwRow.Elements("ID_HW").Value Then
                                         Try
                                             ' Same lookup as for HW_Rev: every matching HW element
                                             ' gets the remark and is saved.
-                                            xml2.Elements("HW_Remark").Value = tbBootRemark.Text : xdocDB.Save(xdocDBfilename)
+                                            hwRow.Elements("HW_Remark").Value = tbBootRemark.Text : xdocDB.Save(xdocDBfilename)
                                         Catch ex As Exception : End Try
                                     End If
                                 Next
@@ -326,19 +326,19 @@ Partial Public Class frmNND
         Dim ID_HW           As String
 
         Try
-            For Each xml1 As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
+            For Each nndRow As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
 
-                If xml1.Elements("NND_Number").Value = CStr(nndfilter) Then
+                If nndRow.Elements("NND_Number").Value = CStr(nndfilter) Then
                     Try
-                        ID_HW = xml1.Elements("NND_HW").Value
+                        ID_HW = nndRow.Elements("NND_HW").Value
 
-                        For Each xml2 As XElement In xdocDB.Element("Table").Element("HW").Elements("Element")
-                            If xml1.Elements("NND_HW").Value = xml2.Elements("ID_HW").Value Then
+                        For Each hwRow As XElement In xdocDB.Element("Table").Element("HW").Elements("Element")
+                            If nndRow.Elements("NND_HW").Value = hwRow.Elements("ID_HW").Value Then
                                 ' Text longer than the HW_Remark stored for this node's hardware
                                 ' is cut back to that length. Setting SelectedText raises
                                 ' TextChanged once more, which then finds equal lengths and stops.
-                                If tbBootRemark.TextLength > xml2.Elements("HW_Remark").Value.Length Then
-                                    tbBootRemark.SelectionStart = xml2.Elements("HW_Remark").Value.Length
+                                If tbBootRemark.TextLength > hwRow.Elements("HW_Remark").Value.Length Then
+                                    tbBootRemark.SelectionStart = hwRow.Elements("HW_Remark").Value.Length
                                     tbBootRemark.SelectionLength = tbBootRemark.TextLength - tbBootRemark.SelectionStart
                                     tbBootRemark.SelectedText = ""
                                 End If
@@ -445,11 +445,11 @@ Partial Public Class frmNND
                 Else
                     Dim tempInt As Integer
                     tempInt = 0
-                    For Each xml1 As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
-                        If xml1.Elements("NND_Number").Value = CStr(nndfilter) Then
+                    For Each nndRow As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
+                        If nndRow.Elements("NND_Number").Value = CStr(nndfilter) Then
 
-                            For Each xml2 As XElement In xdocDB.Element("Table").Element("HW").Elements("Element")
-                                If xml1.Elements("NND_HW").Value = xml2.Elements("ID_HW").Value Then
+                            For Each hwRow As XElement In xdocDB.Element("Table").Element("HW").Elements("Element")
+                                If nndRow.Elements("NND_HW").Value = hwRow.Elements("ID_HW").Value Then
                                     tempInt += 1
                                 End If
                             Next
@@ -473,16 +473,16 @@ Partial Public Class frmNND
                         ' Manufacturer, MCU and PCB fields are copied from the database into the
                         ' new NND's slot before BOOT_NND_Init is called. CByte throws on values
                         ' outside 0-255.
-                        For Each xml1 As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
-                            If xml1.Elements("NND_Number").Value = CStr(nndfilter) Then
+                        For Each nndRow As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
+                            If nndRow.Elements("NND_Number").Value = CStr(nndfilter) Then
 
-                                For Each xml2 As XElement In xdocDB.Element("Table").Element("HW").Elements("Element")
-                                    If xml1.Elements("NND_HW").Value = xml2.Elements("ID_HW").Value Then
-                                        arrCAN(Me.mCAN).arrNND(newNND).idManuf = CByte(xml1.Elements("NND_Manufacture").Value)
-                                        arrCAN(Me.mCAN).arrNND(newNND).idMCU = CByte(xml1.Elements("NND_MCU").Value)
-                                        arrCAN(Me.mCAN).arrNND(newNND).PCB_Type = xml2.Elements("HW_Type").Value
-                                        arrCAN(Me.mCAN).arrNND(newNND).PCB_Code = xml2.Elements("HW_Code").Value
-                                        arrCAN(Me.mCAN).arrNND(newNND).PCB_Rev = xml2.Elements("HW_Rev").Value
+                                For Each hwRow As XElement In xdocDB.Element("Table").Element("HW").Elements("Element")
+                                    If nndRow.Elements("NND_HW").Value = hwRow.Elements("ID_HW").Value Then
+                                        arrCAN(Me.mCAN).arrNND(newNND).idManuf = CByte(nndRow.Elements("NND_Manufacture").Value)
+                                        arrCAN(Me.mCAN).arrNND(newNND).idMCU = CByte(nndRow.Elements("NND_MCU").Value)
+                                        arrCAN(Me.mCAN).arrNND(newNND).PCB_Type = hwRow.Elements("HW_Type").Value
+                                        arrCAN(Me.mCAN).arrNND(newNND).PCB_Code = hwRow.Elements("HW_Code").Value
+                                        arrCAN(Me.mCAN).arrNND(newNND).PCB_Rev = hwRow.Elements("HW_Rev").Value
                                     End If
                                 Next
                                 Exit For
