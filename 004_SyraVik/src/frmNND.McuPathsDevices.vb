@@ -24,7 +24,7 @@ Partial Public Class frmNND
                 If (answID_MCU <> "") Then
                     Dim countNND As Integer = 0
                     Dim countPROG As Integer = 0
-                    Dim xnndNND As XElement
+                    Dim newNndRow As XElement
                     For Each elemDB As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
                         If elemDB.Elements("NND_Number").Value = mNND Then
                             countNND += 1
@@ -35,20 +35,20 @@ Partial Public Class frmNND
                         End If
                     Next
                     mMCU = answID_MCU
-                    xnndNND = <Element></Element>
+                    newNndRow = <Element></Element>
                     If (countNND = 0) Then
-                        xnndNND.Add(New XElement("ID_NND", idNND))
-                        xnndNND.Add(New XElement("NND_Number", mNND))
-                        xnndNND.Add(New XElement("NND_CAN", mCAN))
-                        xnndNND.Add(New XElement("NND_CRIS", find_CRIS(mNND)))
-                        xnndNND.Add(New XElement("NND_MCU", mMCU))
-                        xnndNND.Add(New XElement("NND_Mark"))
-                        xnndNND.Add(New XElement("NND_PathAPP"))
-                        xnndNND.Add(New XElement("NND_Manufacture"))
-                        xnndNND.Add(New XElement("NND_OBJs"))
-                        xnndNND.Add(New XElement("NND_OBJmodelID"))
-                        xnndNND.Add(New XElement("NND_Filter"))
-                        xnndNND.Add(New XElement("NND_HW"))
+                        newNndRow.Add(New XElement("ID_NND", idNND))
+                        newNndRow.Add(New XElement("NND_Number", mNND))
+                        newNndRow.Add(New XElement("NND_CAN", mCAN))
+                        newNndRow.Add(New XElement("NND_CRIS", find_CRIS(mNND)))
+                        newNndRow.Add(New XElement("NND_MCU", mMCU))
+                        newNndRow.Add(New XElement("NND_Mark"))
+                        newNndRow.Add(New XElement("NND_PathAPP"))
+                        newNndRow.Add(New XElement("NND_Manufacture"))
+                        newNndRow.Add(New XElement("NND_OBJs"))
+                        newNndRow.Add(New XElement("NND_OBJmodelID"))
+                        newNndRow.Add(New XElement("NND_Filter"))
+                        newNndRow.Add(New XElement("NND_HW"))
                         For Each elemDB As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
                             If elemDB.Elements("NND_Number").Value = mNND Then
                                 idNND = elemDB.Elements("ID_NND").Value
@@ -70,7 +70,7 @@ Partial Public Class frmNND
                         Case 0
                             Button_ChangePROG.Visible = False
                             If (countNND = 0) Then
-                                xnndNND.Add(New XElement("NND_PROG", 1))
+                                newNndRow.Add(New XElement("NND_PROG", 1))
                             Else
                                 For Each elemDB As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
                                     If (elemDB.Elements("NND_Number").Value = mNND) Then
@@ -84,7 +84,7 @@ Partial Public Class frmNND
                             If (countNND = 0) Then
                                 For Each elemDB As XElement In xdocDB.Element("Table").Element("PROG").Elements("Element")
                                     If (elemDB.Elements("PROG_MCU").Value = answID_MCU) Then
-                                        xnndNND.Add(New XElement("NND_PROG", elemDB.Elements("ID_PROG").Value))
+                                        newNndRow.Add(New XElement("NND_PROG", elemDB.Elements("ID_PROG").Value))
                                         Exit For
                                     End If
                                 Next
@@ -120,7 +120,7 @@ Partial Public Class frmNND
                     ' Appended after the program step, so any NND_PROG added above is part of the
                     ' new record.
                     If (countNND = 0) Then
-                        xdocDB.Element("Table").Element("NND").Add(xnndNND)
+                        xdocDB.Element("Table").Element("NND").Add(newNndRow)
                     End If
                     xdocDB.Save(xdocDBfilename)
                     ViewGroup_MCU()

@@ -243,12 +243,12 @@ Partial Public Class frmNND
         Next
 
         Dim _note As String = ""
-        For Each _HWS In xdocDB.Element("Table").Element("NND").Elements("Element")
-            If _HWS.Elements("NND_Number").Value = CType(mNND, String) Then
+        For Each nndRow In xdocDB.Element("Table").Element("NND").Elements("Element")
+            If nndRow.Elements("NND_Number").Value = CType(mNND, String) Then
                 ' There is no Exit For here, so when several HW entries match, the last one's note
                 ' wins.
                 For Each _HW In xdocDB.Element("Table").Element("HW").Elements("Element")
-                    If _HWS.Elements("NND_HW").Value = _HW.Elements("ID_HW").Value Then _note = If(_HW.Elements("HW_Reserve").Value, "")
+                    If nndRow.Elements("NND_HW").Value = _HW.Elements("ID_HW").Value Then _note = If(_HW.Elements("HW_Reserve").Value, "")
                 Next
                 Exit For
             End If
