@@ -263,24 +263,24 @@ Partial Public Class frmMain
 
         ' load from xdoc
 
-        For Each xelement1 As XElement In xdoc.Element("Table").Elements("Element")
+        For Each setting As XElement In xdoc.Element("Table").Elements("Element")
             ' Stored values are strings converted implicitly; a Debug, ViewMessages, GoBoot or
             ' StartApp value that is not a Boolean string throws here, outside any Try.
-            Select Case xelement1.Element("Name").Value
+            Select Case setting.Element("Name").Value
                 Case "Debug"
-                    isDebug = xelement1.Elements("Value").Value
+                    isDebug = setting.Elements("Value").Value
                 Case "ViewMessages"
-                    isViewMess = xelement1.Elements("Value").Value
+                    isViewMess = setting.Elements("Value").Value
                 Case "GoBoot"
-                    isGoBoot = xelement1.Elements("Value").Value
+                    isGoBoot = setting.Elements("Value").Value
                 Case "StartApp"
-                    isStartApp = xelement1.Elements("Value").Value
+                    isStartApp = setting.Elements("Value").Value
                 Case "HeightListNND"
                     Try
-                        SplitContainer1.SplitterDistance = xelement1.Elements("Value").Value
+                        SplitContainer1.SplitterDistance = setting.Elements("Value").Value
                     Catch ex As Exception
                         Try
-                            xelement1.Elements("Value").Value = Nothing
+                            setting.Elements("Value").Value = Nothing
                         Catch exv As Exception
                         End Try
                     End Try
@@ -288,11 +288,11 @@ Partial Public Class frmMain
                     Try
                         ' A non-numeric port falls back to the current PORT_NUM_CAN_SERVER and
                         ' that value is written back into xdoc.
-                        portNum = xelement1.Elements("Value").Value
+                        portNum = setting.Elements("Value").Value
                     Catch ex As Exception
                         Try
                             portNum = modSyraVikSock.PORT_NUM_CAN_SERVER
-                            xelement1.Elements("Value").Value = portNum
+                            setting.Elements("Value").Value = portNum
 
                         Catch exv As Exception
                         End Try
@@ -301,17 +301,17 @@ Partial Public Class frmMain
                     Try
                         ' Non-numeric text or a number above 255 fails the Byte conversion; the
                         ' current g_can is then written back instead.
-                        g_can = CType(xelement1.Elements("Value").Value, Byte)
+                        g_can = CType(setting.Elements("Value").Value, Byte)
                     Catch ex As Exception
                         Try
-                            xelement1.Elements("Value").Value = g_can
+                            setting.Elements("Value").Value = g_can
                         Catch exv As Exception
                         End Try
                     End Try
                 ' The key is matched as spelled, "OlwaysOnTop", so it must stay that way in the
                 ' settings.
                 Case "OlwaysOnTop"
-                    SetOnTop(xelement1.Elements("Value").Value)
+                    SetOnTop(setting.Elements("Value").Value)
             End Select
         Next
 
@@ -378,12 +378,12 @@ Partial Public Class frmMain
 
         ' This second pass runs only after ComboBox_CRIS is filled, because SELECT_CRIS needs its
         ' items.
-        For Each xelement1 As XElement In xdoc.Element("Table").Elements("Element")
-            Dim valname As String = xelement1.Element("Name").Value
+        For Each setting As XElement In xdoc.Element("Table").Elements("Element")
+            Dim valname As String = setting.Element("Name").Value
             Select Case valname
                 Case "CRIS"
                     Try
-                        Dim val1 As Integer = xelement1.Elements("Value").Value
+                        Dim val1 As Integer = setting.Elements("Value").Value
                         ' Only indexes 1 to Count - 2 are restored; 0 and the last item are
                         ' skipped.
                         If val1 > 0 And val1 < ComboBox_CRIS.Items.Count - 1 Then
@@ -391,7 +391,7 @@ Partial Public Class frmMain
                         End If
                     Catch ex As Exception
                         Try
-                            xelement1.Elements("Value").Value = Nothing
+                            setting.Elements("Value").Value = Nothing
                         Catch exv As Exception
                         End Try
                     End Try
