@@ -11,14 +11,14 @@ Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Timer_123 polls the mouse every 50 ms. When hidden it watches for the pointer at the left
+    ''' Timer_MouseWatch polls the mouse every 50 ms. When hidden it watches for the pointer at the left
     ''' screen edge. When shown it counts down the delay and hands off to Timer_AutoHide once it
     ''' runs out.
     ''' </summary>
-    Private Sub Timer_123_Tick(source As Object, e As ElapsedEventArgs)
+    Private Sub Timer_MouseWatch_Tick(source As Object, e As ElapsedEventArgs)
         ' The 50 ms interval must match the 50 subtracted from TOD_VARIABLE per tick, so the
         ' countdown stays in milliseconds.
-        Timer_123.Interval = 50
+        Timer_MouseWatch.Interval = 50
         Select Case ModeAH
             Case ModeAutoHide.HIDE
                 ' Only 3 pixels of the hidden panel stay on screen, so the pointer must be within
@@ -26,12 +26,12 @@ Partial Public Class frmMain
                 If (Control.MousePosition.X <= 2) Then
                     Me.Left = 0
                     ModeAH = ModeAutoHide.SHOW
-                    Timer_123.Stop()
-                    Timer_123.Start()
+                    Timer_MouseWatch.Stop()
+                    Timer_MouseWatch.Start()
                 End If
 
-                Timer_123.Stop()
-                Timer_123.Start()
+                Timer_MouseWatch.Stop()
+                Timer_MouseWatch.Start()
 
             Case ModeAutoHide.SHOW
                 ' The countdown fires only on an exact 0. A delay that is not a multiple of 50
@@ -41,22 +41,22 @@ Partial Public Class frmMain
                 ' panel hides only after the pointer has stayed off it for TOD_CONST ms.
                 If (Control.MousePosition.X < Me.Width) Then
                     TOD_VARIABLE = TOD_CONST
-                    Timer_123.Stop()
-                    Timer_123.Start()
+                    Timer_MouseWatch.Stop()
+                    Timer_MouseWatch.Start()
                 End If
 
                 If TOD_VARIABLE = 0 Then
                     ModeAH = ModeAutoHide.HIDING
-                    Timer_123.Stop()
+                    Timer_MouseWatch.Stop()
                     Timer_AutoHide.Start()
-                    Timer_123.Start()
+                    Timer_MouseWatch.Start()
                     ' The countdown is reloaded here so the next SHOW period starts from the full
                     ' delay.
                     TOD_VARIABLE = TOD_CONST
 
                 Else
-                    Timer_123.Stop()
-                    Timer_123.Start()
+                    Timer_MouseWatch.Stop()
+                    Timer_MouseWatch.Start()
 
                 End If
 
@@ -65,7 +65,7 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' Slides the panel left by SpeedOfHD pixels every 7 ms while HIDING. In HIDE it stops itself
-    ''' and gives control back to Timer_123.
+    ''' and gives control back to Timer_MouseWatch.
     ''' </summary>
     Private Sub Timer_AutoHide_Tick(source As Object, e As ElapsedEventArgs)
         Select Case ModeAH
@@ -84,15 +84,15 @@ Partial Public Class frmMain
                 If ((Me.Width + Me.Left) <= 2) Then
                     Timer_AutoHide.Stop()
                     ' Parks the panel with 3 pixels visible. For example, Width 200 gives Left
-                    ' -197, which leaves the strip Timer_123 watches for.
+                    ' -197, which leaves the strip Timer_MouseWatch watches for.
                     Me.Left = -Me.Width + 3
                     ModeAH = ModeAutoHide.HIDE
-                    Timer_123.Start()
+                    Timer_MouseWatch.Start()
                 End If
 
             Case ModeAutoHide.HIDE
                 Timer_AutoHide.Stop()
-                Timer_123.Start()
+                Timer_MouseWatch.Start()
 
 
         End Select
@@ -170,12 +170,12 @@ Partial Public Class frmMain
         If _val = True Then
             MenuItem_AutoHideSettings.Enabled = True
             AddHandler Timer_AutoHide.Elapsed, AddressOf Timer_AutoHide_Tick
-            AddHandler Timer_123.Elapsed, AddressOf Timer_123_Tick
+            AddHandler Timer_MouseWatch.Elapsed, AddressOf Timer_MouseWatch_Tick
 
         Else
             MenuItem_AutoHideSettings.Enabled = False
             RemoveHandler Timer_AutoHide.Elapsed, AddressOf Timer_AutoHide_Tick
-            RemoveHandler Timer_123.Elapsed, AddressOf Timer_123_Tick
+            RemoveHandler Timer_MouseWatch.Elapsed, AddressOf Timer_MouseWatch_Tick
         End If
 
 
@@ -199,7 +199,7 @@ Partial Public Class frmMain
     Private Sub MenuItem_Delay_Click(sender As Object, e As System.EventArgs) Handles MenuItem_DelayFastest.Click, MenuItem_DelayFast.Click, MenuItem_DelayNormal.Click, MenuItem_DelaySlow.Click
 
         RemoveHandler Timer_AutoHide.Elapsed, AddressOf Timer_AutoHide_Tick
-        RemoveHandler Timer_123.Elapsed, AddressOf Timer_123_Tick
+        RemoveHandler Timer_MouseWatch.Elapsed, AddressOf Timer_MouseWatch_Tick
 
         ' All four entries are cleared first so that only the clicked one ends up checked.
         MenuItem_DelayFastest.Checked = False

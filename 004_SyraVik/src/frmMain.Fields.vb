@@ -118,7 +118,7 @@ Partial Public Class frmMain
     Dim D_state As Integer = 2
     Dim S_state As Integer = 2
     Friend WithEvents Timer_AutoHide As New System.Timers.Timer
-    Friend WithEvents Timer_123 As New System.Timers.Timer
+    Friend WithEvents Timer_MouseWatch As New System.Timers.Timer
     Dim ModeAH As ModeAutoHide = ModeAutoHide.SHOW
     Dim TIME_SHOW As Integer = 1000
     Dim MIBool As Boolean = True

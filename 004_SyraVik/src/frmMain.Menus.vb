@@ -564,7 +564,7 @@ Partial Public Class frmMain
     '****************************************
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Timer events then run on the form's thread, so they can touch controls.
-        Timer_123.SynchronizingObject = Me
+        Timer_MouseWatch.SynchronizingObject = Me
         Timer_AutoHide.SynchronizingObject = Me
 
         ' Both states default to 0. Stored values outside 0-3 are ignored, and a non-numeric value
@@ -631,7 +631,7 @@ Partial Public Class frmMain
             End Select
         Next
 
-        Timer_123.Start()
+        Timer_MouseWatch.Start()
 
         CheckForUpdates()
         CheckNinaFont()
