@@ -70,7 +70,7 @@ Partial Public Class frmMain
     Private Sub Timer_AutoHide_Tick(source As Object, e As ElapsedEventArgs)
         Select Case ModeAH
             Case ModeAutoHide.HIDING
-                Timer_AutoHide.Interval = 7
+                Timer_AutoHide.Interval = TIME_AUTOHIDING
                 Me.Left -= SpeedOfHD
                 ' The pointer catching up with the sliding panel's right edge cancels the slide
                 ' and snaps the panel fully back.

@@ -78,7 +78,7 @@ Partial Public Class frmMain
             ' Releasing capture and then sending WM_NCLBUTTONDOWN with hit-test 2 (caption)
             ' lets the window be dragged by its status strip.
             ReleaseCapture()
-            SendMessage(Me.Handle, WM_NCLBUTTONDOWN, 2, 0)
+            SendMessage(Me.Handle, WM_NCLBUTTONDOWN, HT_CAPTION, 0)
         End If
     End Sub
 
@@ -473,8 +473,8 @@ Partial Public Class frmMain
         toolBar1.Buttons(2).ToolTipText = "Options"
         toolBar1.Buttons(3).ToolTipText = "Chip"
 
-        toolBar1.Buttons(4).ToolTipText = ButtonKey_APP
-        toolBar1.Buttons(4).Tag = ButtonKey_APP
+        toolBar1.Buttons(ButtonIndex_APP).ToolTipText = ButtonKey_APP
+        toolBar1.Buttons(ButtonIndex_APP).Tag = ButtonKey_APP
 
         toolBar1.Buttons(5).ToolTipText = "Olways On Top"
 
@@ -519,7 +519,7 @@ Partial Public Class frmMain
                             ' the buttons expect the app icon at index 4.
                             imageList1.Images.Clear()
                             toolBar1_BuildImageList()
-                            toolBar1.Buttons(4).ImageIndex = 4
+                            toolBar1.Buttons(ButtonIndex_APP).ImageIndex = 4
                             toolBar1.Refresh()
                         End If
                     End If
