@@ -366,14 +366,14 @@ Partial Public Class frmMain
         '  to_map3
 
 
-        ReDim arrNNDopen(4, 255)
+        ReDim arrNNDopen(MAX_CAN, MAX_NND)
 
         ' arr CAN
-        ReDim arrCAN(4)
+        ReDim arrCAN(MAX_CAN)
 
-        For i As Integer = 1 To 4
+        For i As Integer = 1 To MAX_CAN
             ' arrCAN has indexes 0 to 4; only buses 1 to 4 get arrNND with 256 entries, 0 to 255.
-            ReDim arrCAN(i).arrNND(255)
+            ReDim arrCAN(i).arrNND(MAX_NND)
         Next
 
         ' This second pass runs only after ComboBox_CRIS is filled, because SELECT_CRIS needs its
