@@ -61,8 +61,8 @@ Public Module modCAN
 
     Private lastTime As Integer
 
-    Public waitDefault As Double = 1000
-    Public waitShort As Double = 100
+    Public waitDefault As Double = cwaitDefault
+    Public waitShort As Double = cwaitShort
 
     Friend can_arr(7) As Byte
 
@@ -77,7 +77,7 @@ Public Module modCAN
     Public _OK As Byte = 0
     Public _ERR As Byte = 1
     Public _WARNING As Byte = 255
-    Public _ME As Byte = 254
+    Public _ME As Byte = NND_ME
     Public _ALL As Byte = 255
 
 #Region " ======================== CAN.id MESSAGE ====================="
