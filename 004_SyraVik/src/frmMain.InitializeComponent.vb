@@ -811,7 +811,7 @@ Partial Public Class frmMain
         Me.CheckBox_FiltrLOG.Location = New System.Drawing.Point(3, 22)
         Me.CheckBox_FiltrLOG.Name = "CheckBox_FiltrLOG"
         Me.CheckBox_FiltrLOG.Size = New System.Drawing.Size(16, 16)
-        Me.CheckBox_FiltrLOG.TabIndex = BUTTON_SIZE
+        Me.CheckBox_FiltrLOG.TabIndex = 23
         '
         'CheckBox_ViewMess
         '
