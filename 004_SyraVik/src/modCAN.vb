@@ -193,30 +193,25 @@ Public Module modCAN
     End Function
 
     Public Function g_id(ByVal _mess As Integer) As Integer
-        Dim id As Integer = _mess + (CInt(modCC01.g_XAF.NND) << 5) + (CInt(modCC01.g_XAF.CRIS) << 1)
-        Return id
+        Return _mess + (CInt(modCC01.g_XAF.NND) << 5) + (CInt(modCC01.g_XAF.CRIS) << 1)
     End Function
 
     Public Function g_id_ME(ByVal _mess As Integer) As Integer
         ' Adding 30 puts channel 15 (30 / 2) into the channel field.
-        Dim id As Integer = _mess + (CInt(_ME) << 5) + 30
-        Return id
+        Return _mess + (CInt(_ME) << 5) + 30
     End Function
 
     Public Function g_id_ISP(ByVal _mess As Integer) As Integer
-        Dim id As Integer = _mess + modCC01.g_XAF.CRIS * 16
-        Return id
+        Return _mess + modCC01.g_XAF.CRIS * 16
     End Function
 
     Public Function g_mess(ByVal _mess As Integer) As Integer
         ' Clears bits 0 to 12, which hold the node and channel, and leaves only the message code.
-        Dim mess As Integer = CInt(_mess And &HFFFFE000L)
-        Return mess
+        Return CInt(_mess And &HFFFFE000L)
     End Function
 
     Public Function g_mess_obj(ByVal _mess As Integer) As Integer
-        Dim mess As Integer = CInt(_mess And &HFFE00000L)
-        Return mess
+        Return CInt(_mess And &HFFE00000L)
     End Function
 
     Public Function g_nnd(ByVal _id As Integer) As Byte
@@ -230,15 +225,13 @@ Public Module modCAN
 
     Public Function g_cris(ByVal _id As Integer) As Byte
         ' The low five bits hold channel * 2. For example, &H1A gives 13.
-        Dim cris As Byte = CByte((_id And 31) / 2)
-        Return cris
+        Return CByte((_id And 31) / 2)
     End Function
 
     Public Function g_id_obj(ByVal _mess As Integer, ByVal _nnd_dist As Byte, ByVal _nnd_source As Byte, ByVal _cris As Byte) As Integer
         ' The destination node goes to bit 13 and the source node to bit 5. For example, dist 2
         ' and source 1 add 16384 + 32.
-        Dim id As Integer = _mess + _nnd_dist * 8192 + _nnd_source * 32
-        Return id
+        Return _mess + _nnd_dist * 8192 + _nnd_source * 32
     End Function
 
     Public Function g_mesw_dist_me(ByVal _mesw As Integer, ByVal _nnd_dist As Byte) As Integer
