@@ -25,8 +25,7 @@ Partial Public Class frmMain
         Dim part As String() = Split(_str, " ")
         'собираем CAN поля
         If Strings.Right(part(14), 2) <> "ms" Then
-            _msgCAN = Nothing
-            Return _msgCAN
+            Return Nothing
         End If
         Try
             ' CShort rejects values outside -32768..32767, so a larger time returns Nothing. The
@@ -34,8 +33,7 @@ Partial Public Class frmMain
             cnt = CShort(Strings.Left(part(14), part(14).Length - 2))
         Catch ex As Exception
 
-            _msgCAN = Nothing
-            Return _msgCAN
+            Return Nothing
         End Try
         _msgCAN(2) = CByte(cnt And &HFF)
         _msgCAN(3) = CByte((cnt >> 8) And &HFF)
@@ -63,8 +61,7 @@ Partial Public Class frmMain
                         REF_UNSNUM = REF_UNSNUM << 8
                         REF_UNSNUM = REF_UNSNUM Or CByte("&H" & sel)
                     Catch ex As Exception
-                        _msgCAN = Nothing
-                        Return _msgCAN
+                        Return Nothing
                     End Try
             End Select
         Next
@@ -110,19 +107,16 @@ Partial Public Class frmMain
                             ind += 9
                             Continue For
                         Else
-                            _msgCAN = Nothing
-                            Return _msgCAN
+                            Return Nothing
                         End If
                     Else
-                        _msgCAN = Nothing
-                        Return _msgCAN
+                        Return Nothing
                     End If
                 Case Else
                     Try
                         _msgCAN(cnt) = CByte("&H" & sel)
                     Catch ex As Exception
-                        _msgCAN = Nothing
-                        Return _msgCAN
+                        Return Nothing
                     End Try
             End Select
             cnt += 1

@@ -233,8 +233,7 @@ Partial Public Class frmMain
                     ' e.g. "1A" matches "app_1A.hex". Returns "" when there is no match or the
                     ' folder cannot be read.
                     If Microsoft.VisualBasic.Right(aFile.Name, 6) = (nnd + ".hex") Then
-                        path = aFile.FullName
-                        Return path
+                        Return aFile.FullName
                     End If
                 End If
             Next
