@@ -105,7 +105,7 @@ Partial Public Class clsUSB_SysTec
             instance = Nothing
             instance.m_bData = CType(Array.CreateInstance(GetType(Byte), 8), Byte())
 
-            instance.m_bDLC = CByte(8)
+            instance.m_bDLC = 8
             instance.m_bFF = m_bFF_p
             instance.m_dwID = m_dwID_p
 
@@ -141,11 +141,11 @@ Partial Public Class clsUSB_SysTec
             ' the open device.
             SyncLock Me
                 If Me.m_fCh0IsInitialized Then
-                    UcanDeinitCanEx(Me.m_UcanHandle, CByte(0))
+                    UcanDeinitCanEx(Me.m_UcanHandle, 0)
                     Me.m_fCh0IsInitialized = False
                 End If
                 If Me.m_fCh1IsInitialized Then
-                    UcanDeinitCanEx(Me.m_UcanHandle, CByte(1))
+                    UcanDeinitCanEx(Me.m_UcanHandle, 1)
                     Me.m_fCh1IsInitialized = False
                 End If
                 If Me.m_fHwIsInitialized Then

@@ -684,7 +684,7 @@ Partial Public Class clsUSB_SysTec
     ''' </summary>
     Public Function ResetCan(ByVal pbChannel_p As Byte) As Byte
         ' The driver's reserved argument must be zero.
-        Return UcanResetCanEx(m_UcanHandle, pbChannel_p, CInt(0))
+        Return UcanResetCanEx(m_UcanHandle, pbChannel_p, 0)
 
     End Function
 #End Region
@@ -823,16 +823,16 @@ Partial Public Class clsUSB_SysTec
             ' Channels are closed before the hardware, while the handle still refers to the
             ' device.
             If Me.m_fCh0IsInitialized Then
-                retVal += CType(UcanDeinitCanEx(Me.m_UcanHandle, CByte(0)), Byte)
+                retVal += UcanDeinitCanEx(Me.m_UcanHandle, 0)
                 Me.m_fCh0IsInitialized = False
             End If
             If Me.m_fCh1IsInitialized Then
-                retVal += CType(UcanDeinitCanEx(Me.m_UcanHandle, CByte(1)), Byte)
+                retVal += UcanDeinitCanEx(Me.m_UcanHandle, 1)
                 Me.m_fCh1IsInitialized = False
             End If
             If Me.m_fHwIsInitialized Then
                 Try
-                    retVal += CType(UcanDeinitHardware(Me.m_UcanHandle), Byte)
+                    retVal += UcanDeinitHardware(Me.m_UcanHandle)
                 Catch nullEx As NullReferenceException
                     Console.WriteLine("catched NullReferenceException while executing UcanDeinithardware")
                 End Try
