@@ -103,7 +103,7 @@ Partial Public Class clsUSB_SysTec
             ' Assigning Nothing zeroes every field, including m_dwTime, before the chosen fields
             ' are set.
             instance = Nothing
-            instance.m_bData = CType(Array.CreateInstance(GetType(Byte), 8), Byte())
+            instance.m_bData = New Byte(7) {}
 
             instance.m_bDLC = 8
             instance.m_bFF = m_bFF_p
