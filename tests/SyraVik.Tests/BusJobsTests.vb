@@ -19,7 +19,7 @@ Public Class BusJobsTests
         Sub New()
             Dim tray As IntPtr = TrayForm.Handle   ' the accept posts a balloon to the tray form
             ' clsBoot's timers synchronize on frmMain's default instance: a new one each test, with no
-            ' window until a test makes it (Job 7, whose Read serves it).
+            ' window until a test makes it (LoadAllFlashesNodeFromCrisFolder, whose Read serves it).
             If SyraVik.My.MyProject.Forms.frmMain.IsHandleCreated Then SyraVik.My.MyProject.Forms.frmMain = Nothing
             Dim l As New TcpListener(IPAddress.Loopback, 0)
             l.Start()
@@ -101,9 +101,9 @@ Public Class BusJobsTests
         End Sub
     End Class
 
-    ''' <summary>Job 1: # > Port reconnects; the status answer reaches hwCAN; "u" sends the free-buffer frame.</summary>
+    ''' <summary># > Port reconnects; the status answer reaches hwCAN; "u" sends the free-buffer frame.</summary>
     <Fact>
-    Public Sub Job1_PortStatusAndFreeBuffer()
+    Public Sub PortStatusAndFreeBuffer()
         g_can = 1
         Using gw As New Gateway
             gw.Status(64)
@@ -117,9 +117,9 @@ Public Class BusJobsTests
         End Using
     End Sub
 
-    ''' <summary>Job 1: a gateway that ends and connects again is served, without # > Port.</summary>
+    ''' <summary>A gateway that ends and connects again is served, without # > Port.</summary>
     <Fact>
-    Public Sub Job1_GatewayThatReconnectsIsServed()
+    Public Sub GatewayThatReconnectsIsServed()
         g_can = 1
         Using gw As New Gateway
             gw.Status(64)
@@ -149,9 +149,9 @@ Public Class BusJobsTests
         End SyncLock
     End Sub
 
-    ''' <summary>Job 2: a node's answer to the info request reaches frmMain's handler as (CAN, NND, CRIS).</summary>
+    ''' <summary>A node's answer to the info request reaches frmMain's handler as (CAN, NND, CRIS).</summary>
     <Fact>
-    Public Sub Job2_NodeAnswerIsReported()
+    Public Sub NodeAnswerIsReported()
         g_can = 1
         infos.Clear()
         AddHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo
@@ -172,9 +172,9 @@ Public Class BusJobsTests
         End SyncLock
     End Sub
 
-    ''' <summary>Job 3: with View Messages on, a received frame gives the LOG line whose columns the filters read.</summary>
+    ''' <summary>With View Messages on, a received frame gives the LOG line whose columns the filters read.</summary>
     <Fact>
-    Public Sub Job3_ViewMessagesLogsFrame()
+    Public Sub ViewMessagesLogsFrame()
         g_can = 1
         logLines.Clear()
         bViewMess = True
@@ -212,9 +212,9 @@ Public Class BusJobsTests
         Return dir
     End Function
 
-    ''' <summary>Job 4: # > Set Time > UTC sends the BCD time frame to all nodes.</summary>
+    ''' <summary># > Set Time > UTC sends the BCD time frame to all nodes.</summary>
     <Fact>
-    Public Sub Job4_SetTimeUtcSendsBcdFrame()
+    Public Sub SetTimeUtcSendsBcdFrame()
         g_can = 1
         Using gw As New Gateway, form As New frmMain
             gw.Status(64)
@@ -231,9 +231,9 @@ Public Class BusJobsTests
         OnInfo(can, nnd, cris, &H4000, data)
     End Sub
 
-    ''' <summary>Job 5: # > Message > Demo adds the chosen node from its TBus row, and removes it by the disconnect alarm.</summary>
+    ''' <summary># > Message > Demo adds the chosen node from its TBus row, and removes it by the disconnect alarm.</summary>
     <Fact>
-    Public Sub Job5_DemoAddsAndRemovesNode()
+    Public Sub DemoAddsAndRemovesNode()
         LoadDataCopy()
         g_can = 1
         infos.Clear()
@@ -255,12 +255,12 @@ Public Class BusJobsTests
     End Sub
 
     ''' <summary>
-    ''' Job 6: the start restores the CRIS group of Registry.xml, and choosing a group, after another
+    ''' The start restores the CRIS group of Registry.xml, and choosing a group, after another
     ''' one, fills the node combo and NND box with its nodes; its MCU list sets the group's MCU and the
     ''' MCU of its nodes in TBus-5.0.xml (the CC01 node sits in the Service group and keeps its own).
     ''' </summary>
     <Fact>
-    Public Sub Job6_McuPerCrisUpdatesTBus()
+    Public Sub McuPerCrisUpdatesTBus()
         Dim dir As String = LoadDataCopy()
         Dim events As clsEventsCAN = evCAN, start As frmMain = StartForm
         evCAN = New clsEventsCAN    ' the handlers that Load adds stay with this window
@@ -287,9 +287,9 @@ Public Class BusJobsTests
         Assert.Equal({"1", "1", "1", "4", "4", "3", "4", "4"}, db...<NND>.<Element>.<NND_MCU>.Select(Function(x) x.Value).ToArray)
     End Sub
 
-    ''' <summary>Job 8: the node list's Properties ... opens frmNND for the chosen node.</summary>
+    ''' <summary>The node list's Properties ... opens frmNND for the chosen node.</summary>
     <Fact>
-    Public Sub Job8_PropertiesOpensNodeWindow()
+    Public Sub PropertiesOpensNodeWindow()
         LoadDataCopy()
         ReDim arrNNDopen(4, 255)
         Using gw As New Gateway, form As New frmMain
@@ -311,12 +311,12 @@ Public Class BusJobsTests
     End Sub
 
     ''' <summary>
-    ''' Job 7: the Boot tab's Load all flashes node &amp;H20 (already in its boot loader) from the CRIS
+    ''' The Boot tab's Load all flashes node &amp;H20 (already in its boot loader) from the CRIS
     ''' folder's app_20.hex, placed by TBus PROG 2 at &amp;H08010000: size, one page of 128 bytes in
     ''' 6-byte buffer frames, finish; the node's answers given by the gateway side.
     ''' </summary>
     <Fact>
-    Public Sub Job7_LoadAllFlashesNodeFromCrisFolder()
+    Public Sub LoadAllFlashesNodeFromCrisFolder()
         Dim dir As String = LoadDataCopy()
         IO.File.WriteAllLines(IO.Path.Combine(dir, "app_20.hex"), {":020000040801F1", ":1000000000000000415050200000000000000000EF",
             ":1000100020000000000000000000000000000000C0", ":1000200000000000000000000000000000000000D0", ":1000300000000000000000000000000000000000C0",
