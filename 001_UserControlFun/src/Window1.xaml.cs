@@ -1114,8 +1114,8 @@ namespace UserControlFun {
                 }
                 else {
                     CRC8_counter[1]++;
-                    System.Array.Resize(ref arr_buff, arr_buff.Length - 16);
-                    I1 += 16;
+                    System.Array.Resize(ref arr_buff, arr_buff.Length - MIN_SOCK_CAN_PACKET);
+                    I1 += MIN_SOCK_CAN_PACKET;
                     continue;
                 }
                 // Bit 31 of the word at bytes 4-7 sets flag_ide. The channel index below uses it.
@@ -1127,14 +1127,14 @@ namespace UserControlFun {
                 // Add 4 when flag_ide is set and bit 15 of the first word is 1. A false entry
                 // drops the record.
                 if (!(bool)clsSettings.Cut[((int)((BitConverter.ToUInt32(arr, I1) >> 16) & 3)) + (((flag_ide) && ((BitConverter.ToUInt32(arr, I1) >> 15) & 1) == 1) ? 4 : 0)]) {
-                    System.Array.Resize(ref arr_buff, arr_buff.Length - 16);
-                    I1 += 16;
+                    System.Array.Resize(ref arr_buff, arr_buff.Length - MIN_SOCK_CAN_PACKET);
+                    I1 += MIN_SOCK_CAN_PACKET;
                 }
                 else {
-                    for (int i = 0; i < 16; i++)
+                    for (int i = 0; i < MIN_SOCK_CAN_PACKET; i++)
                         arr_buff[j + i] = arr[I1 + i];
-                    j += 16;
-                    I1 += 16;
+                    j += MIN_SOCK_CAN_PACKET;
+                    I1 += MIN_SOCK_CAN_PACKET;
                 }
             }
             return arr_buff;
