@@ -851,7 +851,7 @@ namespace UserControlFun {
                 // 3 files that makes 33 each, so the parts are [0,528), [528,1056) and
                 // [1056,1600).
                 messcount = (offe - offs) / MIN_SOCK_CAN_PACKET;
-                blocksize = (long)messcount / (comboBox.SelectedIndex + 1);
+                blocksize = messcount / (comboBox.SelectedIndex + 1);
                 for (int i = 0; i <= comboBox.SelectedIndex; i++) {                                        
                     if(txtBoxAddressFrom.Visibility == Visibility.Visible || txtBoxAddressTo.Visibility == Visibility.Visible)
                     {
