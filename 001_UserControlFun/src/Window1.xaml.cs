@@ -592,7 +592,7 @@ namespace UserControlFun {
             mbr = new BinaryReader(File.Open(CANfilename, FileMode.Open));
             while (left <= right)
             {
-                int dummy = 0;
+                int stepsBack = 0;
                 datetmp = new DateTime();
                 // middle is a block index. The byte offset of a block is middle * mpage, with
                 // mpage = 512 KiB.
@@ -605,14 +605,14 @@ namespace UserControlFun {
                     System.Array.Clear(arrtmp, nread, mpage - nread);
                     I1 = searchoffsetfromdate(searchedValue);
                     // -1 means the block has no valid time record at or after the target. The
-                    // search steps one block back, and dummy counts the steps. The inner loop ends
+                    // search steps one block back, and stepsBack counts the steps. The inner loop ends
                     // once any time record has been decoded, even from a block that returned -1.
-                    if (I1 == -1) { middle--; I1 = 0; dummy++; }
+                    if (I1 == -1) { middle--; I1 = 0; stepsBack++; }
                 }
                 // The search settles when the range has shrunk to one step after a step back, or
                 // the upper bound reached block 0. If the time found differs from the requested
                 // one, the matching thumb snaps to it, so the slider shows the real cut point.
-                if ((right - left <= 1 && dummy >= 1) || right == 0)
+                if ((right - left <= 1 && stepsBack >= 1) || right == 0)
                 {
                     if (datetmp != searchedValue)
                     {
@@ -762,7 +762,7 @@ namespace UserControlFun {
             mbr.Close();            
             string BLFfilename1 = BLFfilename;           
             try {
-                LPSYSTEMTIME tst;                
+                LPSYSTEMTIME startTime;                
                 long pos = 0;
                 long sizearr = 4096;                
                 byte[] arrtmp1 = new byte[0];
@@ -790,19 +790,19 @@ namespace UserControlFun {
 
                 mbr = new BinaryReader(File.Open(CANfilename, FileMode.Open));
                 bool bSetName = BLSetApplication(handle, 6, 1, 0, 1);
-                tst.wYear = (ushort)(datetmp.Year);
-                tst.wMonth = (ushort)(datetmp.Month);
+                startTime.wYear = (ushort)(datetmp.Year);
+                startTime.wMonth = (ushort)(datetmp.Month);
                 // SYSTEMTIME counts Sunday as 0, the same as DayOfWeek.
-                tst.wDayOfWeek = (ushort)(datetmp.DayOfWeek);
-                tst.wDay = (ushort)(datetmp.Day);
-                tst.wHour = (ushort)(datetmp.Hour);
-                tst.wMinute = (ushort)(datetmp.Minute);
-                tst.wSecond = (ushort)(datetmp.Second);
-                tst.wMilliseconds = (ushort)(datetmp.Millisecond);
+                startTime.wDayOfWeek = (ushort)(datetmp.DayOfWeek);
+                startTime.wDay = (ushort)(datetmp.Day);
+                startTime.wHour = (ushort)(datetmp.Hour);
+                startTime.wMinute = (ushort)(datetmp.Minute);
+                startTime.wSecond = (ushort)(datetmp.Second);
+                startTime.wMilliseconds = (ushort)(datetmp.Millisecond);
                 bool bSetTime;
                 // Each setup call runs only if the previous one returned true.
                 if (bSetName)
-                    bSetTime = BLSetMeasurementStartTime(handle, ref tst);
+                    bSetTime = BLSetMeasurementStartTime(handle, ref startTime);
                 else
                     bSetTime = false;
 
