@@ -228,8 +228,8 @@ namespace UserControlFun {
         {            
             if (!File.Exists("CCSettings.xml"))
             {
-                clsSettings engine = new clsSettings();
-                engine.CreateSettingsFile();
+                clsSettings settings = new clsSettings();
+                settings.CreateSettingsFile();
             }
             else clsSettings.LoadSettings();
 
@@ -495,11 +495,11 @@ namespace UserControlFun {
         private void Button3_Click(object sender, RoutedEventArgs e) // кнопка "˜итать файл»" - анализ по каждому ID - перебор столько сколько наделает ID
         {
             clsSettings.LoadSettings();
-            frmAnalyzeCAN engine = new frmAnalyzeCAN();
-            engine.CANfilename = CANfilename;
-            engine.ASCfilename = ASCfilename;
-            engine.BLFfilename = BLFfilename;
-            engine.Show();
+            frmAnalyzeCAN analyzeWindow = new frmAnalyzeCAN();
+            analyzeWindow.CANfilename = CANfilename;
+            analyzeWindow.ASCfilename = ASCfilename;
+            analyzeWindow.BLFfilename = BLFfilename;
+            analyzeWindow.Show();
         }
         private void winSettings_closed(object sender, EventArgs e) {
             // Settings are reloaded so that the workshop button follows the enable_cut value just
@@ -509,11 +509,11 @@ namespace UserControlFun {
             else btnWorkshop.Visibility = Visibility.Collapsed;
         }
         private void MenuItem_Click(object sender, RoutedEventArgs e) {
-            windowSettings engine = new windowSettings();
-            engine.Top = this.Top;
-            engine.Left = this.Left;
-            engine.Show();
-            engine.Closed += winSettings_closed;
+            windowSettings settingsWindow = new windowSettings();
+            settingsWindow.Top = this.Top;
+            settingsWindow.Left = this.Left;
+            settingsWindow.Show();
+            settingsWindow.Closed += winSettings_closed;
         }
         private void btnCheckCRC_Click(object sender, RoutedEventArgs e) //  нопка "ѕроверка CRC"
         {
