@@ -207,7 +207,7 @@ namespace UserControlFun {
                         // The timer restarts here so that the reported time excludes the wait at
                         // the confirmation dialog.
                         copytime = DateTime.Now;
-                        makefile1();
+                        WriteCutFiles();
                     }
 
                 }
@@ -219,7 +219,7 @@ namespace UserControlFun {
                         "Желаете продолжить?", "Подтвердите действие", MessageBoxButton.OKCancel) == MessageBoxResult.OK)
                     {
                         copytime = DateTime.Now;
-                        makefile1();
+                        WriteCutFiles();
                     }
                 }
             }
@@ -416,14 +416,14 @@ namespace UserControlFun {
         }       
         private void StackPanel_PreviewMouseMove(object sender, MouseEventArgs e) //ƒвигаем ползунки и получаем новую дату и время
         {
-            // The selected times are refreshed only here. searchoffsets and makefile1 read
+            // The selected times are refreshed only here. searchoffsets and WriteCutFiles read
             // datetmps and datetmpe.
             datetmps = DateTime.FromBinary(Convert.ToInt64(slider.LowerValue));
             textBox2.Text = datetmps.ToLongDateString() + datetmps.ToLongTimeString();
             datetmpe = DateTime.FromBinary(Convert.ToInt64(slider.UpperValue));
             textBox3.Text = datetmpe.ToLongDateString() + datetmpe.ToLongTimeString();
             // The address boxes appear only when both thumbs sit at the ends and one output file
-            // is chosen. button_Click and makefile1 test this visibility.
+            // is chosen. button_Click and WriteCutFiles test this visibility.
             if ((slider.LowerValue == slider.Minimum) && (slider.UpperValue == slider.Maximum) && (comboBox.SelectedIndex == 0))
             {
                 txtBoxAddressFrom.Visibility = Visibility.Visible;
@@ -837,7 +837,7 @@ namespace UserControlFun {
                 MessageBox.Show("Конвертирование файла завершено за " + DateTime.Now.Subtract(copytime).TotalSeconds.ToString() + " секунд!", "Отличные новости");
             }
         }
-        private void makefile1() { // «аписываем блок  - диапазоны вычислены заранее
+        private void WriteCutFiles() { // «аписываем блок  - диапазоны вычислены заранее
             try {
                 long pos = 0;
                 long sizearr = mpage*2;
