@@ -29,7 +29,7 @@ namespace SyraVik.map
         public Pen penA = null;
         public Pen penR = null;
 
-        private Bitmap imgLWPQ;
+        private Bitmap ImageLastWaypoint;
         private Bitmap Arrow5;
         private Font fontLabel;
         private Brush brushLabel;
@@ -69,10 +69,10 @@ namespace SyraVik.map
             // start stop picture
             ImageStopWaypoint = my.mmRed12x20c24;
             ImageStopWaypoint.MakeTransparent(Color.Magenta);
-            SetImg(ref imgLWPQ, my.mmLast12x20c24);
+            SetImg(ref ImageLastWaypoint, my.mmLast12x20c24);
             // The pen colour is sampled from pixel (2,2) of the marker image, so it follows that
             // bitmap.
-            penQ = new Pen(imgLWPQ.GetPixel(2, 2), 2);
+            penQ = new Pen(ImageLastWaypoint.GetPixel(2, 2), 2);
             SetImg(ref ImageMarkerWaypoint, my.mmTGreen16c24);
             ImageArrowWaypoint16 = my.arrow_16;
             // Transparency is keyed on the top-left pixel of each arrow image instead of magenta.
@@ -181,10 +181,10 @@ namespace SyraVik.map
                     sfLabel.Dispose();
                     sfLabel = null;
                 }
-                if (imgLWPQ != null)
+                if (ImageLastWaypoint != null)
                 {
-                    imgLWPQ.Dispose();
-                    imgLWPQ = null;
+                    ImageLastWaypoint.Dispose();
+                    ImageLastWaypoint = null;
                 }
 
             }
