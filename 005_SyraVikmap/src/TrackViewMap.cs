@@ -128,7 +128,7 @@ namespace SyraVik.map
         {
             get
             {
-                string sForecastDataDirectory = "";
+                string cacheDirectory = "";
                 // Opened writable because the same key may just have been created; both branches
                 // end in one using block.
                 RegistryKey key = Registry.CurrentUser.OpenSubKey(csRegistryKey, true);
@@ -138,9 +138,9 @@ namespace SyraVik.map
                 }
                 using (key)
                 {
-                    sForecastDataDirectory = key.GetValue(csRegistryParameter, FileCashDefault).ToString();
+                    cacheDirectory = key.GetValue(csRegistryParameter, FileCashDefault).ToString();
                 }
-                return sForecastDataDirectory;
+                return cacheDirectory;
             }
             set
             {
