@@ -25,7 +25,7 @@ namespace SyraVik.map
         /// Throws again after showing the message box, so a failed construction still reaches the
         /// caller.
         /// </summary>
-        public TrackViewMap(string cashpath, int TrackLayerSize) : base(cashpath, true)
+        public TrackViewMap(string cachePath, int TrackLayerSize) : base(cachePath, true)
         {
             try
             {
@@ -111,7 +111,7 @@ namespace SyraVik.map
         private const string csRegistryKey = @"SOFTWARE\SyraVik\map\TrackViewMap";
         private const string csRegistryParameter = @"FileCache";
 
-        private static string FileCashDefault
+        private static string FileCacheDefault
         {
             get
             {
@@ -124,7 +124,7 @@ namespace SyraVik.map
         /// Reads the tile cache folder from the per-user registry key, creating the key when
         /// absent; falls back to "(FileCache)" beside the executable.
         /// </summary>
-        public static string FileCashRegistry
+        public static string FileCacheRegistry
         {
             get
             {
@@ -138,7 +138,7 @@ namespace SyraVik.map
                 }
                 using (key)
                 {
-                    cacheDirectory = key.GetValue(csRegistryParameter, FileCashDefault).ToString();
+                    cacheDirectory = key.GetValue(csRegistryParameter, FileCacheDefault).ToString();
                 }
                 return cacheDirectory;
             }

@@ -10,7 +10,7 @@ static class Program
     [STAThread]
     static void Main(string[] args)
     {
-        var map = new TrackViewMap(args.Length > 0 ? args[0] : TrackViewMap.FileCashRegistry, 100) { Dock = DockStyle.Fill, Zoom = 16 };
+        var map = new TrackViewMap(args.Length > 0 ? args[0] : TrackViewMap.FileCacheRegistry, 100) { Dock = DockStyle.Fill, Zoom = 16 };
         var packets = map.TrackLayer.mesages;
         // One packet a minute from 15.03.24 12:30:00 UTC (BCD day, month, year, hour, minute, second).
         for (int i = 0; i < 6; i++)
