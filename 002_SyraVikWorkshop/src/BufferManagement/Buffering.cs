@@ -6,7 +6,7 @@ namespace SyraVik.Workshop.BufferManagement
     /// One 16-byte log record: 4-byte info word, 4-byte id word, then 8 data bytes that Data views
     /// as a single ulong.
     /// </summary>
-    [StructLayout(LayoutKind.Explicit, Size = 16)]
+    [StructLayout(LayoutKind.Explicit, Size = size)]
     public unsafe struct stLogMsgTime
     {
         public const int size = 16;
