@@ -32,8 +32,7 @@ namespace SyraVik.Workshop.BufferManagement
         {
             get
             {
-                int num = (int)(info >> 28) & 0x1F;
-                return num;
+                return (int)(info >> 28) & 0x1F;
             }
         }
         /// <summary>
@@ -43,9 +42,7 @@ namespace SyraVik.Workshop.BufferManagement
         {
             get
             {
-                int num = (int)(info >> 18);
-                num &= 1023;
-                return num;
+                return (int)(info >> 18) & 1023;
             }
         }
         public int id_layer_mesw => (int)((id >> 13) & 0xFFFF);
