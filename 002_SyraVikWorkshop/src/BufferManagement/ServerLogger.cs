@@ -69,13 +69,5 @@ namespace SyraVik.Workshop.BufferManagement
             // Reads _settings, so SetSettings must have run before the first Write.
             return _settings.FlushQuantity <= LogQueue.Count;
         }
-
-        private void Clear()
-        {
-            lock (LogQueue)
-            {
-                LogQueue = new ConcurrentQueue<string>();
-            }
-        }
     }
 }
