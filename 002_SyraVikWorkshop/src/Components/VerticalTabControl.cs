@@ -90,25 +90,25 @@ namespace SyraVik.Workshop.Components
             graphic.FillRectangle(border, new Rectangle(0, 0, ItemSize.Height + 4, Height));
             if (IsVisibleBorder)
             {
-                var pen3 = new Pen(BorderColor);
-                graphic.DrawLine(pen3, new Point(ItemSize.Height + 3, 0), new Point(Width - 1, 0));
-                graphic.DrawLine(pen3, new Point(Width - 1, 0), new Point(Width - 1, Height - 1));
-                graphic.DrawLine(pen3, new Point(ItemSize.Height + 3, Height - 1), new Point(Width - 1, Height - 1));
+                var borderPen = new Pen(BorderColor);
+                graphic.DrawLine(borderPen, new Point(ItemSize.Height + 3, 0), new Point(Width - 1, 0));
+                graphic.DrawLine(borderPen, new Point(Width - 1, 0), new Point(Width - 1, Height - 1));
+                graphic.DrawLine(borderPen, new Point(ItemSize.Height + 3, Height - 1), new Point(Width - 1, Height - 1));
             }
             if (IsVisibleSeparator)
             {
-                var pen4 = new Pen(SeparatorColor);
-                graphic.DrawLine(pen4, new Point(ItemSize.Height + 3, 0), new Point(ItemSize.Height + 3, Height));
+                var separatorPen = new Pen(SeparatorColor);
+                graphic.DrawLine(separatorPen, new Point(ItemSize.Height + 3, 0), new Point(ItemSize.Height + 3, Height));
             }
             for (var i = 0; i < TabCount; i++)
             {
                 // Widened by three pixels so the header reaches the separator line and hides the
                 // gap next to the pages.
-                var rect2 = new Rectangle(new Point(GetTabRect(i).Location.X, GetTabRect(i).Location.Y), new Size(GetTabRect(i).Width + 3, GetTabRect(i).Height));
+                var headerRect = new Rectangle(new Point(GetTabRect(i).Location.X, GetTabRect(i).Location.Y), new Size(GetTabRect(i).Width + 3, GetTabRect(i).Height));
                 if (i == SelectedIndex)
                 {
-                    graphic.FillRectangle(new SolidBrush(HeaderSelectedBackgroundColor), rect2);
-                    graphic.DrawRectangle(new Pen(HeaderSelectedBackgroundColor), rect2);
+                    graphic.FillRectangle(new SolidBrush(HeaderSelectedBackgroundColor), headerRect);
+                    graphic.DrawRectangle(new Pen(HeaderSelectedBackgroundColor), headerRect);
                     graphic.SmoothingMode = SmoothingMode.HighQuality;
                     // Small arrow pointing at the pages; its vertical points are fifths of the
                     // tab's top Y, so the first tab (Y near 0) gets an almost flat arrow.
@@ -120,20 +120,20 @@ namespace SyraVik.Workshop.Components
                     };
                     graphic.FillPolygon(new SolidBrush(TabPages[i].BackColor), points);
                     graphic.DrawPolygon(new Pen(SeparatorColor), points);
-                    graphic.DrawLine(new Pen(SeparatorColor), new Point(rect2.Location.X, rect2.Location.Y - 1), new Point(rect2.Location.X, rect2.Location.Y));
+                    graphic.DrawLine(new Pen(SeparatorColor), new Point(headerRect.Location.X, headerRect.Location.Y - 1), new Point(headerRect.Location.X, headerRect.Location.Y));
                 }
                 else
                 {
-                    graphic.FillRectangle(new SolidBrush(HeaderBackgroundColor), rect2);
-                    graphic.DrawLine(new Pen(SeparatorColor), new Point(rect2.Right, rect2.Top), new Point(rect2.Right, rect2.Bottom));
+                    graphic.FillRectangle(new SolidBrush(HeaderBackgroundColor), headerRect);
+                    graphic.DrawLine(new Pen(SeparatorColor), new Point(headerRect.Right, headerRect.Top), new Point(headerRect.Right, headerRect.Bottom));
                 }
-                graphic.DrawString(TabPages[i].Text, Font, new SolidBrush(HeaderForegroundColor), rect2, new StringFormat { Alignment = StringAlignment.Center, LineAlignment = StringAlignment.Center });
+                graphic.DrawString(TabPages[i].Text, Font, new SolidBrush(HeaderForegroundColor), headerRect, new StringFormat { Alignment = StringAlignment.Center, LineAlignment = StringAlignment.Center });
                 // Images are matched to tabs by index, not by ImageIndex; tabs past the list end
                 // get no icon.
                 if (ImageList != null && ImageList.Images.Count > i)
                 {
                     var image = ImageList.Images[i];
-                    graphic.DrawImage(image, new Point(rect2.Location.X + 3, rect2.Location.Y + (rect2.Height - image.Height) / 2));
+                    graphic.DrawImage(image, new Point(headerRect.Location.X + 3, headerRect.Location.Y + (headerRect.Height - image.Height) / 2));
                 }
             }
         }
