@@ -294,7 +294,7 @@ namespace UserControlFun {
                 filelength = new System.IO.FileInfo(dlg.FileName).Length;
                 if (filelength > 1024 * 1024)
                 {
-                    filelengthstr = ((double)filelength / 1048576.0).ToString("F2") + "MB";
+                    filelengthstr = (filelength / 1048576.0).ToString("F2") + "MB";
                     label.Content += Environment.NewLine + "Size: " + filelengthstr;
                 }
                 else label.Content += Environment.NewLine + "Size: " + filelength.ToString() + " Bytes";
@@ -1126,7 +1126,7 @@ namespace UserControlFun {
                 // Channel index 0..7 into clsSettings.Cut. Bits 16-17 of the first word give 0..3.
                 // Add 4 when flag_ide is set and bit 15 of the first word is 1. A false entry
                 // drops the record.
-                if (!(bool)clsSettings.Cut[((int)((BitConverter.ToUInt32(arr, I1) >> 16) & 3)) + (((flag_ide) && ((BitConverter.ToUInt32(arr, I1) >> 15) & 1) == 1) ? 4 : 0)]) {
+                if (!clsSettings.Cut[((int)((BitConverter.ToUInt32(arr, I1) >> 16) & 3)) + (((flag_ide) && ((BitConverter.ToUInt32(arr, I1) >> 15) & 1) == 1) ? 4 : 0)]) {
                     System.Array.Resize(ref arr_buff, arr_buff.Length - MIN_SOCK_CAN_PACKET);
                     I1 += MIN_SOCK_CAN_PACKET;
                 }
