@@ -356,7 +356,7 @@ namespace SyraVik.Workshop.Filters
             switch (type)
             {
                 case EFilterType.General:
-                    return new GeneralFilter(_project) as Filter;
+                    return new GeneralFilter(_project);
                 case EFilterType.System:
                     return new SystemFilter(_project);
                 case EFilterType.Application:

@@ -158,7 +158,7 @@ namespace SyraVik.Workshop.Filters
                 return false;
 
             // Если сообщение не соответствует заявленным параметрам, возвращаем false
-            if ((message.id_layer_mes < (byte)0b10000) || ((byte)0b11111 < message.id_layer_mes) )
+            if ((message.id_layer_mes < 0b10000) || (0b11111 < message.id_layer_mes) )
             {
                 return false;
             }

@@ -83,7 +83,7 @@ namespace SyraVik.Workshop.Filters
                 return false;
 
             // The whole id_layer_mesw must equal 2, so any set high bits make the message fail.
-            if (message.id_layer_mesw != (byte) 0b10)
+            if (message.id_layer_mesw != 0b10)
                 return false;
 
             if (EnabledSourceNnd)
