@@ -59,7 +59,7 @@ namespace SyraVik.Workshop.Repositories
                 var buffer = new byte[4];
                 // Entry index to byte offset: entry 10 starts at byte 40. The multiplication is
                 // done in int before widening to long.
-                Stream.Position = (long)(position * 4);
+                Stream.Position = position * 4;
 
                 return BitConverter.ToInt32(Get(buffer), 0);
             }
@@ -72,7 +72,7 @@ namespace SyraVik.Workshop.Repositories
                 // Reads count entries in one call, e.g. position 2 and count 3 read bytes 8 to 19
                 // into three ints.
                 var buffer = new byte[count * 4];
-                Stream.Position = (long)(position * 4);
+                Stream.Position = position * 4;
 
                 var range = new int[count];
                 buffer = Get(buffer);
