@@ -79,9 +79,9 @@ namespace SyraVik.Workshop.Views
         /// </summary>
         private void InitializeEvents()
         {
-            ((Progress)_project.Progress).ProgressSet += ProgressOnProgressChanged;
-            ((Progress)_project.Progress).ProgressReset += ProgressOnResetted;
-            ((Progress)_project.Progress).ValueChanged += ProgressOnValueChanged;
+            _project.Progress.ProgressSet += ProgressOnProgressChanged;
+            _project.Progress.ProgressReset += ProgressOnResetted;
+            _project.Progress.ValueChanged += ProgressOnValueChanged;
 
             _project.FileManager.Loaded += FileManagerOnLoaded;
             _project.FileManager.Saved += FileManagerOnSaved;
