@@ -94,8 +94,8 @@ namespace SyraVik.map
             brushLabel = new SolidBrush(Color.Black);
             // Translucent white (alpha 99) used as the label shadow.
             brushLabelShadow = new SolidBrush(Color.FromArgb(
-                ((int)(((byte)(99)))), ((int)(((byte)(Color.White.R)))),
-                ((int)(((byte)(Color.White.G)))), ((int)(((byte)(Color.White.B))))));
+                99, Color.White.R,
+                Color.White.G, Color.White.B));
             brushLabelBacground = new SolidBrush(Color.FromArgb(120, Color.WhiteSmoke));
             sfLabel = new StringFormat(StringFormatFlags.NoWrap);
             sfLabel.LineAlignment = StringAlignment.Center;
