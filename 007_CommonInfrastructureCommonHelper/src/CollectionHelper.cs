@@ -30,9 +30,9 @@ namespace CommonInfrastructure.Common.Helpers
 
         public static void Swap<T>(T[] array, int index1, int index2)
         {
-            T cash = array[index1];
+            T temp = array[index1];
             array[index1] = array[index2];
-            array[index2] = cash;
+            array[index2] = temp;
         }
     }
 }
