@@ -317,12 +317,9 @@ namespace SyraVik.Workshop.BufferManagement
         {
             get
             {
-                int value;
                 // The signed cast means a set bit 31 shifts in ones, but the 0xFFFF mask removes
                 // them.
-                value = ((int)id) >> 13;
-                value = value & 0xFFFF;
-                return value;
+                return (((int)id) >> 13) & 0xFFFF;
             }
         }
 
