@@ -12,6 +12,8 @@ Public Class UserConnection
         Me.client = client
         ' Turns off Nagle batching so each short line is sent at once.
         Me.client.NoDelay = True
+        ' The APP handler is attached before the first read, so a line that is already waiting is handled.
+        AddHandler LineReceived, AddressOf RxSockCommandsAPP
         Me.client.GetStream.BeginRead(readBuffer, 0, READ_BUFFER_SIZE, AddressOf StreamReceiver, Nothing)
     End Sub
 

@@ -99,7 +99,6 @@ Module modSocket
 
                 If mDispose Then Exit Do
 
-                AddHandler client.LineReceived, AddressOf RxSockCommandsAPP
                 DebugSocket("New APP connection found: waiting for log-in")
 
             Loop While Not modStartUp.bDispose

@@ -167,6 +167,28 @@ Public Class AppServiceTests
     End Sub
 
     ''' <summary>
+    ''' A client whose CONNECT line is already waiting when its connection is made, as the APP
+    ''' listener makes it, gets JOIN: the line is not raised before the APP handler is attached.
+    ''' </summary>
+    <Fact>
+    Public Sub AppService_ConnectSentWithTheConnectionIsJoined()
+        Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        listener.Start()
+        Try
+            Using app As New AppClient(CType(listener.LocalEndpoint, IPEndPoint).Port), accepted As TcpClient = listener.AcceptTcpClient()
+                app.Send("CONNECT|T1")
+                WaitFor(Function() accepted.Available > 0)
+                Dim connection As New SyraVik.UserConnection(accepted)
+                Assert.Equal("JOIN", app.ReadLine())
+                app.Send("DISCONNECT")
+                WaitFor(Function() Not CType(GetType(SyraVik.modSocket).GetField("clientsAPP", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), Hashtable).Contains("T1"))
+            End Using
+        Finally
+            listener.Stop()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Remote control: another program moves the mouse over the tray form's PictureBox1 (X command,
     ''' Y argument), as a WM_MOUSEMOVE to its window; X or Y 0 is no command.
     ''' </summary>
