@@ -95,9 +95,10 @@ namespace SyraVik.Workshop.Components
             this[2, rowIndex].Value = item.GateWay;
             // Id shows as eight hex digits and Data as sixteen, e.g. Id 0x1A becomes "0000001A".
             this[3, rowIndex].Value = item.Id.ToString("X8");
-            this[4, rowIndex].Value = item.Data.ToString("X16");
-            this[5, rowIndex].Value = item.Period;
+            this[4, rowIndex].Value = item.NumberCan + 1;
+            this[5, rowIndex].Value = item.Data.ToString("X16");
             this[6, rowIndex].Value = item.Count;
+            this[7, rowIndex].Value = item.Period;
             // Disabled messages are greyed out so their state is visible without reading the
             // checkbox column.
             Rows[rowIndex].DefaultCellStyle.BackColor = item.Enabled ?  Color.White : Color.LightGray;
@@ -160,7 +161,7 @@ namespace SyraVik.Workshop.Components
         {
             if (CurrentCell == null) return;
             // A multi-row selection clears the single-row index.
-            RowSelectedIndex = SelectedRows.Count <= 1 && SelectedSendingMessage?.Count != 0 ? CurrentCell.RowIndex : -1;
+            RowSelectedIndex = SelectedRows.Count <= 1 && SelectedRows.Count != 0 ? CurrentCell.RowIndex : -1;
         }
 
         #region RepositoryEvents

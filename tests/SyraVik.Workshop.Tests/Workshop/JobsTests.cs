@@ -384,6 +384,29 @@ namespace SyraVik.Workshop.Tests.Workshop
         }
 
         [Fact]
+        public void SendRowClickedIsDeletedAndTheOthersStandUnderTheirHeaders()
+        {
+            var (main, project, view) = NewProject();
+            var sending = Field<SendingView>(view, "_sendingView");
+            var grid = Field<SendMessagesDataGridView>(sending, "_sendMessagesDataGridView");
+            for (var i = 0; i < 3; i++) Click(sending, "AddToolStripButtonOnClick");
+            var first = project.SendMessageManager.Repository.GetByKey(0);
+            first.Id = 0x7AA; first.NumberCan = 1; first.Data = 0x0102030405060708; first.Count = 5; first.Period = 100;
+            project.SendMessageManager.Repository.Edit(first);
+            Field<System.Windows.Forms.TabControl>(view, "_controlsTabControl").SelectedTab = Field<TabPage>(view, "SendMessageTabPage");
+            Pump(() => true);
+
+            grid.CurrentCell = grid[0, 0];
+            grid.CurrentCell = grid[0, 2];
+            Assert.Equal(2, grid.RowSelectedIndex);
+            Click(sending, "DeleteToolStripButtonOnClick");
+
+            Assert.Equal(2, grid.RowCount);
+            Assert.Equal(new object[] {"000007AA", 2, "0102030405060708", 5, 100}, Enumerable.Range(3, 5).Select(x => grid[x, 0].Value));
+            main.Dispose();
+        }
+
+        [Fact]
         public void SendPanelSeparatorMovesByTheDraggedAmount()
         {
             var (main, _, view) = NewProject();
