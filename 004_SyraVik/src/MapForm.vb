@@ -43,6 +43,18 @@ Partial Public Class MapForm
             Return False
         End If
 
+        ' A previous call that did not complete may have left its controls in the panels.
+        If MessagesListView1 IsNot Nothing Then
+            SplitContainer1.Panel1.Controls.Remove(MessagesListView1)
+            MessagesListView1.Dispose()
+            MessagesListView1 = Nothing
+        End If
+        If m_mapcontrol IsNot Nothing Then
+            SplitContainer1.Panel2.Controls.Remove(m_mapcontrol)
+            m_mapcontrol.Dispose()
+            m_mapcontrol = Nothing
+        End If
+
         m_mapcontrol = New map.TrackViewMap(cachePath, TrackLayerSize)
         m_mapcontrol.Name = "Map"
 
