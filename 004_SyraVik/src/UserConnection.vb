@@ -7,6 +7,7 @@ Public Class UserConnection
     Private strName As String
     Private tx_num As Long = 0
     Private rx_num As Long = 0
+    Private strPending As String = ""
 
     Public Sub New(ByVal client As TcpClient)
         Me.client = client
@@ -52,22 +53,24 @@ Public Class UserConnection
             SyncLock client.GetStream
                 bytesRead = client.GetStream.EndRead(ar)
             End SyncLock
-            Dim strbuffer As String = System.Text.Encoding.ASCII.GetString(readBuffer, 0, bytesRead)
+            Dim strbuffer As String = strPending & System.Text.Encoding.ASCII.GetString(readBuffer, 0, bytesRead)
             ' No new read is started on this path, so a closed peer ends the read loop; any
             ' exception below ends it the same way.
             If bytesRead = 0 Then
                 'If no bytes were read server has close.
+                client.Close()
                 Exit Sub
             End If
 
             Dim LineArray() As String = Split(strbuffer, vbCr)
 
-            ' Only parts followed by a CR are raised. Text after the last CR is dropped, e.g.
-            ' "a\rb\rc" raises "a" and "b".
+            ' Only parts followed by a CR are raised. Text after the last CR is kept for the next read, e.g.
+            ' "a\rb\rc" raises "a" and "b" and keeps "c".
             For i = 0 To UBound(LineArray) - 1
                 ' Handlers run on the read-callback thread, not the Windows Forms UI thread.
                 RaiseEvent LineReceived(Me, LineArray(i))
             Next
+            strPending = LineArray(UBound(LineArray))
 
             'Begin a new asynchronous read into readBuffer.
             SyncLock client.GetStream
@@ -79,7 +82,7 @@ Public Class UserConnection
 
     End Sub
     Public Sub Close()
-        If client.Connected Then client.Close()
+        client.Close()
         client = Nothing
     End Sub
 End Class
