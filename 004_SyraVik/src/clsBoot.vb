@@ -180,7 +180,7 @@ Public Class clsBoot
         ' A page size of 0 means the whole remaining data goes in one request. Otherwise the
         ' last page is cut to what is left, e.g. 1000 bytes with page 256 gives 256, 256, 256,
         ' 232.
-        If pageByte = 0 Then pageByte = exxAllBytes Else If pageByte > exxAllBytes - exxByte Then pageByte = exxAllBytes - exxByte
+        If pageByte = 0 Then pageByte = exxAllBytes - exxByte Else If pageByte > exxAllBytes - exxByte Then pageByte = exxAllBytes - exxByte
         ' A page of 32768 bytes or more is refused and the transfer fails on the next tick.
         If pageByte >= 32768 Then exxError = enumBootError._PageSize : Exit Sub
 
@@ -252,9 +252,10 @@ Public Class clsBoot
     End Sub
 
     Private Sub TimerFAZA_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
-        ' Any recorded error wins over the current phase and stops the timeout, so errors
-        ' raised from reply handlers or helpers take effect on the next tick.
-        If Not exxError = enumBootError._Nothing Then exxFaza = enumBootFaza._Finalize : TimerTO.Stop()
+        ' Any recorded error wins over the current phase, except a pending stop command, and
+        ' stops the timeout, so errors raised from reply handlers or helpers take effect on
+        ' the next tick.
+        If Not exxError = enumBootError._Nothing AndAlso Not exxFaza = enumBootFaza._TimeOut Then exxFaza = enumBootFaza._Finalize : TimerTO.Stop()
 
         Select Case exxFaza
             Case enumBootFaza._SendPrepare
@@ -319,8 +320,9 @@ Public Class clsBoot
                 Exit Sub
         End Select
 
-        ' This only changes the phase value; the teardown below still runs on this same tick.
-        If exxConnect AndAlso exxFaza = enumBootFaza._Finalize Then exxFaza = enumBootFaza._TimeOut
+        ' While still connected, the stop command is sent first; the teardown below runs on a
+        ' later tick.
+        If exxConnect AndAlso exxFaza = enumBootFaza._Finalize Then exxFaza = enumBootFaza._TimeOut : Exit Sub
 
         ' Handlers are removed before the timers are disposed so that no CAN event or tick
         ' reaches this instance afterwards.
@@ -487,12 +489,13 @@ Public Class clsBoot
                     End Select
                     Exit Sub
                 End If
-                ' A reply without the OK bit while connected ends a wait phase directly; in
+                ' A reply without the OK bit while connected ends a wait phase as a failure; in
                 ' any other phase it goes through the abort path.
                 If exxConnect Then
                     exxConnect = False
                     Select Case exxFaza
                         Case enumBootFaza._SendWaitAnswer, enumBootFaza._SendWaitResult
+                            exxError = enumBootError._BootAnswerError
                             exxFaza = enumBootFaza._Finalize
                         Case Else
                             exxFaza = enumBootFaza._Abort
