@@ -190,18 +190,23 @@ Public Class clsEventsCAN
         Dim mess As String = ""
         Dim _mess As Integer = g_mess(_sCAN.m_dwID)
         Dim strComm As String = ""
-        ' Cleared on every frame. Only the boot acknowledgement with no pending request and the
-        ' non-response frames in Case Else set it again, so other frames never wake WaitMessage.
-        bResvMess = False
+        ' Cleared on every frame unless a wake is still pending for a running WaitMessage. Only the
+        ' boot acknowledgement with no pending request and the non-response frames in Case Else
+        ' set it again, so other frames never wake WaitMessage.
+        Dim bPending As Boolean = bResvMess AndAlso TimerTO IsNot Nothing
+        If Not bPending Then bResvMess = False
         Dim i As Integer
         Dim _id As Integer = _sCAN.m_dwID ' идент.SyraVikI   прием
         Dim _dlc As Byte = _sCAN.m_bDLC ' длинна пакета
         Dim _nnd As Byte = g_nnd(_sCAN.m_dwID)
         Dim _FF As Boolean = (_sCAN.m_bFF <> 0) ' тип записи
         ' Stored before any dispatch so that a thread woken by PulseAll below reads the id and
-        ' first data byte of this frame. Byte 0 is read even when the DLC is 0.
-        temp_id = _id
-        temp_data = _sCAN.m_bData(0)
+        ' first data byte of this frame, unless that thread has not yet read a pending frame.
+        ' Byte 0 is read even when the DLC is 0.
+        If Not bPending Then
+            temp_id = _id
+            temp_data = _sCAN.m_bData(0)
+        End If
         If isViewMess Then
             mess = "<" & PrepareCANmessage(_sCAN, "#" & _can & "  ")
             RaiseEvent evLogMessage(mess)
@@ -387,7 +392,7 @@ Public Class clsEventsCAN
                     Dim _data() As Byte = _sCAN.m_bData
                     ReDim Preserve _data(_sCAN.m_bDLC - 1)
                     Call OBJ_HelpInfo(_can, _nnd, g_cris(_sCAN.m_dwID), _data)
-                    RaiseEvent evSyraVik_HelpOBJ(_can, g_nnd(_sCAN.m_dwID), g_cris(_sCAN.m_dwID), _sCAN.m_bData)
+                    RaiseEvent evSyraVik_HelpOBJ(_can, g_nnd(_sCAN.m_dwID), g_cris(_sCAN.m_dwID), _data)
                 End If
 
             Case &H11000000 To &H111FFFFF ' User Info Message       
@@ -427,8 +432,9 @@ Public Class clsEventsCAN
 
                 Else
                     '     "Response" - реакция по тегам ожидания      
-                    ' The ISP routines (modCC01) read the answer's data from can_arr.
-                    Array.Copy(_sCAN.m_bData, can_arr, can_arr.Length)
+                    ' The ISP routines (modCC01) read the answer's data from can_arr, which keeps a
+                    ' pending frame's data as temp_id keeps its id.
+                    If Not bPending Then Array.Copy(_sCAN.m_bData, can_arr, can_arr.Length)
                     bResvMess = True
                     With Me
                         System.Threading.Monitor.Enter(Me)
