@@ -73,6 +73,7 @@ Public Class clsFileSOCK
 
         Dim listener As Socket = CType(ar.AsyncState, Socket)
         rx_id = 0
+        rx_avaible = 0
         Try
             sock = listener.EndAccept(ar)
             sock.BeginReceive(rx_arr, 0, MAX_TCP_PACKET, SocketFlags.None, New AsyncCallback(AddressOf ReadCallback), sock)
@@ -104,6 +105,11 @@ Public Class clsFileSOCK
         If Not mDisposed Then
             Try
                 Dim bytesRead As Integer = sock.EndReceive(ar)
+                If bytesRead = 0 Then
+                    Terminate()
+                    Exit Sub
+                End If
+                bytesRead += rx_avaible
                 Do
 
 
@@ -132,7 +138,12 @@ Public Class clsFileSOCK
                     Marshal.FreeHGlobal(ptrToNewData)
                     bytesRead -= 10
                     rx_id += 10
-                    If bytesRead < head.len + 1 Then GoTo make_read
+                    If bytesRead < head.len + 1 Then
+                        bytesRead += 10
+                        rx_id -= 10
+                        GoTo make_read
+                    End If
+                    bytes = head.len
                     If rx_arr(rx_id + head.len) = FS_RS Then
                         If head.mask And FS_MASK.ERROR_ Then
                             RaiseEvent eventFileSOCK_Error(FS_ERROR.FS_ERR_ANSWER, head)
@@ -184,7 +195,7 @@ Public Class clsFileSOCK
                                 Case FS_COMM.DIR_FILE_MASK
                                     If head.info > (bytesRead - 1) \ 2 OrElse CLng(head.info) * 8 > bytes Then
                                         RaiseEvent eventFileSOCK_Error(FS_ERROR.FS_ERR_DATA_LEN, head)
-                                        Continue Do
+                                        GoTo next_message
                                     End If
                                     If head.info = 0 Then
                                         RaiseEvent eventFileSOCK_MaskDir(Nothing)
@@ -213,7 +224,7 @@ Public Class clsFileSOCK
                                     End Select
                                     If File = "" Then
                                         RaiseEvent eventFileSOCK_Error(FS_ERROR.FS_ERR_FILE, head)
-                                        Continue Do
+                                        GoTo next_message
                                     End If
                                     If head.mask = FS_MASK.ERROR_ Then
                                         RaiseEvent eventFileSOCK_Error(FS_ERROR.FS_ERR_FILE, head)
@@ -245,14 +256,14 @@ Public Class clsFileSOCK
                                     End Select
                                     If File = "" Then
                                         RaiseEvent eventFileSOCK_Error(FS_ERROR.FS_ERR_FILE, head)
-                                        Continue Do
+                                        GoTo next_message
                                     Else
                                         If head.len = 0 AndAlso head.mask = FS_MASK.OK Then
                                             head.mask = 3 'FS_DATA_CONTINUE
                                             RaiseEvent eventFileSOCK_FileWrite(File, head)
                                         Else
                                             RaiseEvent eventFileSOCK_Error(FS_ERROR.FS_ERR_HEADER, head)
-                                            Continue Do
+                                            GoTo next_message
                                         End If
                                     End If
 
@@ -281,6 +292,7 @@ Public Class clsFileSOCK
                                             Case FS_MASK.OK
                                                 RaiseEvent eventFileSOCK_FileDelete(File)
                                             Case FS_MASK.BUSY
+                                                mFAZA = FS_FAZA.CONNECT_OK
                                                 FileDelete(File)
                                                 GoTo next_message
                                             Case Else
@@ -328,10 +340,17 @@ make_read:
 
                 Try
                     If sock.Connected Then
-                        If bytesRead <= 0 Then rx_id = 0
-                        If rx_id >= UBound(rx_arr) - MAX_TCP_PACKET Then rx_id = 0
+                        If bytesRead <= 0 Then
+                            rx_id = 0
+                            bytesRead = 0
+                        End If
+                        If rx_id + bytesRead >= UBound(rx_arr) - MAX_TCP_PACKET Then
+                            Array.Copy(rx_arr, rx_id, rx_arr, 0, bytesRead)
+                            rx_id = 0
+                        End If
+                        rx_avaible = bytesRead
 
-                        sock.BeginReceive(rx_arr, rx_id, MAX_TCP_PACKET, SocketFlags.None, New AsyncCallback(AddressOf ReadCallback), sock)
+                        sock.BeginReceive(rx_arr, rx_id + bytesRead, MAX_TCP_PACKET, SocketFlags.None, New AsyncCallback(AddressOf ReadCallback), sock)
                     Else
                         mEvent.Set()
                     End If
@@ -374,6 +393,10 @@ make_read:
             End If
             Dim sockError As SocketError
             sock.Send(bytes, 0, n, SocketFlags.None, sockError)
+            If sockError <> SocketError.Success Then
+                Terminate()
+                Exit Sub
+            End If
             tick_timer.Change(10000, 10000)
         Catch ex As Exception
             Terminate()
@@ -411,6 +434,7 @@ make_read:
                 IsFinalized = True
                 'Dispose managed resources.
                 Try
+                    RemoveHandler evCAN.evDispose, AddressOf evDispose
                     If parent IsNot Nothing Then parent.RemoveEvents(Me)
                     Terminate()
                 Catch ex As Exception
@@ -443,6 +467,7 @@ make_read:
             If sock.Connected Then sock.Shutdown(SocketShutdown.Both)
         Catch ex As Exception
         Finally
+            If sock IsNot Nothing Then sock.Close()
             mEvent.Set()
         End Try
     End Sub
