@@ -42,6 +42,8 @@ Public Class clsSyraVikFiles
             Try
                 mDisposed = True
                 RemoveHandler evCAN.evSyraVik_MessStream, AddressOf evMessStream
+                RemoveHandler evCAN.evDispose, AddressOf Me.evDispose
+                Call TimerTO_Stop(CFS_FAZA.WAIT)
                 parent.RemoveEvents(Me)
             Catch ex As Exception
 
@@ -286,6 +288,7 @@ start_data:
                                             mARR = My.Computer.FileSystem.ReadAllBytes(mFILE.path)
                                             mFILE.size = My.Computer.FileSystem.GetFileInfo(mFILE.path).Length
                                             If mFILE.size <> UBound(mARR) + 1 Then
+                                                Call TimerTO_Stop(CFS_FAZA.WAIT)
                                                 RaiseEvent eventFS_DriveResult(CFS_ERROR.ERROR_PATH_READ)
                                                 Exit Sub
                                             End If
@@ -304,6 +307,7 @@ start_data:
                                     Case "s"
 
                                     Case "c"
+                                        If mFAZA <> CFS_FAZA.FILE_CLOSE Then Exit Sub
                                         ' After a write the directory is read again. After a read
                                         ' only the timeout is stopped.
                                         If mFILE.refresh Then
@@ -414,6 +418,7 @@ start_data:
                                     Try
                                         My.Computer.FileSystem.WriteAllBytes(mFILE.path, mARR, False)
                                     Catch ex As System.Exception
+                                        Call TimerTO_Stop(CFS_FAZA.WAIT)
                                         RaiseEvent eventFS_DriveResult(CFS_ERROR.ERROR_PATH_WRITE)
                                         Exit Sub
                                     End Try
