@@ -28,6 +28,7 @@ Public Class clsSyraVikModule_
     Dim TimerRx As System.Threading.Timer
     Dim rx_arr(READ_BUFFER_SIZE) As Byte
     Dim rx_id As Integer = 0 '// in byte
+    Dim rx_rest As Integer = 0 '// bytes of a partial record kept at rx_id
     Dim TimerConn As System.Threading.Timer
     Dim TimerSEC As System.Threading.Timer
     Dim rx_read As Integer = 0
@@ -72,10 +73,12 @@ Public Class clsSyraVikModule_
             End If
         Catch ex As Exception
         End Try
-        If client.Connected Then
+        If client IsNot Nothing AndAlso client.Connected Then
             Try
                 ' Starts the asynchronous receive chain. DoRead restarts it after each read.
-                client.GetStream().BeginRead(rx_arr, rx_id, MAX_TCP_PACKET, New AsyncCallback(AddressOf DoRead), Nothing)
+                rx_id = 0
+                rx_rest = 0
+                client.GetStream().BeginRead(rx_arr, rx_id, MAX_TCP_PACKET, New AsyncCallback(AddressOf DoRead), client)
             Catch ex As Exception
                 tr.Start(Nothing)
             End Try
@@ -167,15 +170,17 @@ Public Class clsSyraVikModule_
                 ' and the link is restarted.
                 If tx_id >= MAX_TCP_PACKET Then
                     Thread.Sleep(200)
-                    If tx_id <> 0 Then
-                        tx_id = 0 '//* no reset break out */
-                        If Not TimerTx Is Nothing Then
-                            TimerTx.Dispose()
-                            TimerTx = Nothing
+                    SyncLock tx_arr
+                        If tx_id >= MAX_TCP_PACKET Then
+                            tx_id = 0 '//* no reset break out */
+                            If Not TimerTx Is Nothing Then
+                                TimerTx.Dispose()
+                                TimerTx = Nothing
+                            End If
+                            Dim t = New Thread(AddressOf ReConnect)
+                            t.Start(Nothing)
                         End If
-                        Dim t = New Thread(AddressOf ReConnect)
-                        t.Start(Nothing)
-                    End If
+                    End SyncLock
                 End If
             End Try
         End If
@@ -319,8 +324,16 @@ Public Class clsSyraVikModule_
 
         Try
             count = client.GetStream().EndRead(ar)
-            ' Drop the bytes of a partial trailing record.
-            count = (count >> 4) << 4
+            If count = 0 Then
+                ' The adapter closed the connection.
+                Dim t = New Thread(AddressOf ReConnect)
+                t.Start(Nothing)
+                Exit Sub
+            End If
+            ' Keep the bytes of a partial trailing record for the next read.
+            count += rx_rest
+            rx_rest = count And &HF
+            count -= rx_rest
             rx_read += (count >> 4)
 
             While count > 0
@@ -356,11 +369,18 @@ Public Class clsSyraVikModule_
             ' 4320 is 3 * 1440. Resetting here means a read of up to 1440 bytes starting at rx_id
             ' stays within rx_arr's 5761 bytes.
             If rx_id >= (4320) Then
+                ' Move the partial record to the start of the buffer.
+                Array.Copy(rx_arr, rx_id, rx_arr, 0, rx_rest)
                 rx_id = 0
             End If
             rx_avaible += 1
-            client.GetStream().BeginRead(rx_arr, rx_id, MAX_TCP_PACKET, New AsyncCallback(AddressOf DoRead), Nothing)
+            client.GetStream().BeginRead(rx_arr, rx_id + rx_rest, MAX_TCP_PACKET - rx_rest, New AsyncCallback(AddressOf DoRead), client)
         Catch ex As Exception
+            ' Restart the link only when the failed read belongs to the current connection.
+            If (ar.AsyncState Is client) AndAlso Not disposed Then
+                Dim t = New Thread(AddressOf ReConnect)
+                t.Start(Nothing)
+            End If
         End Try
     End Sub
 
@@ -394,6 +414,22 @@ Public Class clsSyraVikModule_
     ' IDisposable
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposed Then
+            If disposing Then
+                Me.disposed = True
+                TimerSEC.Dispose()
+                TimerConn.Dispose()
+                SyncLock tx_arr
+                    If Not TimerTx Is Nothing Then
+                        TimerTx.Dispose()
+                        TimerTx = Nothing
+                    End If
+                End SyncLock
+                If Not TimerRx Is Nothing Then
+                    TimerRx.Dispose()
+                    TimerRx = Nothing
+                End If
+                Disconnect()
+            End If
         End If
         Me.disposed = True
     End Sub
