@@ -297,7 +297,7 @@ Partial Public Class clsUSB_SysTec
     ''' 0 is the value this class uses for "no device". It is written after Shutdown, Dispose and a
     ''' fatal disconnect. InitHardware overwrites it through ByRef.
     ''' </summary>
-    Protected m_UcanHandle As Byte = 1
+    Protected m_UcanHandle As Byte = 0
     ''' <summary>
     ''' One callback delegate per instance. m_gchUcanCallback keeps it alive from InitHardware until
     ''' a failed init, a fatal disconnect or the deinit-hardware event (5) frees it.
@@ -511,7 +511,7 @@ Partial Public Class clsUSB_SysTec
             Catch sehEx As System.Runtime.InteropServices.SEHException
                 tCanStatus = 192
             Catch NullHandle As NullReferenceException
-                m_fHwIsInitialized = True
+                m_fHwIsInitialized = False
                 tCanStatus = 193
             End Try
             ' Only a successful device is registered in colUcanHandle. On failure the handle is
