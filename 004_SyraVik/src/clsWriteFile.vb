@@ -17,6 +17,9 @@ Public Class clsWriteFile_TEMP
     'File Write buffer
     Private mArr As Byte()
 
+    'Guards mArr and mID
+    Private ReadOnly mLock As New Object
+
     'File Write buffer Position
     Private mID As Integer = 0
 
@@ -31,11 +34,11 @@ Public Class clsWriteFile_TEMP
         ' One file per instance: a second call returns False until Dispose clears mFile.
         If Me.mFile IsNot Nothing Then Return False
 
-        Me.mFile = _file
-
         ' CreateNew throws IOException if the file appears after the Exists check.
         Me.mFS = New FileStream(_file, FileMode.CreateNew)
         Me.mBW = New BinaryWriter(Me.mFS)
+
+        Me.mFile = _file
 
         Me.mBGW = New System.ComponentModel.BackgroundWorker
         Me.mBGW.WorkerSupportsCancellation = True
@@ -68,13 +71,26 @@ Public Class clsWriteFile_TEMP
     End Sub
 #End Region
 
+    Private Sub QueueBytes(ByVal _arr As Byte())
+        If Me.mArr Is Nothing OrElse Me.mArr.Length < Me.mID + _arr.Length Then
+            ReDim Preserve Me.mArr(Me.mID + _arr.Length - 1)
+        End If
+        Array.Copy(_arr, 0, Me.mArr, Me.mID, _arr.Length)
+        Me.mID = Me.mID + _arr.Length
+    End Sub
+
+    Private Function QueuedBytes() As Byte()
+        Dim block(Me.mID - 1) As Byte
+        Array.Copy(Me.mArr, block, Me.mID)
+        Return block
+    End Function
+
     Public Sub AddWriteFile(ByVal _arr As Byte())
-        SyncLock Me.mArr
+        SyncLock Me.mLock
             ' While a write runs, incoming bytes are appended at mID and written later as one
             ' block.
             If Me.mBGW.IsBusy Then
-                Array.Copy(_arr, 0, Me.mArr, Me.mID, _arr.Length)
-                Me.mID = Me.mID + _arr.Length
+                QueueBytes(_arr)
                 Return
             Else
                 ' Nothing is queued, so the incoming block is written directly.
@@ -82,7 +98,8 @@ Public Class clsWriteFile_TEMP
                     Me.mBGW.RunWorkerAsync(_arr)
                     Return
                 Else
-                    Me.mBGW.RunWorkerAsync(Me.mArr)
+                    QueueBytes(_arr)
+                    Me.mBGW.RunWorkerAsync(QueuedBytes())
                     Me.mID = 0
                 End If
             End If
@@ -95,7 +112,11 @@ Public Class clsWriteFile_TEMP
         If ar.IsCompleted Then
         End If
 
-        mBGW.ReportProgress(100)
+        Try
+            mBGW.ReportProgress(100)
+        Catch ex As InvalidOperationException
+            ' The worker does not report progress, or its run has already completed.
+        End Try
 
         bgw.CancelAsync()
     End Sub
@@ -126,11 +147,11 @@ Public Class clsWriteFile_TEMP
                                         ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles mBGW.RunWorkerCompleted
 
 
-        SyncLock Me.mArr
+        SyncLock Me.mLock
             ' Queued bytes start the next run, and mID resets so later blocks queue from the
             ' start.
             If Me.mID > 0 Then
-                Me.mBGW.RunWorkerAsync(Me.mArr)
+                Me.mBGW.RunWorkerAsync(QueuedBytes())
                 Me.mID = 0
                 Return
             End If
