@@ -372,7 +372,7 @@ Partial Public Class ctrlAnalizer
         Select Case e.Button
             Case Windows.Forms.MouseButtons.Right
                 If mKeySelect Then
-                    If mSelect0 <> mSelect0 Then
+                    If mSelect0 <> mSelect1 Then
                         mSelect0 = mSelect1
                     Else
                         ' Clearing both cursors sets every object's state to -1.
@@ -439,7 +439,7 @@ Partial Public Class ctrlAnalizer
                         _state = 2
                         Dim _value As Integer = -1
                         If view_pix >= Me.pixFirst(j) Then
-                            For k As Integer = view_pix To Me.pixFirst(j) Step -1
+                            For k As Integer = i To Math.Max(Me.offFirst(j), Me.idView0) Step -1
                                 If Me.arrView(k).Change And (1 << j) Then
                                     _value = Me.arrView(k).Value(j)
                                     Exit For
@@ -512,9 +512,7 @@ Partial Public Class ctrlAnalizer
         ' 2000 ms and reports a width of 5000 ms.
         val = (val * mGridT) \ mGridW
         If val + mSBH.Value > mSBH.Maximum Then
-            If val < mSBH.Maximum Then
-                mSBH.Value = mSBH.Maximum - val
-            End If
+            mSBH.Value = mSBH.Maximum
         Else
             mSBH.Value += val
         End If
@@ -626,7 +624,7 @@ Partial Public Class ctrlAnalizer
         Dim px1 As Integer = 0
         Me.arrView(idx0).Pixel = px1
         Me.arrView(idx0).State = 0
-        Dim toBeFind As ULong = CULng(1 << mItemsCount) - 1
+        Dim toBeFind As ULong = (1UL << mItemsCount) - 1UL
         SyncLock Me.pixPrev
             For j As Integer = 0 To Me.mItemsCount - 1
                 Me.offFirst(j) = -1
@@ -851,7 +849,9 @@ Anl01:
             End If
         Catch ex As Exception
         Finally
-            UseWaitCursor = False
+            If IsHandleCreated Then
+                BeginInvoke(New MethodInvoker(Sub() UseWaitCursor = False))
+            End If
         End Try
     End Sub
 
