@@ -29,6 +29,11 @@ Public Class frmCAN
         Me.Dispose()
     End Sub
 
+    Private Sub frmCAN_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        RemoveHandler modHwCAN.hwCAN.eventCANhardware, AddressOf Me.evCAN_Hardware
+        RemoveHandler evCAN.evDispose, AddressOf Me.frmDispose
+    End Sub
+
     Private Sub frmCAN_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         ' --------------------------------------------------
         ' - Load procedure
@@ -318,8 +323,8 @@ Public Class frmCAN
                         For Each Y As XElement In xdocDB.Element("Table").Element("CAN_SPEED").Elements("Element")
                             If Y.<ID_SPEED>.Value = X.<CAN_Speed>.Value Then
                                 ' The combo box was filled in CAN_SPEED file order, so
-                                ' SelectedIndex is the entry's position in that order.
-                                Y.<CAN_Speed>.Value = ComboBox_SelectSPEED.SelectedIndex
+                                ' SelectedIndex is the entry's position in that order; its ID is saved.
+                                X.<CAN_Speed>.Value = xdocDB.Element("Table").Element("CAN_SPEED").Elements("Element").ElementAt(ComboBox_SelectSPEED.SelectedIndex).<ID_SPEED>.Value
                                 xdocDB.Save(xdocDBfilename)
                                 Exit For
                             End If
@@ -357,7 +362,7 @@ Public Class frmCAN
 
                         For Each Y As XElement In xdocDB.Element("Table").Element("CAN_PROTOCOL").Elements("Element")
                             If Y.<ID_RPOTOCOL>.Value = X.<CAN_Protocol>.Value Then
-                                Y.<CAN_Protocol>.Value = ComboBox_SelectPROTOCOL.SelectedIndex
+                                X.<CAN_Protocol>.Value = xdocDB.Element("Table").Element("CAN_PROTOCOL").Elements("Element").ElementAt(ComboBox_SelectPROTOCOL.SelectedIndex).<ID_RPOTOCOL>.Value
                                 xdocDB.Save(xdocDBfilename)
                                 Exit For
                             End If
