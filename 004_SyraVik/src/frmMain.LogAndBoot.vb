@@ -124,7 +124,7 @@ Partial Public Class frmMain
         Dim nnd As Integer = 0
 
         ' Filter_OBJ is reset to 128 False entries for channels 1-3 and nodes 0-254. Filter_NND is
-        ' not reset here, and the loops below only set it to True.
+        ' not reset here, and the loop below only sets it to True.
         While can < 4
             nnd = 0
             While nnd < 255
@@ -157,7 +157,7 @@ Partial Public Class frmMain
                         Exit For
                     End If
                 Next
-                arrCAN(can).arrNND(nnd).Filter_NND = True
+                arrCAN(can).arrNND(nnd).Filter_OBJ(obj) = True
             End If
         Next
 
@@ -191,7 +191,7 @@ Partial Public Class frmMain
                 ' dropped while that filter is on.
                 If Mid(_str, 2, 1) <> "1" Then Exit Sub
                 If cur_nnd = _WARNING Then Exit Sub
-                If CByte("&H" & Mid(_str, 16, 2)) > 128 Then Exit Sub
+                If CByte("&H" & Mid(_str, 16, 2)) > 127 Then Exit Sub
                 If Not arrCAN(g_can).arrNND(cur_nnd).Filter_OBJ(CByte("&H" & Mid(_str, 16, 2))) Then
                     Exit Sub
                 End If
@@ -206,18 +206,20 @@ Partial Public Class frmMain
         End If
         ' Records are only buffered here. TimerLog moves them into the list every 20 ms, so each
         ' tick redraws once per batch rather than once per message.
-        SyncLock LogStr
+        SyncLock LogStrLock
             LogStr = LogStr & _str & char_def
         End SyncLock
 
     End Sub
 
 
+    Private ReadOnly LogStrLock As New Object
+
     Private Sub TimerLog_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles TimerLog.Elapsed
         ' Ticks that arrive after the form is disposed do nothing.
         If bDispose Then Exit Sub
         Dim lss As String()
-        SyncLock LogStr
+        SyncLock LogStrLock
             ' Exit Sub inside SyncLock still releases the lock. An empty buffer leaves the list
             ' and its selection untouched.
             If LogStr = "" Then Exit Sub
@@ -482,8 +484,9 @@ Partial Public Class frmMain
 
             If ss.Length < 2 Then Return False
 
-            ' The node number goes into the file search as upper-case hex, e.g. 26 becomes "1A".
-            bootINFO.APP.pathHex = findpathNND(ss, Convert.ToString(nnd, 16).ToUpper)
+            ' The node number goes into the file search as two upper-case hex digits, e.g. 26 becomes
+            ' "1A" and 3 becomes "03".
+            bootINFO.APP.pathHex = findpathNND(ss, Convert.ToString(nnd, 16).ToUpper.PadLeft(2, "0"c))
             For Each xel In xdocDB.Element("Table").Element("NND").Elements("Element")
                 If xel.Elements("NND_Number").Value = CStr(nnd) Then
                     ' The found path is saved to the database before its existence is checked.
@@ -496,7 +499,7 @@ Partial Public Class frmMain
             If Not (File.Exists(bootINFO.APP.pathHex)) Then
                 ' For a missing file, pathHex holds the searched pattern, e.g. folder\*1A.hex, and
                 ' the call reports failure.
-                bootINFO.APP.pathHex = ss & "\*" & Convert.ToString(nnd, 16).ToUpper & ".hex"
+                bootINFO.APP.pathHex = ss & "\*" & Convert.ToString(nnd, 16).ToUpper.PadLeft(2, "0"c) & ".hex"
                 Return False
             End If
 
