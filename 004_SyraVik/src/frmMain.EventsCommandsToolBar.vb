@@ -303,9 +303,6 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub CommandMessageStart()
-        _command = command_X
-        _arg = command_Y
-
         ' isBusy stays True until CommandMessageEnd finishes, so a second start during that
         ' time is rejected.
         If isBusy Then
@@ -314,6 +311,9 @@ Partial Public Class frmMain
         Else
             isBusy = True
         End If
+
+        _command = command_X
+        _arg = command_Y
 
         ' Saving must come before the flags are overridden below, so RESTORE_Settings can put
         ' back the user's choices. can_busy is set here and cleared in RESTORE_Settings.
@@ -541,10 +541,11 @@ Partial Public Class frmMain
                 ' Dir returns an empty string when PATH_APP does not exist, and then nothing
                 ' is launched.
                 If Len(Dir(PATH_APP, vbNormal)) <> 0 Then
-                    Dim proc As New System.Diagnostics.Process()
-                    proc.SynchronizingObject = Me
-                    proc.StartInfo.FileName = PATH_APP
-                    proc.Start()
+                    Using proc As New System.Diagnostics.Process()
+                        proc.SynchronizingObject = Me
+                        proc.StartInfo.FileName = PATH_APP
+                        proc.Start()
+                    End Using
                 End If
             Case "Olways On Top"
         End Select
