@@ -140,7 +140,7 @@ Partial Public Class frmMain
 
             ToolTip1.SetToolTip(Button_PrgProg, g_HexFile)
 
-            If (find_CRIS(g_XAF.NND) <> g_XAF.NND) Then
+            If (find_CRIS(g_XAF.NND) <> ComboBox_CRIS.SelectedIndex) Then
                 g_XAF.NND = NumericUpDown_NND.Minimum
                 NumericUpDown_NND.Text = byteHEX(NumericUpDown_NND.Minimum)
             End If
@@ -534,6 +534,13 @@ Partial Public Class frmMain
     Private Sub Chip_Disconnect(ByVal _can As Byte, _
                                 ByVal _nnd As Byte, ByVal _cris As Byte)
         Dim i As Byte
+
+        ' The search and the removal both run on the UI thread, so the list cannot change between
+        ' them.
+        If CheckedListBox_NND.InvokeRequired Then
+            If Not (bDispose) Then Me.Invoke(New Chip_Connect_SAFE(AddressOf Chip_Disconnect), _can, _nnd, _cris)
+            Exit Sub
+        End If
 
         ' Disconnects from other groups are ignored; the node is removed only if it is listed.
         If (_cris <> g_XAF.CRIS) Then Exit Sub
