@@ -289,6 +289,11 @@ Partial Public Class frmMain
 
         End Select
 
+        If MenuItem_AutoHideOnOff.Checked Then
+            AddHandler Timer_AutoHide.Elapsed, AddressOf Timer_AutoHide_Tick
+            AddHandler Timer_MouseWatch.Elapsed, AddressOf Timer_MouseWatch_Tick
+        End If
+
     End Sub
 
     ''' <summary>
@@ -455,9 +460,7 @@ Partial Public Class frmMain
             isViewMess = False
 
             RemoveChip(g_XAF.NND)
-            Go_ModeISP()
-            ISP_MAKE_BOOT(g_XAF.NND, g_XAF.CRIS)
-            ISP_GO_SMART_BOOT()
+            If Go_ModeISP() = _OK AndAlso ISP_MAKE_BOOT(g_XAF.NND, g_XAF.CRIS) = _OK Then ISP_GO_SMART_BOOT()
             NewChipMode(ChipMode.none)
 
             isViewMess = bak_isViewMess
