@@ -50,6 +50,7 @@ Public Class frmMessages
     Dim splitchar As Char = "\"
 
     Dim LogStr As String = ""
+    Dim LogLock As New Object
     Private WithEvents TimerLog As New System.Timers.Timer
 
     Dim mess As messtruct
@@ -101,9 +102,10 @@ Public Class frmMessages
         ' than MAX_LOG_RECORDS rows stops the grid from growing.
         If DataGridView1.Rows.Count > MAX_LOG_RECORDS Then
             TimerLog.Stop()
+            Exit Sub
         End If
 
-        SyncLock LogStr
+        SyncLock LogLock
             ' Each record is the raw message text, a space, the time within the current minute in
             ' milliseconds as five digits, and then char_def as a terminator. At 12.345 s past the
             ' minute the stamp is "12345". The range is 00000 to 59999.
@@ -116,7 +118,7 @@ Public Class frmMessages
         Try
             If bDispose Then Exit Sub
 
-            SyncLock LogStr
+            SyncLock LogLock
                 If LogStr = "" Then Exit Sub
                 str = Split(LogStr, CStr(char_def))
                 ' The pending text is taken and cleared under the lock, so records logged while
@@ -127,6 +129,7 @@ Public Class frmMessages
             ' Every record ends with char_def, so Split leaves an empty last element, which this
             ' bound skips.
             For strounter = 0 To UBound(str) - 1
+                Try
                 mess = strTomesstruct(str(strounter))
                 If Not IsNothing(mess.can) Then
                     ' changestrinrow works on the field mess, not on its argument, so it must run
@@ -169,17 +172,21 @@ Public Class frmMessages
                             End If
                         Next
 
-                        ' Totalms is left empty here. Count starts at 1 and Period at 0.
-                        DataGridView1.Rows.Add(mess.can, mess.id, mess.data, 1, 0, mess.name, DateTime.Now.ToLongTimeString)
+                        ' Totalms takes this message's stamp. Count starts at 1 and Period at 0.
+                        Dim newrow As Integer = DataGridView1.Rows.Add(mess.can, mess.id, mess.data, 1, 0, mess.name, DateTime.Now.ToLongTimeString)
+                        DataGridView1.Rows(newrow).Cells("Totalms").Value = mess.interval
                     End If
                 End If
+                Catch
+                End Try
             Next
         Catch
-            ' An exception drops the rest of this batch, because LogStr was already cleared.
+            ' An exception here drops the pending text, because LogStr was already cleared.
             Return
         End Try
     End Sub
     Private Sub frmMessages_Closed(sender As Object, e As EventArgs) Handles Me.Closed
+        RemoveHandler evCAN.evLogMessage, AddressOf EventLogMessage
         TimerLog.Dispose()
         ctrlsendmes.Dispose()
         messbuffer.Clear()
@@ -506,6 +513,7 @@ Public Class frmMessages
     End Sub
     Private Sub ClearLogGrid()
         DataGridView1.Rows.Clear()
+        TimerLog.Start()
     End Sub
     Private Sub TimerBuffer_Tick(sender As Object, e As EventArgs) Handles TimerBuffer.Tick
     End Sub
