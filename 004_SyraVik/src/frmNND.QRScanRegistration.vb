@@ -123,14 +123,18 @@ Partial Public Class frmNND
 
     End Sub
 
+    Private comboDeviceUUIDs As New List(Of String)
+
     Private Sub FillComboBox()
         ' The list is rebuilt only when the count differs. A device replaced by another at the
         ' same count does not refresh it.
         If frmNND.Clients.Length <> ComboBox_SelectDevice.Items.Count Then
             ComboBox_SelectDevice.Items.Clear()
+            comboDeviceUUIDs.Clear()
             For Each ff As STRUCT_client In frmNND.Clients
                 If ff.UUID <> Nothing Then
                     ComboBox_SelectDevice.Items.Add(ff.VENDOR & " " & ff.MODEL)
+                    comboDeviceUUIDs.Add(ff.UUID)
                 End If
             Next
         End If
@@ -145,6 +149,7 @@ Partial Public Class frmNND
                     frmNND.HostIP = System.Net.IPAddress.Parse(TextBox_IP.Text)
                 Catch ex As Exception
                     MsgBox("error")
+                    Exit Sub
                 End Try
             End If
 
@@ -251,13 +256,13 @@ Partial Public Class frmNND
         End If
     End Sub
     Private Sub ComboBox_SelectDevice_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles ComboBox_SelectDevice.SelectedIndexChanged
-        If frmNND.Clients.Length >= 1 AndAlso ComboBox_SelectDevice.SelectedIndex >= 0 Then
+        If frmNND.Clients.Length >= 1 AndAlso ComboBox_SelectDevice.SelectedIndex >= 0 AndAlso ComboBox_SelectDevice.SelectedIndex < comboDeviceUUIDs.Count Then
             For Each lo As XElement In xdoc.Element("Table").Elements("Element")
                 Select Case lo.Element("Name").Value
                     Case "QR_UUID"
-                        ' The combo index is used directly as the Clients index, so list order
-                        ' must match array order.
-                        lo.Element("Value").Value = frmNND.Clients(ComboBox_SelectDevice.SelectedIndex).UUID
+                        ' The combo index selects from the UUIDs captured when the list was
+                        ' last filled.
+                        lo.Element("Value").Value = comboDeviceUUIDs(ComboBox_SelectDevice.SelectedIndex)
                         xdoc.Save(xdocfilename)
                 End Select
 
@@ -272,7 +277,7 @@ Partial Public Class frmNND
         ' The NND is taken from the 5th and 6th characters from the end of the name. Example:
         ' "node_3A.hex" gives "3A", which matches nnd 58. Any other file needs the operator to
         ' confirm.
-        If Microsoft.VisualBasic.Left(Microsoft.VisualBasic.Right(filename, 6), 2) = Convert.ToString(nnd, 16).ToUpper Then
+        If Microsoft.VisualBasic.Left(Microsoft.VisualBasic.Right(filename, 6), 2) = Convert.ToString(nnd, 16).ToUpper.PadLeft(2, "0"c) Then
             Return True
         Else
             If (MsgBox("Current NND is: " & Convert.ToString(nnd, 16).ToUpper & vbCrLf & "Are you sure want to load this fie: " & vbCrLf & filename, MsgBoxStyle.YesNo)) = vbYes Then
@@ -548,7 +553,7 @@ Partial Public Class frmNND
                 Case Keys.F8
                     ' The "&H" prefix makes VB's string-to-Byte conversion read the item as hex.
                     ' Example: "&H3A" becomes 58.
-                    loadNND(("&H" & ComboBox_NND.SelectedItem.ToString))
+                    If ComboBox_NND.SelectedItem IsNot Nothing Then loadNND(("&H" & ComboBox_NND.SelectedItem.ToString))
                 Case Keys.F9 '' GoToBOOT
                     gotoBoot()
                 Case Keys.F10 '' GoToAPP
@@ -565,7 +570,7 @@ Partial Public Class frmNND
                     Case Keys.R
                         btnRegister_Click(New Object, New System.EventArgs)
                     Case Keys.L
-                        loadNND(("&H" & ComboBox_NND.SelectedItem.ToString))
+                        If ComboBox_NND.SelectedItem IsNot Nothing Then loadNND(("&H" & ComboBox_NND.SelectedItem.ToString))
 
                 End Select
             End If
