@@ -180,6 +180,7 @@ Partial Public Class frmNND
     Private Sub ViewGroup_MCU()
         ' This is overwritten below whenever the node is found in the NND table.
         If mNND = 255 Then isISP = True
+        Dim combosInISP As Boolean = False
 
         Dim _MCU As XElement
         For Each _NND In xdocDB.Element("Table").Element("NND").Elements("Element")
@@ -225,10 +226,10 @@ Partial Public Class frmNND
                                 ' indexer throws, and the empty Catch swallows it.
                                 Me.TabControl_NND.TabPages(TabControl_NND.TabPages.IndexOf(TabPage_ISP)).Enabled = True
                                 ' A control has one parent, so adding these combo boxes here takes
-                                ' them from their current group. The unconditional Add further
-                                ' down moves them back to GroupBox_Boot.
+                                ' them from their current group; combosInISP keeps them here below.
                                 Me.GroupBox_ISP.Controls.Add(ComboBox_NND)
                                 Me.GroupBox_ISP.Controls.Add(ComboBox_CRIS)
+                                combosInISP = True
                             Else
                                 isISP = False
                                 Me.TabControl_NND.TabPages(TabControl_NND.TabPages.IndexOf(TabPage_ISP)).Enabled = False
@@ -261,8 +262,10 @@ Partial Public Class frmNND
             If InStr(_note, "File") Then bootINFO.file = True
         End If
 
-        Me.GroupBox_Boot.Controls.Add(ComboBox_NND)
-        Me.GroupBox_Boot.Controls.Add(ComboBox_CRIS)
+        If Not combosInISP Then
+            Me.GroupBox_Boot.Controls.Add(ComboBox_NND)
+            Me.GroupBox_Boot.Controls.Add(ComboBox_CRIS)
+        End If
         If isBoot Then
             If (mNND = 255 AndAlso isISP = False) Then
             End If
