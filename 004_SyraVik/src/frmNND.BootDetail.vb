@@ -385,6 +385,7 @@ Partial Public Class frmNND
                                 hw.Elements("HW_Type").Value = mtbBootType.Text
                                 xdocDB.Save(xdocDBfilename)
                             Catch ex As Exception
+                                System.Windows.Forms.MessageBox.Show("The database could not be saved: " & ex.Message)
                             End Try
                         End If
                     Next
@@ -406,7 +407,7 @@ Partial Public Class frmNND
 
     ''' <summary>
     ''' Same flow as the type box: lock again, then write HW_Code to the shared HW row of nndfilter.
-    ''' Errors are ignored.
+    ''' Errors are shown to the user.
     ''' </summary>
     Private Sub mtbBootCode_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles mtbBootCode.LostFocus
         If Not mtbBootCode.ReadOnly Then
@@ -421,6 +422,7 @@ Partial Public Class frmNND
                                 hw.Elements("HW_Code").Value = mtbBootCode.Text
                                 xdocDB.Save(xdocDBfilename)
                             Catch ex As Exception
+                                System.Windows.Forms.MessageBox.Show("The database could not be saved: " & ex.Message)
                             End Try
                         End If
                     Next
