@@ -289,7 +289,7 @@ Partial Public Class frmNND
             ControlOBJ.Initialize(1, 0, 0)
             File_OW = FreeFile()
             FileOpen(File_OW, pathName, OpenMode.Input)
-            ' Any read or parse error ends the load silently. The file is still closed and list
+            ' Any read or parse error ends the load and is reported. The file is still closed and list
             ' updating is turned back on.
             Try
                 While Not EOF(File_OW)
@@ -304,6 +304,7 @@ Partial Public Class frmNND
                     Wait(50)
                 End While
             Catch ex As Exception
+                PrintMessage("Error loading OBJs file ... " & ex.Message, "Red", True)
             End Try
             FileClose(File_OW)
             CheckListOBJ.isUpdate = True
@@ -490,7 +491,7 @@ Partial Public Class frmNND
     Private Sub getDataArr(ByRef Data() As Byte, ByVal strdata As String, dlc As Integer)
         Dim ind As Integer = 0
         For pos As Object = 8 - dlc To 7 Step 1
-            Data(ind) = Convert.ToSByte(Mid(strdata.Replace(" ", ""), 2 * pos + 1, 2), 16)
+            Data(ind) = Convert.ToByte(Mid(strdata.Replace(" ", ""), 2 * pos + 1, 2), 16)
             ind += 1
         Next
 
