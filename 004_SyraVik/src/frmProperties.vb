@@ -13,6 +13,7 @@ Public Class frmProperties
         ' Setting Checked below raises ItemChecked again, so the handler is detached until the
         ' list is rebuilt.
         RemoveHandler lwTabModule.ItemChecked, AddressOf Me.lwTabModule_ItemChecked
+        Try
 
         Dim lw As ListView = sender
         Dim i As Integer
@@ -54,9 +55,12 @@ Public Class frmProperties
             Next
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
 
+        Finally
         AddHandler lwTabModule.ItemChecked, AddressOf Me.lwTabModule_ItemChecked
+        End Try
 
     End Sub
     ''' <summary>
