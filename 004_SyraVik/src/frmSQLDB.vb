@@ -82,11 +82,11 @@ Public Class frmSQLDB
                 Next
             End While
 
-            myReader.Close()
-            myConn.Close()
-
         Catch ex As Exception
-
+            MessageBox.Show("Не удалось получить данные: " & ex.Message)
+        Finally
+            If myReader IsNot Nothing Then myReader.Close()
+            If myConn IsNot Nothing Then myConn.Close()
         End Try
     End Sub
 
