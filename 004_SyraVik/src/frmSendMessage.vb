@@ -26,6 +26,7 @@ Public Class frmSendMessage
     Private posofready As Point
     Private sizeofready As Size
     Private LogStr As String = ""
+    Private ReadOnly LogStrLock As New Object
     Private border_if_need As Integer = 0
     Private splitchar As Char = "\"
     Private periodcount As Integer = 5
@@ -129,10 +130,11 @@ Public Class frmSendMessage
     End Sub
 
     Private Sub EventLogMessage(_str As String)
-        SyncLock LogStr
+        SyncLock LogStrLock
             ' Each entry ends with char_def and carries a five-digit millisecond-of-minute stamp
             ' (0..59999). Example: 12.345 s gives "12345".
-            LogStr += _str + " " + (Date.Now.Second * 1000 + Date.Now.Millisecond).ToString("D5") + char_def
+            Dim stamp As Date = Date.Now
+            LogStr += _str + " " + (stamp.Second * 1000 + stamp.Millisecond).ToString("D5") + char_def
         End SyncLock
     End Sub
 
@@ -140,7 +142,7 @@ Public Class frmSendMessage
     Private Sub GetMessageFromLog()
         If Not bDispose Then
             Dim LogarStr() As String
-            SyncLock LogStr
+            SyncLock LogStrLock
                 If LogStr = "" Then Exit Sub
                 LogarStr = Split(LogStr, char_def)
                 LogStr = ""
@@ -157,6 +159,7 @@ Public Class frmSendMessage
                     mtbData.Text = messtmp.datastr
                     mesperiod = messtmp.period - mess.period
                     mess.period = messtmp.period
+                    If mess.count = messtmp.count Then Continue For
 
                     ' Timestamps are milliseconds within the minute, so a wrap across a minute
                     ' comes out negative. Example: previous 59900, current 100 gives -59800 +
@@ -257,6 +260,7 @@ Public Class frmSendMessage
             J += 1
         Next
 
+        mess.timer.Dispose()
         mess.timer = New Timer
         ' The period is in ms and must parse as a positive Int32, or setting Interval throws.
         mess.timer.Interval = Convert.ToInt32(TextBoxPeriod.Text)
@@ -350,6 +354,7 @@ Public Class frmSendMessage
 
     Private Sub frmSendMessage_Closed(sender As Object, e As EventArgs) Handles Me.Closed
         RemoveHandler evCAN.evLogMessage, AddressOf EventLogMessage
+        If Not sending Then RemoveHandler frmMessages.intervalchanged, AddressOf changePeriod
         mess.timer.Dispose()
     End Sub
 
@@ -396,7 +401,7 @@ Public Class frmSendMessage
     End Sub
 
     ''' <summary>
-    ''' Defaults for empty fields: channel 1, id FFFFFFFF, period 100 ms. The title keeps the info
+    ''' Defaults for empty fields: channel 1, id FFFFFFFF, period 100 ms (also when not a positive number). The title keeps the info
     ''' text after "|".
     ''' </summary>
     Private Sub beginfixdata()
@@ -407,7 +412,8 @@ Public Class frmSendMessage
             TextBoxID.Text = "FFFFFFFF"
         End If
 
-        If TextBoxPeriod.Text = "" Then
+        Dim periodval As Integer
+        If Not Integer.TryParse(TextBoxPeriod.Text, periodval) OrElse periodval <= 0 Then
             TextBoxPeriod.Text = "100"
         End If
 
@@ -421,7 +427,7 @@ Public Class frmSendMessage
         Dim data As String = mtbData.Text
         data = data.Replace(" ", "")
         If data.Length <> 16 Then
-            For i As Integer = data.Length To 16 - 0
+            For i As Integer = data.Length To 16 - 1
                 data += "_"
             Next
         End If
