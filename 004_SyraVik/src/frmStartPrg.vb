@@ -107,7 +107,7 @@ Public Class frmStartPrg
         If InStr(tipTitle, "Connect") Then
             ' NotifyIcon.Text is limited to 63 characters. "CAN Ready" plus vbCr uses 10, which
             ' leaves 53 for tipText.
-            Me.NotifyIcon.Text = "CAN Ready" + vbCr + tipText
+            Me.NotifyIcon.Text = "CAN Ready" + vbCr + Strings.Left(tipText, 53)
 
             Return
 
