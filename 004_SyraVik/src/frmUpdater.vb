@@ -22,7 +22,7 @@ Public Class frmUpdater
             End If
 
 
-            Dim resp = WebRequest.Create(jsonRequest).GetResponse()
+            Using resp = WebRequest.Create(jsonRequest).GetResponse()
 
             Dim x = resp.GetResponseStream()
             Dim d As System.IO.StreamReader
@@ -32,7 +32,8 @@ Public Class frmUpdater
                 t = New Newtonsoft.Json.JsonTextReader(d)
 
                 JObject = JToken.ReadFrom(t)
-                resp.Close()
+                d.Close()
+            End Using
 
 
 
@@ -41,8 +42,8 @@ Public Class frmUpdater
 
             Me.Text = "New version available"
 
-        Catch
-
+        Catch ex As Exception
+            MsgBox("Error: " & ex.Message)
         End Try
     End Sub
 
