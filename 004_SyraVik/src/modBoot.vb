@@ -614,7 +614,7 @@ Public Module modBoot
             offs = BitConverter.ToInt32(_arr, i)
             offs -= _dev.offset
 
-            If i < UBound(_arr) - 4 Then
+            If offs >= 0 AndAlso offs + 3 <= UBound(_arr) Then
                 _dev.nameBin += byteHEX(CByte(_arr(offs + 0) << 4) And &HF0 Or _arr(offs + 2) And &HF)
                 _dev.nameBin += byteHEX(_arr(offs + 3))
                 _dev.Version = ChrW(_arr(offs + 0)) + ChrW(_arr(offs + 1)) + ChrW(_arr(offs + 2)) + ChrW(_arr(offs + 3))
@@ -628,7 +628,7 @@ Public Module modBoot
             offs = BitConverter.ToInt32(_arr, i)
             offs -= _dev.offset
 
-            If i < UBound(_arr) - 4 Then
+            If offs >= 0 AndAlso offs + 7 <= UBound(_arr) Then
                 _dev.NameMe = ChrW(_arr(offs + 0)) + ChrW(_arr(offs + 1)) + ChrW(_arr(offs + 2)) + ChrW(_arr(offs + 3)) + ChrW(_arr(offs + 4)) + ChrW(_arr(offs + 5)) + ChrW(_arr(offs + 6)) + ChrW(_arr(offs + 7))
             Else
                 _dev.NameMe = "????????"
@@ -703,6 +703,7 @@ Public Module modBoot
             skipAdr = skipOffset And &HFFFFFF
         End If
 
+        Try
         While Not EOF(numFile)
             line = LineInput(numFile)
             len = CByte("&H" + Mid(line, 2, 2))
@@ -745,8 +746,9 @@ Public Module modBoot
 
             End Select
         End While
-
-        FileClose(numFile)
+        Finally
+            FileClose(numFile)
+        End Try
         If (adrMAX <> 0) Then
             ReDim Preserve arr(adrMAX)
         End If
@@ -881,9 +883,12 @@ Public Module modBoot
         If (adrMAX <> 0) Then
             ReDim Preserve arr(adrMAX)
         End If
-        ' WriteAllBytes with append True adds to YLT.bin in the current directory on every load,
-        ' so the file grows across calls.
-        My.Computer.FileSystem.WriteAllBytes("YLT.bin", arr, True)
+        ' WriteAllBytes with append False replaces YLT.bin in the current directory on every load,
+        ' and a failed write does not stop the load.
+        Try
+            My.Computer.FileSystem.WriteAllBytes("YLT.bin", arr, False)
+        Catch ex As Exception
+        End Try
         Return BOOT_MESSAGE_HEX_OPEN_OK
     End Function
 
