@@ -303,9 +303,12 @@ Public Module modCAN
 
     Public Sub Delay_ms(ByVal _ms As Long)
         Dim start As Double = DateAndTime.Timer
+        Dim elapsed As Double
         ' This busy loop holds the calling thread and a CPU core for the whole delay.
         Do
-        Loop While DateAndTime.Timer - start < _ms / 1000
+            elapsed = DateAndTime.Timer - start
+            If elapsed < 0 Then elapsed += 86400
+        Loop While elapsed < _ms / 1000
     End Sub
 
     Public Sub MacroArrData(Optional ByVal arg0 As Byte = 0, Optional ByVal arg1 As Byte = 0, Optional ByVal arg2 As Byte = 0, Optional ByVal arg3 As Byte = 0, _
@@ -354,6 +357,7 @@ Public Module modCAN
         Else
             result = Right("00" & Hex(_UsbCanTable.m_dwID), 3) & "_____  " & data & "  " & _add & CStr(dTime - lastTime) & "ms"
         End If
+        lastTime = dTime
         Return result
     End Function
 #End Region
