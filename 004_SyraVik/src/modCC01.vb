@@ -144,8 +144,8 @@ sBOOT:
 
         g_XAF.NND = _nnd
         g_XAF.CRIS = find_CRIS(_nnd)
-        Go_ModeISP()
-        ISP_MAKE_BOOT(g_XAF.NND, g_XAF.CRIS)
+        If Go_ModeISP() <> _OK Then Exit Sub
+        If ISP_MAKE_BOOT(g_XAF.NND, g_XAF.CRIS) <> _OK Then Exit Sub
         ISP_GO_SMART_BOOT()
     End Sub
 
@@ -251,6 +251,7 @@ sBOOT:
             ' Init CANBT3
             If Not bTimeOut Then ISP_WR_XAF_BYTE(_cris, byte_XAF.CANBT3, CByte(default_XAF.CANBT3))
 
+            If bTimeOut Then Return _WARNING
             tmpARR(0) = byte_CRYTICAL._MODE_SMART
             ISP_FlashBlock(_AdrEEEnd, tmpARR, TypeFlash._EEPROM)
 
@@ -400,7 +401,7 @@ sBOOT:
             Dim _id As Long
             _id = g_id_ISP(commandISP.ID_PROG_START)
             MacroArrData(_Flash, HByte(i_FLASH), Lbyte(i_FLASH), HByte(ES), Lbyte(ES))
-            hwCAN.SendCanMsg(g_can, _id, 0, 5, _Arr)
+            hwCAN.SendCanMsg(g_can, _id, 0, 5, can_arr)
             Do While (evCAN.WaitMessage(_id, True, 1000) = _WARNING)
                 If bTimeOut Then
                     Exit Function
@@ -484,11 +485,7 @@ sBOOT:
         MacroArrData(1, _xaf_adr)
         hwCAN.SendCanMsg(g_can, _id, 0, 2, can_arr)
 
-        _id = 0
         While evCAN.WaitMessage(_id, True, 1000) = _WARNING
-            If (_id = _id) Then
-                Exit While
-            End If
             If bTimeOut Then
                 Exit Function
             End If
@@ -620,7 +617,7 @@ sBOOT:
             _id = g_id(&H10000)
             ' Start addres programming
             MacroArrData(&H20, _Flash, HByte(i_FLASH), Lbyte(i_FLASH), nBlock)
-            hwCAN.SendCanMsg(g_can, _id, &H80, 5, _Arr)
+            hwCAN.SendCanMsg(g_can, _id, &H80, 5, can_arr)
             ' The node first echoes the block length. After the last frame of the block it must
             ' answer _OK, so there is one acknowledgement per page, not per frame.
             Do While (evCAN.WaitMessage(_id, True, 1000) <> nBlock)
@@ -806,6 +803,7 @@ sBOOT:
         Dim fileFree As Integer = FreeFile()
         ' Open file for reading
         FileOpen(fileFree, _HexFile, OpenMode.Input)
+        Try
 
         Do While Not EOF(fileFree)
             ' Read line
@@ -823,6 +821,7 @@ sBOOT:
             ' Data records are merged while each starts where the collected run ends. A gap writes
             ' the run at Ii and starts a new one. The last run is written only when a later
             ' record, such as the end-of-file record with address 0000, breaks the sequence.
+            If Id = 0 Then Ii = i_file
             If Not (i_file = Ii + Id) Then
 
                 Select Case byteChipMode
@@ -883,8 +882,10 @@ noBoot:
             End If
         Loop
 
+        Finally
         ' Close file
         FileClose(fileFree)
+        End Try
 
         If bTimeOut Then
             PrintMessage(byteHEX(g_XAF.NND) & " - " & strFlash & " BAD ", "Red")
@@ -915,6 +916,7 @@ noBoot:
 
         ' Open file for reading
         FileOpen(1, _HexFile, OpenMode.Input)
+        Try
 
         ' File number 1 is fixed here, while HEX_2_FLASH asks FreeFile, so no other file may hold
         ' number 1 during this call.
@@ -937,8 +939,10 @@ noBoot:
             End If
         Loop
 
+        Finally
         ' Close file
         FileClose(1)
+        End Try
     End Sub
 
 #End Region
