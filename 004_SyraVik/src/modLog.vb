@@ -139,10 +139,10 @@ Module modLog
                 End Using
             End If
         Catch ex As Exception
-
+            Return
         End Try
-        ' The flag is cleared whether or not the record was written, because exceptions above are
-        ' caught.
+        ' The flag is cleared only when the steps above finished without an exception; otherwise
+        ' it stays set.
         WRITE_INIT_LOG_NEEDED = False
     End Sub
 
@@ -153,9 +153,9 @@ Module modLog
     ''' </summary>
     Public Sub WriteLogToDB(inf As logInfo)
         Dim logName = Application.StartupPath + "\SQLCommandsLog.log"
-        Dim myConn As System.Data.SqlClient.SqlConnection
+        Dim myConn As System.Data.SqlClient.SqlConnection = Nothing
         Dim myCmd As System.Data.SqlClient.SqlCommand = Nothing
-        Dim myReader As SqlDataReader
+        Dim myReader As SqlDataReader = Nothing
         Dim results As String = ""
         Dim connectionstring As String = "Data Source=192.168.144.2  ;Initial Catalog=Protok_database_test;User Id = sa; Password = <password>"
         Try
@@ -202,6 +202,9 @@ Module modLog
                     sw.WriteLine(prm.ParameterName & " = '" & CStr(prm.Value) & "'")
                 Next
             End Using
+        Finally
+            If myReader IsNot Nothing Then myReader.Close()
+            If myConn IsNot Nothing Then myConn.Dispose()
         End Try
     End Sub
 
