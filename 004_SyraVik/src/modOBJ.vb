@@ -53,6 +53,7 @@ Public Module modOBJ
     ''' written outside that span.
     ''' </summary>
     Private obj_SW As System.IO.StreamWriter
+    Private obj_SaveTimer As System.Threading.Timer
 
     ' Отправка по шине CAN + Cокет wifi в AirDat - Tspi
     '----------------------------------------------------------------------------------------------------
@@ -288,6 +289,7 @@ Public Module modOBJ
 
     Public Sub SavePositionAllOBJ(FileName As String)
         Try
+            If obj_SW IsNot Nothing Then obj_SW.Close()
             obj_SW = New System.IO.StreamWriter(FileName)
         Catch ex As Exception
             ' A non-Nothing state makes the timer routine skip the wait and go straight to closing
@@ -307,6 +309,7 @@ Public Module modOBJ
         ' One-shot timer: the first check runs one second later, and period 0 means it does not
         ' repeat.
         Timer = New System.Threading.Timer(TimerCallback, Nothing, 1000, 0)
+        obj_SaveTimer = Timer
     End Sub
 
     Private Sub TimerSavePos_Event(State As Object)
@@ -325,6 +328,7 @@ Public Module modOBJ
                 Dim TimerCallback As New System.Threading.TimerCallback(AddressOf TimerSavePos_Event)
                 Dim Timer As System.Threading.Timer
                 Timer = New System.Threading.Timer(TimerCallback, Nothing, 1000, 0)
+                obj_SaveTimer = Timer
                 Exit Sub
             Else
                 PrintMessage("Save OBJ pos. OK", "Black", False)
