@@ -258,7 +258,7 @@ Partial Class tabSockFiles
         '
         'ColumnConn_MAX
         '
-        DataGridViewCellStyle5.Alignment = System.Windows.Forms.DataGridViewContentAlignment.TopRight
+        DataGridViewCellStyle5.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleRight
         Me.ColumnConn_MAX.DefaultCellStyle = DataGridViewCellStyle5
         Me.ColumnConn_MAX.HeaderText = "Max"
         Me.ColumnConn_MAX.MaxInputLength = 4
