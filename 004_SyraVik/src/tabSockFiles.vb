@@ -1263,7 +1263,7 @@ Public Class tabSockFiles
             If _arr(i) Is Nothing Then Return False
             If _arr(i) = "" Then Return False
             Dim _d As Integer = Val(_arr(i))
-            If CByte(_d) <> _d Then Return False
+            If _d < 0 OrElse _d > 255 Then Return False
         Next
         Return True
     End Function
@@ -1275,7 +1275,7 @@ Public Class tabSockFiles
             If _arr(i) Is Nothing Then Return False
             If _arr(i) = "" Then Return False
             Dim _d As Integer = Val(_arr(i))
-            If CByte(_d) <> _d Then Return False
+            If _d < 0 OrElse _d > 255 Then Return False
             NV_RAM(offset + i) = _d
         Next
 
@@ -1292,7 +1292,7 @@ Public Class tabSockFiles
         If len > str.Length Then len = str.Length
         For i As Integer = 1 To len
             Dim _b As Byte
-            _b = AscW(Mid(str, i, 1))
+            _b = Asc(Mid(str, i, 1)) And &HFF
             NV_RAM(offset + i - 1) = _b
         Next
 
@@ -1324,6 +1324,7 @@ Public Class tabSockFiles
 
         If ctsMain.Items("tsmiRefresh").Enabled = True Then
             Dim _arr() As String = Split(tb.Text, ":")
+            If UBound(_arr) < 1 Then Exit Sub
 
             Call UpdateIP(_arr(0), &H78)
 
@@ -1360,10 +1361,10 @@ Public Class tabSockFiles
             dgvGSM.Item(0, i).Value = b
 
             ind += 4
-            dgvGSM.Item(1, i).Value = nv_to_str(ind)
+            dgvGSM.Item(1, i).Value = nv_to_str(ind, 12)
 
             ind += 12
-            dgvGSM.Item(2, i).Value = nv_to_str(ind)
+            dgvGSM.Item(2, i).Value = nv_to_str(ind, 16)
 
             ind += 16
 
@@ -1544,9 +1545,10 @@ Public Class tabSockFiles
 
     End Sub
 
-    Friend Function nv_to_str(ByVal n As Integer) As String
+    Friend Function nv_to_str(ByVal n As Integer, ByVal len As Integer) As String
         Dim _str As String = ""
-        While NV_RAM(n) <> &H0
+        Dim _end As Integer = n + len
+        While n < _end AndAlso n <= UBound(NV_RAM) AndAlso NV_RAM(n) <> &H0
             _str &= Chr(NV_RAM(n))
             n += 1
         End While
