@@ -92,6 +92,7 @@ Partial Public Class tabSyraVikFiles : Inherits TabPage
             Me.lvFiles.ContextMenu = Me.cmFiles
         End With
 
+        Me.ResumeLayout(False)
         Me.ResumeLayout(false)
 
         AddHandler frm.FormClosing, AddressOf Me.evClosing
