@@ -222,8 +222,7 @@ Partial Public Class frmMain
         If Not bTimeOut Then ISP_WR_XAF_BYTE(_nnd, &H1F, _old_NND)
         If Not bTimeOut Then ISP_WR_XAF_BYTE(_nnd, &H20, _old_CRIS)
 
-        If Not bTimeOut Then
-            ISP_MAKE_BOOT(_crc, _nnd)
+        If Not bTimeOut AndAlso ISP_MAKE_BOOT(_crc, _nnd) = _OK Then
             ' g_XAF.NND is still 255 at this point, so the message shows "FF". The leading "0"
             ' pads to two digits, for example 10 gives "0A".
             _mess = Strings.Right("0" & Hex(g_XAF.NND), 2) & " - NEW "
