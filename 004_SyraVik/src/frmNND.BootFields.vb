@@ -25,7 +25,7 @@ Partial Public Class frmNND
                                             ' Every HW element with a matching ID is updated, and
                                             ' the file is saved after each one.
                                             hwRow.Elements("HW_Rev").Value = mtbBootRevHW.Text : xdocDB.Save(xdocDBfilename)
-                                        Catch ex As Exception : End Try
+                                        Catch ex As Exception : System.Windows.Forms.MessageBox.Show("The database could not be saved: " & ex.Message) : End Try
                                     End If
                                 Next
                             Catch ex As Exception : End Try
@@ -306,7 +306,7 @@ Partial Public Class frmNND
                                             ' Same lookup as for HW_Rev: every matching HW element
                                             ' gets the remark and is saved.
                                             hwRow.Elements("HW_Remark").Value = tbBootRemark.Text : xdocDB.Save(xdocDBfilename)
-                                        Catch ex As Exception : End Try
+                                        Catch ex As Exception : System.Windows.Forms.MessageBox.Show("The database could not be saved: " & ex.Message) : End Try
                                     End If
                                 Next
                             Catch ex As Exception : End Try
