@@ -88,6 +88,8 @@ Public Class clsSyraVikServer
         Dim rep As String = mSC.socket.RemoteEndPoint.ToString
         evCAN.CauseEvent_BalloonMessage(2000, "Connect client", rep, ToolTipIcon.Info)
         Try
+            mSC.rx_id = 0
+            mSC.rx_rest = 0
             mSC.socket.BeginReceive(mSC.rx_arr, 0, 1440, SocketFlags.None, New AsyncCallback(AddressOf ReadCallback), mSC)
             mSC.tx_timer = New Threading.Timer(New TimerCallback(AddressOf OnTimerTx), mSC, 1, 0)
         Catch ex As Exception
@@ -124,10 +126,13 @@ Public Class clsSyraVikServer
                 If bytesRead = 0 Then
                     ' The gateway closed the link: the listener takes its next connection.
                     mSC.rx_id = 0
+                    mSC.rx_rest = 0
                     mSC.socket.Close()
                     mEvConnect.Set()
                     Exit Sub
                 End If
+                ' The bytes of a record split over two reads were kept at rx_id.
+                bytesRead += mSC.rx_rest
                 ' Parser
                 While bytesRead >= 16
                     While bytesRead >= 16
@@ -207,14 +212,17 @@ _END_PACK_CHK:
                     If (mSC.socket.Connected) Then
                         mSC.socket.BeginSend(receipt_arr, 0, 2, 0, New AsyncCallback(AddressOf SendCallback), mSC)
                     End If
-                ElseIf mSC.rx_id >= 10080 Then
+                ElseIf mSC.rx_id + bytesRead >= 10080 Then
+                    ' The partial record moves to the start of the buffer.
+                    Array.Copy(mSC.rx_arr, mSC.rx_id, mSC.rx_arr, 0, bytesRead)
                     mSC.rx_id = 0
                 End If
+                mSC.rx_rest = bytesRead
 
                 mSC.rx_avaible += 1
                 Try
                     If (mSC.socket.Connected) Then
-                        mSC.socket.BeginReceive(mSC.rx_arr, mSC.rx_id, 1440, 0, New AsyncCallback(AddressOf ReadCallback), mSC)
+                        mSC.socket.BeginReceive(mSC.rx_arr, mSC.rx_id + mSC.rx_rest, 1440, 0, New AsyncCallback(AddressOf ReadCallback), mSC)
                     Else
                         mEvConnect.Set()
                     End If
@@ -222,15 +230,15 @@ _END_PACK_CHK:
                 Catch ex As Exception
                     If (mSC.socket.Connected) Then
                         mSC.socket.Shutdown(System.Net.Sockets.SocketShutdown.Both)
-                        mSC.socket.Close()
                     End If
+                    mSC.socket.Close()
                     mEvConnect.Set()
                 End Try
             Catch ex As Exception
                 If (mSC.socket.Connected) Then
                     mSC.socket.Shutdown(System.Net.Sockets.SocketShutdown.Both)
-                    mSC.socket.Close()
                 End If
+                mSC.socket.Close()
                 mEvConnect.Set()
             End Try
         End If

@@ -5,6 +5,7 @@ Friend Class sockCAN
     Friend socket As Net.Sockets.Socket = Nothing
     Friend rx_arr(11520) As Byte
     Friend rx_id As Integer = 0
+    Friend rx_rest As Integer = 0
     Friend rx_avaible As Integer = 0
 
     Friend tx_arr(46079) As Byte
