@@ -287,6 +287,56 @@ Public Class BusJobsTests
         Assert.Equal({"1", "1", "1", "4", "4", "3", "4", "4"}, db...<NND>.<Element>.<NND_MCU>.Select(Function(x) x.Value).ToArray)
     End Sub
 
+    ''' <summary>
+    ''' The log's object filter (TBus OBJ_Filter, read at Load) lets node 1's object 1 through and
+    ''' drops its object 5 and an object number past 127.
+    ''' </summary>
+    <Fact>
+    Public Sub LogFilter_PassesTheObjectsMarkedInTBus()
+        LoadDataCopy()
+        Dim events As clsEventsCAN = evCAN, start As frmMain = StartForm
+        evCAN = New clsEventsCAN    ' the handlers that Load adds stay with this window
+        arrCAN = Nothing
+        Try
+            Using form As New frmMain
+                GetType(frmMain).GetMethod("frmMain_Load", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {form, EventArgs.Empty})
+                g_can = 1
+                bViewMess = True
+                DirectCast(Ctl(form, "TimerHalfSEC"), Timers.Timer).Stop()
+                DirectCast(Ctl(form, "TimerLog"), Timers.Timer).Stop()
+                DirectCast(Ctl(form, "CheckBox_FiltrLOG"), CheckBox).Checked = True
+                DirectCast(Ctl(form, "CheckBox_FiltrOBJ"), CheckBox).Checked = True
+                For Each obj As Byte In {1, 5, &H80}     ' node 1's object event to all nodes
+                    Dim m As New clsUSB_SysTec.tCanMsgStruct With {.m_dwID = &H2000000 Or (&HFF << 13) Or (1 << 5), .m_bFF = &H80, .m_bDLC = 3, .m_bData = {&HFF, obj, 1, 0, 0, 0, 0, 0}}
+                    evCAN.StoreResvMess(1, m, 0)
+                Next
+                Dim logged As String = GetType(frmMain).GetField("LogStr", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(form)
+                Assert.Equal({"FF 01 01"}, logged.Split({char_def}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) Mid(l, 13, 8)).ToArray)
+            End Using
+        Finally
+            evCAN = events : StartForm = start : hwCAN = Nothing : bViewMess = False
+        End Try
+    End Sub
+
+    ''' <summary>The CAN window: the speed and the protocol chosen for a channel are saved to TBus-5.0.xml and shown.</summary>
+    <Fact>
+    Public Sub CanWindow_SavesChosenSpeedAndProtocol()
+        Dim dir As String = LoadDataCopy()
+        Using gw As New Gateway, f As New frmCAN
+            f.Show()
+            f.CheckedListBox_CAN.SelectedIndex = 1
+            f.Button_ChangeSPEED.PerformClick()
+            f.ComboBox_SelectSPEED.SelectedIndex = 2
+            f.Button_ChangeSPEED.PerformClick()
+            f.Button_ChangePROTOCOL.PerformClick()
+            f.ComboBox_SelectPROTOCOL.SelectedIndex = 1
+            f.Button_ChangePROTOCOL.PerformClick()
+            Assert.Equal({"500 kbit/s", "SAE J1939"}, {f.Label_SPEED.Text, f.Label_PROTOCOL.Text})
+        End Using
+        Dim can2 As XElement = XDocument.Load(IO.Path.Combine(dir, "TBus-5.0.xml"))...<CAN>.<Element>(1)
+        Assert.Equal({"3", "2"}, {can2.<CAN_Speed>.Value, can2.<CAN_Protocol>.Value})
+    End Sub
+
     ''' <summary>The node list's Properties ... opens frmNND for the chosen node.</summary>
     <Fact>
     Public Sub PropertiesOpensNodeWindow()
@@ -310,6 +360,11 @@ Public Class BusJobsTests
         bootResult = mess
     End Sub
 
+    Private Shared ReadOnly App20Hex() As String = {":020000040801F1", ":1000000000000000415050200000000000000000EF",
+            ":1000100020000000000000000000000000000000C0", ":1000200000000000000000000000000000000000D0", ":1000300000000000000000000000000000000000C0",
+            ":1000400002041301010100600001086800010800BA", ":1000500000000000000000000000000000000000A0", ":10006000312E3032000000004261747465727931C3",
+            ":10007000707172737475767778797A7B7C7D7E7F08", ":00000001FF"}
+
     ''' <summary>
     ''' The Boot tab's Load all flashes node &amp;H20 (already in its boot loader) from the CRIS
     ''' folder's app_20.hex, placed by TBus PROG 2 at &amp;H08010000: size, one page of 128 bytes in
@@ -318,10 +373,7 @@ Public Class BusJobsTests
     <Fact>
     Public Sub LoadAllFlashesNodeFromCrisFolder()
         Dim dir As String = LoadDataCopy()
-        IO.File.WriteAllLines(IO.Path.Combine(dir, "app_20.hex"), {":020000040801F1", ":1000000000000000415050200000000000000000EF",
-            ":1000100020000000000000000000000000000000C0", ":1000200000000000000000000000000000000000D0", ":1000300000000000000000000000000000000000C0",
-            ":1000400002041301010100600001086800010800BA", ":1000500000000000000000000000000000000000A0", ":10006000312E3032000000004261747465727931C3",
-            ":10007000707172737475767778797A7B7C7D7E7F08", ":00000001FF"})
+        IO.File.WriteAllLines(IO.Path.Combine(dir, "app_20.hex"), App20Hex)
         xdoc.<Table>.<Element>.Single(Function(x) x.<Name>.Value = "Path_NND").<Value>.Value = dir     ' the CRIS folder
         g_can = 1
         arrCAN(1).arrNND(&H20).Name = "BOOT 1.0"
@@ -351,6 +403,47 @@ Public Class BusJobsTests
                     Threading.Thread.Sleep(100)
                 Next
                 Assert.StartsWith(BOOT_MESSAGE_RESULT_OK, bootResult)
+
+                IO.File.WriteAllLines(IO.Path.Combine(dir, "app_03.hex"), App20Hex)     ' a node below 10: two digits in the name
+                Dim bi As BOOT_INFO_STRUCT
+                Assert.True(form.PrepareBootInfo(3, 1, bi))
+                Assert.EndsWith("app_03.hex", bi.APP.pathHex)
+            End Using
+        Finally
+            RemoveHandler evBoot_Finish, AddressOf OnBootFinish
+        End Try
+    End Sub
+
+    ''' <summary>Load all: a node that answers a written page without its OK bit ends the load as an error.</summary>
+    <Fact>
+    Public Sub LoadAll_NodeRefusalIsReportedAsError()
+        Dim dir As String = LoadDataCopy()
+        IO.File.WriteAllLines(IO.Path.Combine(dir, "app_20.hex"), App20Hex)
+        xdoc.<Table>.<Element>.Single(Function(x) x.<Name>.Value = "Path_NND").<Value>.Value = dir
+        g_can = 1
+        arrCAN(1).arrNND(&H20).Name = "BOOT 1.0"
+        Dim comm As UInteger = &H40441FC0UI, node As UInteger = &H405FC400UI
+        bootResult = Nothing
+        AddHandler evBoot_Finish, AddressOf OnBootFinish
+        Try
+            Using gw As New Gateway, form As New frmMain
+                Dim main As IntPtr = SyraVik.My.MyProject.Forms.frmMain.Handle
+                gw.Status(64)
+                DirectCast(Ctl(form, "CheckedListBox_NND"), CheckedListBox).Items.Add("20 - Battery")
+                GetType(frmMain).GetMethod("Button_LoadAllNND_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {Nothing, EventArgs.Empty})
+                GetType(frmMain).GetMethod("TimerMultiLoadAPP_Tick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {Nothing, EventArgs.Empty})
+                Assert.Equal(comm, Head(gw.Read(), 0)(0))       ' size
+                Assert.Equal({comm, &H83}, Head(gw.Read(), 1))   ' page
+                gw.Send(Gateway.Frame(0, 1, node, &H83))
+                For pos As Integer = 0 To 127 Step 6
+                    gw.Read()
+                Next
+                gw.Send(Gateway.Frame(0, 1, node, &H3))
+                For i As Integer = 1 To 20
+                    If bootResult IsNot Nothing Then Exit For
+                    gw.Read(100)
+                Next
+                Assert.StartsWith(BOOT_MESSAGE_RESULT_BAD, bootResult)
             End Using
         Finally
             RemoveHandler evBoot_Finish, AddressOf OnBootFinish
@@ -381,7 +474,7 @@ Public Class BusJobsTests
         Assert.Equal(BOOT_MESSAGE_HEX_FILE_BIG, HEX_2_ARR(arr, file, &H8010000, True))
     End Sub
 
-    ''' <summary>The parser: a frame with a bad CRC is skipped, one from another CAN port is not stored.</summary>
+    ''' <summary>The parser: a frame with a bad CRC is skipped, one from another CAN port is not stored, one split over two reads is joined.</summary>
     <Fact>
     Public Sub Rules_ParserCrcAndPortFilter()
         g_can = 1
@@ -395,6 +488,10 @@ Public Class BusJobsTests
                 Dim good() As Byte = Gateway.Frame(0, 8, &H40000000UI Or &H10000060UI, 3, 0, 0, 0, 0, 0, 0, 0)
                 gw.Send(bad.Concat(other).Concat(good).ToArray)
                 Assert.Equal({"1/03/0 10000000:03-00-00-00-00-00-00-00"}, infos.ToArray)
+                Dim split() As Byte = Gateway.Frame(0, 8, &H40000000UI Or &H10000060UI, 4, 0, 0, 0, 0, 0, 0, 0)
+                gw.Send(split.Take(5).ToArray)
+                gw.Send(split.Skip(5).ToArray)
+                Assert.Equal("1/03/0 10000000:04-00-00-00-00-00-00-00", infos.Last)
             End Using
         Finally
             RemoveHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo

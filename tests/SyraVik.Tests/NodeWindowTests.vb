@@ -106,7 +106,8 @@ Public Class NodeWindowTests
 
     ''' <summary>
     ''' ISP tab (a CC01 node): ISP on selects the chip in ISP mode (the node answers its Atmel boot
-    ''' version), which enables ERASE; ERASE erases the chip (ISP_CHIP_ERASE, answer OK).
+    ''' version), which enables ERASE; ERASE erases the chip (ISP_CHIP_ERASE, answer OK). A hex file
+    ''' is then flashed from the address of its data.
     ''' </summary>
     <Fact>
     Public Sub Isp_OnThenEraseChip()
@@ -123,13 +124,21 @@ Public Class NodeWindowTests
             f.Button_MCU_ERASE.PerformClick()
             Assert.Equal(New Byte() {0, &HFF}, n.WaitSent(&H24))
             Assert.False(SyraVik.modCAN.bTimeOut)
+
+            n.Replies(&H21) = New Byte() {0}
+            n.Replies(&H22) = New Byte() {0}
+            Dim hex As String = IO.Path.GetTempFileName()
+            IO.File.WriteAllLines(hex, {":020000040000FA", ":10010000000102030405060708090A0B0C0D0E0F77", ":00000001FF"})
+            SyraVik.modCC01.HEX_2_FLASH(SyraVik.modCAN.TypeFlash._FLASH, hex)
+            Assert.Equal(New Byte() {0, 1, 0, 1, &HF}, n.WaitSent(&H21))     ' flash 0100-010F
+            Assert.False(SyraVik.modCAN.bTimeOut)
         End Using
     End Sub
 
     ''' <summary>
     ''' Remote tab (HW note "Remote"): the module connects to TCP 10003 and the program asks in turn
-    ''' for its info, NV-RAM pages 0-3 and file masks, shows name, version, LAN settings and file
-    ''' types; a file type lists that directory.
+    ''' for its info, NV-RAM pages 0-3 and file masks, shows name, version, LAN and GSM settings and
+    ''' file types; a file type lists that directory.
     ''' </summary>
     <Fact>
     Public Sub Remote_ModuleConnectsShowsSettingsAndDirectory()
@@ -145,6 +154,7 @@ Public Class NodeWindowTests
                     If page = 0 Then
                         nv(&H80) = 127 : nv(&H83) = 1
                         Text.Encoding.ASCII.GetBytes("MODEM-1").CopyTo(nv, &HA0)
+                        Text.Encoding.ASCII.GetBytes("INTERNET.APN+70001112233").CopyTo(nv, &H104)     ' a full 12-byte GSM name, then the phone number
                     End If
                     m.Send(CByte(8 + page), 0, 0, nv)
                 Next
@@ -156,6 +166,7 @@ Public Class NodeWindowTests
                 Assert.Contains("Modem", tab.gbFiles.Text)
                 Assert.Equal("MODEM-1", tab.tbName.Text)
                 Assert.Equal("127.0.0.1", tab.dgvLAN.Item(1, 0).Value)
+                Assert.Equal("INTERNET.APN", tab.dgvGSM.Item(1, 0).Value)
                 Assert.Equal(New Object() {"LOG", "BIN"}, tab.cbFiles.Items.Cast(Of Object)().ToArray())
 
                 ' A file type asks for its directory; the answer (names, then sizes) is listed.
@@ -177,7 +188,8 @@ Public Class NodeWindowTests
     ''' <summary>
     ''' FS_HEAD framing both ways: the program's frame is the head (pd = FS_RS), the data, FS_RS and
     ''' a padding FS_RS to an even length; a module frame whose end marker is wrong is dropped and
-    ''' the frame after it is read.
+    ''' the frame after it is read, also when it comes in two parts; a module that goes away and
+    ''' connects again is served.
     ''' </summary>
     <Fact>
     Public Sub Remote_FramingAndBadMarker()
@@ -187,10 +199,17 @@ Public Class NodeWindowTests
                 Dim bad() As Byte = RemoteModulePlayer.Frame(SyraVik.FS_COMM.CONNECT, 0, 0, Text.Encoding.ASCII.GetBytes("SV:1111111122222222"))
                 bad(bad.Length - 1) = 0
                 Dim good() As Byte = RemoteModulePlayer.Frame(SyraVik.FS_COMM.CONNECT, 0, 0, Text.Encoding.ASCII.GetBytes("SV:0000000100000002"))
-                m.Client.GetStream().Write(bad.Concat(good).ToArray(), 0, bad.Length + good.Length)
+                Dim both() As Byte = bad.Concat(good).ToArray()
+                m.Client.GetStream().Write(both, 0, bad.Length + 5)
+                NodeFixture.Pump(300)
+                m.Client.GetStream().Write(both, bad.Length + 5, good.Length - 5)
 
                 Assert.Equal(New Byte() {&H7C, 0, 3, 1, 0, 0, 0, 0, 0, 0, &H7C, &H7C}, m.ReceiveRaw(12))
                 Assert.Equal("00000001-00000002", f.TabPage_Remote.gbFiles.Text)
+            End Using
+            Using m As New RemoteModulePlayer
+                m.Send(SyraVik.FS_COMM.CONNECT, 0, 0, Text.Encoding.ASCII.GetBytes("SV:0000000100000002"))
+                Assert.Equal(SyraVik.FS_COMM.INFO_ALL, CType(m.Receive().Item1, SyraVik.FS_COMM))
             End Using
         End Using
     End Sub
