@@ -375,26 +375,26 @@ Partial Public Class frmNND
         Else
             valid_check = True
             update_check = True
-            Dim temp1 As String
+            Dim itemText As String
             Dim tempinsert As Boolean = False
             For Each elemID As XElement In xdocDB.Element("Table").Element("Devices").Elements("Element")
                 tempinsert = False
                 ' Names are padded, then cut to exactly 8 characters. For example, "Pump" becomes
                 ' "Pump" plus four spaces, and "Controller1" becomes "Controll". The type column
                 ' is cut to 16.
-                temp1 = Microsoft.VisualBasic.Left(elemID.Elements("Name_Device").Value & "        ", 8)
+                itemText = Microsoft.VisualBasic.Left(elemID.Elements("Name_Device").Value & "        ", 8)
                 ' A device appears once, checked, for each matching DevicesSize entry. It appears
                 ' once, unchecked, when it has none.
                 For Each elem As XElement In xdocDB.Element("Table").Element("DevicesSize").Elements("Element")
                     If elem.Elements("id_Device").Value = elemID.Elements("ID_Device").Value Then
-                        temp1 = temp1 & Microsoft.VisualBasic.vbTab & Microsoft.VisualBasic.Left(elem.Elements("Type_Device").Value & "        ", 16)
-                        temp1 = temp1 & Microsoft.VisualBasic.vbTab & "r"
+                        itemText = itemText & Microsoft.VisualBasic.vbTab & Microsoft.VisualBasic.Left(elem.Elements("Type_Device").Value & "        ", 16)
+                        itemText = itemText & Microsoft.VisualBasic.vbTab & "r"
                         tempinsert = True
-                        CheckedListBox_Devices.Items.Add(temp1, True)
+                        CheckedListBox_Devices.Items.Add(itemText, True)
                     End If
                 Next
                 If tempinsert = False Then
-                    CheckedListBox_Devices.Items.Add(temp1, False)
+                    CheckedListBox_Devices.Items.Add(itemText, False)
                 End If
 
             Next
