@@ -330,7 +330,7 @@ next_message:
                     rx_id += (bytes + 1)
                     If bytesRead <= 1 Then Exit Do
                 Loop
-                If bytesRead = 1 AndAlso CType(rx_arr(rx_id), Byte) = FS_RS Then
+                If bytesRead = 1 AndAlso rx_arr(rx_id) = FS_RS Then
                     bytesRead -= 1
                     rx_id += 1
                 End If
