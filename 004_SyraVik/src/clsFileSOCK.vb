@@ -114,7 +114,7 @@ Public Class clsFileSOCK
 
 
                     If bDispose Or Me.mIsFinalized Then Exit Sub
-                    If bytesRead < 10 Then GoTo make_read
+                    If bytesRead < FS_HEAD_LEN Then GoTo make_read
                     While bytesRead > 0 AndAlso rx_arr(rx_id) <> FS_RS
                         bytesRead -= 1
 
@@ -129,18 +129,18 @@ Public Class clsFileSOCK
                         rx_id += 1
                         Continue Do
                     End If
-                    If bytesRead < 10 Then GoTo make_read
+                    If bytesRead < FS_HEAD_LEN Then GoTo make_read
                     Dim ptrToNewData As IntPtr
-                    ptrToNewData = Marshal.AllocHGlobal(10)
+                    ptrToNewData = Marshal.AllocHGlobal(FS_HEAD_LEN)
 
-                    Marshal.Copy(rx_arr, rx_id, ptrToNewData, 10)
+                    Marshal.Copy(rx_arr, rx_id, ptrToNewData, FS_HEAD_LEN)
                     head = CType(Marshal.PtrToStructure(ptrToNewData, GetType(FS_HEAD)), FS_HEAD)
                     Marshal.FreeHGlobal(ptrToNewData)
-                    bytesRead -= 10
-                    rx_id += 10
+                    bytesRead -= FS_HEAD_LEN
+                    rx_id += FS_HEAD_LEN
                     If bytesRead < head.len + 1 Then
-                        bytesRead += 10
-                        rx_id -= 10
+                        bytesRead += FS_HEAD_LEN
+                        rx_id -= FS_HEAD_LEN
                         GoTo make_read
                     End If
                     bytes = head.len
@@ -385,7 +385,7 @@ make_read:
             bytes(7) = CByte((head.info >> 24) And 255)
             bytes(8) = Lbyte(head.len)
             bytes(9) = HByte(head.len)
-            If head.len Then Array.Copy(data, 0, bytes, 10, head.len)
+            If head.len Then Array.Copy(data, 0, bytes, FS_HEAD_LEN, head.len)
             bytes(n - 1) = FS_RS
             If n And 1 Then
                 bytes(n) = FS_RS
