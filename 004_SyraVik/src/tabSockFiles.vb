@@ -1078,7 +1078,7 @@ Public Class tabSockFiles
 
     Private Sub tbName_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbName.KeyDown
         If e.KeyCode = Keys.Enter Then
-            Call UpdateName(sender.Text, &HA0, 16)
+            Call UpdateName(sender.Text, nv_name, LEN_NV_NAME)
             Call NV_RAM_View()
             tbName.BackColor = BACK_COLOR_CHANGE
             ctsMain.Items("tsmiUpdate").Enabled = True
@@ -1146,11 +1146,11 @@ Public Class tabSockFiles
         If ctsMain.Items("tsmiRefresh").Enabled = True Then
             Select Case e.ColumnIndex
                 Case 0
-                    NV_RAM(&H100 + e.RowIndex * &H20) = (IIf(CBool(dgv.Item(e.ColumnIndex, e.RowIndex).Value), 1, 0))
+                    NV_RAM(nv_gsm1_en + e.RowIndex * SIZE_NV_GSM_ALL) = (IIf(CBool(dgv.Item(e.ColumnIndex, e.RowIndex).Value), 1, 0))
                 Case 1
-                    Call UpdateName(dgv.Item(e.ColumnIndex, e.RowIndex).Value, &H104 + e.RowIndex * &H20, 12)
+                    Call UpdateName(dgv.Item(e.ColumnIndex, e.RowIndex).Value, nv_gsm1_name + e.RowIndex * SIZE_NV_GSM_ALL, SIZE_NV_GSM_NAME)
                 Case 2
-                    Call UpdateName(dgv.Item(e.ColumnIndex, e.RowIndex).Value, &H110 + e.RowIndex * &H20, 16)
+                    Call UpdateName(dgv.Item(e.ColumnIndex, e.RowIndex).Value, nv_gsm1_phone + e.RowIndex * SIZE_NV_GSM_ALL, SIZE_NV_GSM_PHONE)
             End Select
 
             Call NV_RAM_View()
@@ -1450,7 +1450,7 @@ Public Class tabSockFiles
         Dim _fgm = New modFS_HV_RAM.FS_GPRS_MAX(0)
         Dim Size As Integer = Marshal.SizeOf(_fgm)
         Dim Temp As IntPtr = Marshal.AllocHGlobal(Size)
-        Marshal.Copy(NV_RAM, &H600, Temp, Size)
+        Marshal.Copy(NV_RAM, NV_ADR_STRUCT_GPRS, Temp, Size)
         _fgm = DirectCast(Marshal.PtrToStructure(Temp, GetType(modFS_HV_RAM.FS_GPRS_MAX)), modFS_HV_RAM.FS_GPRS_MAX)
         Marshal.FreeHGlobal(Temp)
 
