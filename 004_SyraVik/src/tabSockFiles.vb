@@ -874,7 +874,7 @@ Public Class tabSockFiles
             Dim data(Len - 1) As Byte
             head.pd = Asc("|")
             head.comm = modFileSOCK.FS_COMM.WRITE_FILE
-            head.mask = CType(modFileSOCK.FS_MASK.REQUEST Or modFileSOCK.FS_MASK.BUSY, modFileSOCK.FS_MASK)
+            head.mask = modFileSOCK.FS_MASK.REQUEST Or modFileSOCK.FS_MASK.BUSY
             head.info = fileOffset
             head.len = Len
 
@@ -1058,7 +1058,7 @@ Public Class tabSockFiles
 
         head.pd = Asc("|")
         head.comm = modFileSOCK.FS_COMM.FS_COMM_NV_PAGE0
-        head.mask = CType(modFileSOCK.FS_MASK.CONFIRM Or modFileSOCK.FS_MASK.REQUEST, modFileSOCK.FS_MASK)
+        head.mask = modFileSOCK.FS_MASK.CONFIRM Or modFileSOCK.FS_MASK.REQUEST
         head.len = 512
 
         Dim _data() As Byte
