@@ -78,7 +78,7 @@ Partial Public Class frmNND
                         If arrCAN(mCAN).arrNND(mNND).isBooting = False Then ' выход не в приложение, в Boot. Но не первый вход в Boot
                             ' Only replies whose first five bytes read "BOOT " get the keep-boot
                             ' answer.
-                            If CType(Chr(_data(0)) & Chr(_data(1)) & Chr(_data(2)) & Chr(_data(3)) & Chr(_data(4)), String) = "BOOT " Then
+                            If Chr(_data(0)) & Chr(_data(1)) & Chr(_data(2)) & Chr(_data(3)) & Chr(_data(4)) = "BOOT " Then
                                 Dim KepingBoot As Integer = g_id_obj(&H400000, mNND, _ME, _OK)
                                 ' Only byte 0 is set; the other seven bytes of the buffer stay
                                 ' zero.
@@ -131,13 +131,13 @@ Partial Public Class frmNND
                     ' The production number arrives in two halves. This reply writes the first 9
                     ' characters and keeps the last 10 of the current text. For example,
                     ' "ABCD-EFGH" plus "-____-____" gives the full 19-character mask.
-                    mtbBootMN.Text = CType(Chr(_data(0)) & Chr(_data(1)) & Chr(_data(2)) & Chr(_data(3)) & "-" & Chr(_data(4)) & Chr(_data(5)) & Chr(_data(6)) & Chr(_data(7)) & Microsoft.VisualBasic.Right(mtbBootMN.Text, 10), String)
+                    mtbBootMN.Text = Chr(_data(0)) & Chr(_data(1)) & Chr(_data(2)) & Chr(_data(3)) & "-" & Chr(_data(4)) & Chr(_data(5)) & Chr(_data(6)) & Chr(_data(7)) & Microsoft.VisualBasic.Right(mtbBootMN.Text, 10)
 
                 Case &H10022000
                     ' The second half keeps the first 10 characters ("ABCD-EFGH-") and appends its
                     ' own 9. Only this half marks MNupdated and triggers checkRegistration, so it
                     ' is expected after the first half.
-                    mtbBootMN.Text = Microsoft.VisualBasic.Left(mtbBootMN.Text, 10) & CType(Chr(_data(0)) & Chr(_data(1)) & Chr(_data(2)) & Chr(_data(3)) & "-" & Chr(_data(4)) & Chr(_data(5)) & Chr(_data(6)) & Chr(_data(7)), String)
+                    mtbBootMN.Text = Microsoft.VisualBasic.Left(mtbBootMN.Text, 10) & Chr(_data(0)) & Chr(_data(1)) & Chr(_data(2)) & Chr(_data(3)) & "-" & Chr(_data(4)) & Chr(_data(5)) & Chr(_data(6)) & Chr(_data(7))
                     mtbBootMN.ForeColor = Color.FromName("ControlText")
                     mtbBootMN.BackColor = Color.FromName("Control")
                     mtbBootMN.ContextMenuStrip = Nothing
