@@ -273,7 +273,6 @@ Partial Public Class frmNND
     End Sub
     Private Sub Button_OBJ_Load_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button_OBJ_Load.Click
         Dim File_OW As Integer
-        Dim bff As String
         Dim data As String
         Dim pathName As String = ""
         For Each x In xdocDB.Element("Table").Element("NND").Elements("Element")
@@ -299,8 +298,7 @@ Partial Public Class frmNND
                     CheckListOBJ.SelectedIndex = CInt("&H" & Mid(data, 1, 2))
                     ' The CAN and NND bytes go in front of the stored line, because the file
                     ' itself does not name a device.
-                    bff = byteHEX(mCAN) & byteHEX(mNND) & data
-                    OBJ_SendMess_CANdefault(bff)
+                    OBJ_SendMess_CANdefault(byteHEX(mCAN) & byteHEX(mNND) & data)
                     Wait(50)
                 End While
             Catch ex As Exception
