@@ -114,7 +114,7 @@ Public Class frmMessages
     End Sub
     Private Sub TimerLog_Elapsed(sender As Object, e As ElapsedEventArgs) Handles TimerLog.Elapsed
         Dim str() As String
-        Dim strounter As Integer
+        Dim recordIndex As Integer
         Try
             If bDispose Then Exit Sub
 
@@ -128,13 +128,13 @@ Public Class frmMessages
 
             ' Every record ends with char_def, so Split leaves an empty last element, which this
             ' bound skips.
-            For strounter = 0 To UBound(str) - 1
+            For recordIndex = 0 To UBound(str) - 1
                 Try
-                mess = strTomesstruct(str(strounter))
+                mess = strTomesstruct(str(recordIndex))
                 If Not IsNothing(mess.can) Then
                     ' changestrinrow works on the field mess, not on its argument, so it must run
                     ' after mess is set. It also sets messexist, which the next line reads.
-                    changestrinrow(str(strounter))
+                    changestrinrow(str(recordIndex))
                     If Not messexist Then
                         mess.name = ""
                         ' On SAE1939 buses a new ID is named from the PGN database. On other buses
