@@ -327,10 +327,10 @@ Partial Public Class frmNND
 
         ' There is one log file per mCRIS value. The header is written only when the file is
         ' created.
-        Dim strTMP As String = Application.StartupPath & "\log_" & mCRIS & ".csv"
-        If Not System.IO.File.Exists(strTMP) Then
+        Dim logPath As String = Application.StartupPath & "\log_" & mCRIS & ".csv"
+        If Not System.IO.File.Exists(logPath) Then
             strHeader = "M/N|Serial number,Date #1,Date #2,NND old,NND new,Change date,Errors,Login"
-            Using sw As New System.IO.StreamWriter(strTMP)
+            Using sw As New System.IO.StreamWriter(logPath)
                 sw.WriteLine(strHeader)
             End Using
         End If
@@ -339,7 +339,7 @@ Partial Public Class frmNND
         ' keeps the last 8. Example: "1234-5678-0000-0042" gives "12345678|00000042-" & SerialStr.
         ' getLastMN depends on this layout.
         strDate = mtbBootMN.Text.Replace("-", "").Remove(8, 8) & "|" & mtbBootMN.Text.Replace("-", "").Remove(0, 8) & "-" & arrCAN(mCAN).arrNND(mNND).SerialStr & "," & mtbBootDate01.Text & "," & mtbBootDate02.Text & "," & Convert.ToString(mNND, 16).ToUpper & "," & ComboBox_NND.Text & "," & DateTime.Now.ToShortDateString & " " & DateTime.Now.ToLongTimeString & ",," & TextBox_Login.Text
-        Using sw As New System.IO.StreamWriter(strTMP, True)
+        Using sw As New System.IO.StreamWriter(logPath, True)
             sw.WriteLine(strDate)
         End Using
         writeLoginToRegistry()
