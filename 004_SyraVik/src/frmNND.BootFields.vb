@@ -395,9 +395,9 @@ Partial Public Class frmNND
                         modBoot.Raise_evBoot_Message(Me.mCAN, Me.mNND, modBoot.BOOT_MESSAGE_NO_SELECT_NND)
                         Return
                     End If
-                    Dim tempCRIS As Byte
-                    tempCRIS = CByte("&H" & Strings.Left(ComboBox_CRIS.Text, 2))
-                    If tempCRIS <> Me.mCRIS Then
+                    Dim chosenCris As Byte
+                    chosenCris = CByte("&H" & Strings.Left(ComboBox_CRIS.Text, 2))
+                    If chosenCris <> Me.mCRIS Then
                         ' A CRIS different from the node's own goes through only when the last key
                         ' previewed on the button was 17 (Control). The key is reset, so each
                         ' override allows one send.
@@ -408,13 +408,13 @@ Partial Public Class frmNND
                             Exit Sub
                         End If
                     End If
-                    Dim tempNND As Byte
+                    Dim chosenNnd As Byte
 
-                    tempNND = CByte("&H" & ComboBox_NND.Text)
+                    chosenNnd = CByte("&H" & ComboBox_NND.Text)
 
                     ' The chosen NND may be taken only if its slot has no serial yet; otherwise a
                     ' conflict is reported.
-                    If IsNothing(arrCAN(mCAN).arrNND(tempNND).SerialStr) Then
+                    If IsNothing(arrCAN(mCAN).arrNND(chosenNnd).SerialStr) Then
                         tempText = arrCAN(Me.mCAN).arrNND(Me.mNND).SerialStr
                         If IsNothing(tempText) OrElse tempText = "00000000" Then
                             modBoot.Raise_evBoot_Message(Me.mCAN, Me.mNND, modBoot.BOOT_MESSAGE_NO_SET_SERIAL)
@@ -424,7 +424,7 @@ Partial Public Class frmNND
                         ' Byte 0 is the current NND, byte 2 the chosen NND, byte 3 the CRIS. Bytes
                         ' 4-7 are the serial read as four hex pairs, e.g. "1A2B3C4D" gives 1A 2B
                         ' 3C 4D.
-                        buf(0) = Me.mNND : buf(1) = 66 : buf(2) = tempNND : buf(3) = tempCRIS : buf(4) = CByte("&H" & Mid(tempText, 1, 2))
+                        buf(0) = Me.mNND : buf(1) = 66 : buf(2) = chosenNnd : buf(3) = chosenCris : buf(4) = CByte("&H" & Mid(tempText, 1, 2))
                         buf(5) = CByte("&H" & Mid(tempText, 3, 2)) : buf(6) = CByte("&H" & Mid(tempText, 5, 2)) : buf(7) = CByte("&H" & Mid(tempText, 7, 2))
 
                         Dim canID As Integer
@@ -432,7 +432,7 @@ Partial Public Class frmNND
                         hwCAN.SendCanMsg(Me.bootINFO.CAN, canID, 128, 8, buf)
                         ' The button stays disabled after a send, so one click sends one message.
                         btnBootEvent.Enabled = False
-                        tempText = modBoot.BOOT_MESSAGE_CHANGE_NND_OK & tempNND.ToString("X2")
+                        tempText = modBoot.BOOT_MESSAGE_CHANGE_NND_OK & chosenNnd.ToString("X2")
                         If Not btnRegister.Visible Then
                             writeInitLog()
                         End If
@@ -443,14 +443,14 @@ Partial Public Class frmNND
                         Exit Sub
                     End If
                 Else
-                    Dim tempInt As Integer
-                    tempInt = 0
+                    Dim hwRowCount As Integer
+                    hwRowCount = 0
                     For Each nndRow As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
                         If nndRow.Elements("NND_Number").Value = CStr(nndfilter) Then
 
                             For Each hwRow As XElement In xdocDB.Element("Table").Element("HW").Elements("Element")
                                 If nndRow.Elements("NND_HW").Value = hwRow.Elements("ID_HW").Value Then
-                                    tempInt += 1
+                                    hwRowCount += 1
                                 End If
                             Next
                             Exit For
@@ -461,7 +461,7 @@ Partial Public Class frmNND
                     pripravenost = arrCAN(Me.mCAN).arrNND(Me.mNND).SerialStr
                     ' When the hardware has no HW record or the serial is not "FFFFFFFF", the
                     ' button is disabled, except when mCRIS is 4.
-                    If (tempInt = 0 Or pripravenost <> "FFFFFFFF") And mCRIS <> 4 Then
+                    If (hwRowCount = 0 Or pripravenost <> "FFFFFFFF") And mCRIS <> 4 Then
                         btnBootEvent.Enabled = False
                     Else
                         If arrCAN(Me.mCAN).arrNND(newNND).isBooting = True Then
