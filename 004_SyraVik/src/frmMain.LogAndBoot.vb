@@ -486,7 +486,7 @@ Partial Public Class frmMain
 
             ' The node number goes into the file search as two upper-case hex digits, e.g. 26 becomes
             ' "1A" and 3 becomes "03".
-            bootINFO.APP.pathHex = findpathNND(ss, Convert.ToString(nnd, 16).ToUpper.PadLeft(2, "0"c))
+            bootINFO.APP.pathHex = findpathNND(ss, byteHEX(nnd))
             For Each xel In xdocDB.Element("Table").Element("NND").Elements("Element")
                 If xel.Elements("NND_Number").Value = CStr(nnd) Then
                     ' The found path is saved to the database before its existence is checked.
@@ -499,7 +499,7 @@ Partial Public Class frmMain
             If Not (File.Exists(bootINFO.APP.pathHex)) Then
                 ' For a missing file, pathHex holds the searched pattern, e.g. folder\*1A.hex, and
                 ' the call reports failure.
-                bootINFO.APP.pathHex = ss & "\*" & Convert.ToString(nnd, 16).ToUpper.PadLeft(2, "0"c) & ".hex"
+                bootINFO.APP.pathHex = ss & "\*" & byteHEX(nnd) & ".hex"
                 Return False
             End If
 

@@ -277,7 +277,7 @@ Partial Public Class frmNND
         ' The NND is taken from the 5th and 6th characters from the end of the name. Example:
         ' "node_3A.hex" gives "3A", which matches nnd 58. Any other file needs the operator to
         ' confirm.
-        If Microsoft.VisualBasic.Left(Microsoft.VisualBasic.Right(filename, 6), 2) = Convert.ToString(nnd, 16).ToUpper.PadLeft(2, "0"c) Then
+        If Microsoft.VisualBasic.Left(Microsoft.VisualBasic.Right(filename, 6), 2) = byteHEX(nnd) Then
             Return True
         Else
             If (MsgBox("Current NND is: " & Convert.ToString(nnd, 16).ToUpper & vbCrLf & "Are you sure want to load this fie: " & vbCrLf & filename, MsgBoxStyle.YesNo)) = vbYes Then

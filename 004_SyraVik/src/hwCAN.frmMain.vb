@@ -293,7 +293,7 @@ Partial Public Class frmMain
                         For nndnum = MinNNDNum To MaxNNDNum
                             For Each xeNND As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
                                 If (xeNND.Elements("NND_Number").Value) = nndnum Then
-                                    xeNND.Elements("NND_PathAPP").Value = findpathNND(fbd.SelectedPath, Convert.ToString(nndnum, 16).ToUpper.PadLeft(2, "0"c))
+                                    xeNND.Elements("NND_PathAPP").Value = findpathNND(fbd.SelectedPath, byteHEX(nndnum))
                                     xdocDB.Save(xdocDBfilename)
                                     Exit For
                                 End If
@@ -387,7 +387,7 @@ Partial Public Class frmMain
             Else
                 ' If the name already ends in the node's own hex number (e.g. "1A" for 26), the
                 ' stored number is restored. The counter still advances.
-                If Microsoft.VisualBasic.Right(arrCAN(g_can).arrNND(not_correct_nnd.NND).Name, 2) = Convert.ToString(not_correct_nnd.NND, 16).ToUpper.PadLeft(2, "0"c) Then
+                If Microsoft.VisualBasic.Right(arrCAN(g_can).arrNND(not_correct_nnd.NND).Name, 2) = byteHEX(not_correct_nnd.NND) Then
                     not_correct_nnd.NND = not_correct_nnd.prevNND
                 End If
                 not_correct_nnd.autocorrect_counter += 1
