@@ -126,7 +126,6 @@ Public Class clsSyraVikServer
                 If bytesRead = 0 Then
                     ' The gateway closed the link: the listener takes its next connection.
                     mSC.rx_id = 0
-                    mSC.rx_rest = 0
                     mSC.socket.Close()
                     mEvConnect.Set()
                     Exit Sub
