@@ -39,7 +39,6 @@ Partial Public Class tabSyraVikFiles : Inherits TabPage
         Me.Text = "Files"
         Me.UseVisualStyleBackColor = False
 
-        Me.SuspendLayout()
         Me.Name = "TAB_Files"
 
         Dim labTextLocationLeft As Integer = 0
@@ -92,7 +91,6 @@ Partial Public Class tabSyraVikFiles : Inherits TabPage
             Me.lvFiles.ContextMenu = Me.cmFiles
         End With
 
-        Me.ResumeLayout(False)
         Me.ResumeLayout(false)
 
         AddHandler frm.FormClosing, AddressOf Me.evClosing
