@@ -1361,10 +1361,10 @@ Public Class tabSockFiles
             dgvGSM.Item(0, i).Value = b
 
             ind += 4
-            dgvGSM.Item(1, i).Value = nv_to_str(ind, 12)
+            dgvGSM.Item(1, i).Value = nv_to_str(ind, SIZE_NV_GSM_NAME)
 
             ind += 12
-            dgvGSM.Item(2, i).Value = nv_to_str(ind, 16)
+            dgvGSM.Item(2, i).Value = nv_to_str(ind, SIZE_NV_GSM_PHONE)
 
             ind += 16
 
