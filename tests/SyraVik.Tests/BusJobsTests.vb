@@ -365,6 +365,24 @@ Public Class BusJobsTests
             ":1000400002041301010100600001086800010800BA", ":1000500000000000000000000000000000000000A0", ":10006000312E3032000000004261747465727931C3",
             ":10007000707172737475767778797A7B7C7D7E7F08", ":00000001FF"}
 
+    ''' <summary>The CRIS folder (a data copy's, returned) holds app_20.hex; node &amp;H20 is in its boot loader.</summary>
+    Private Shared Function PrepareNode20Image() As String
+        Dim dir As String = LoadDataCopy()
+        IO.File.WriteAllLines(IO.Path.Combine(dir, "app_20.hex"), App20Hex)
+        xdoc.<Table>.<Element>.Single(Function(x) x.<Name>.Value = "Path_NND").<Value>.Value = dir     ' the CRIS folder
+        g_can = 1
+        arrCAN(1).arrNND(&H20).Name = "BOOT 1.0"
+        Return dir
+    End Function
+
+    ''' <summary>Load all with node &amp;H20 listed, and its multi-load timer's first tick.</summary>
+    Private Shared Sub StartLoadAll(ByVal gw As Gateway, ByVal form As frmMain)
+        gw.Status(64)
+        DirectCast(Ctl(form, "CheckedListBox_NND"), CheckedListBox).Items.Add("20 - Battery")
+        GetType(frmMain).GetMethod("Button_LoadAllNND_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {Nothing, EventArgs.Empty})
+        GetType(frmMain).GetMethod("TimerMultiLoadAPP_Tick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {Nothing, EventArgs.Empty})
+    End Sub
+
     ''' <summary>
     ''' The Boot tab's Load all flashes node &amp;H20 (already in its boot loader) from the CRIS
     ''' folder's app_20.hex, placed by TBus PROG 2 at &amp;H08010000: size, one page of 128 bytes in
@@ -372,11 +390,7 @@ Public Class BusJobsTests
     ''' </summary>
     <Fact>
     Public Sub LoadAllFlashesNodeFromCrisFolder()
-        Dim dir As String = LoadDataCopy()
-        IO.File.WriteAllLines(IO.Path.Combine(dir, "app_20.hex"), App20Hex)
-        xdoc.<Table>.<Element>.Single(Function(x) x.<Name>.Value = "Path_NND").<Value>.Value = dir     ' the CRIS folder
-        g_can = 1
-        arrCAN(1).arrNND(&H20).Name = "BOOT 1.0"
+        Dim dir As String = PrepareNode20Image()
         Const EXT As UInteger = &H40000000UI
         Dim comm As UInteger = EXT Or &H441FC0UI, buff As UInteger = EXT Or &H641FC0UI, node As UInteger = EXT Or &H5FC400UI
         bootResult = Nothing
@@ -384,10 +398,7 @@ Public Class BusJobsTests
         Try
             Using gw As New Gateway, form As New frmMain
                 Dim main As IntPtr = SyraVik.My.MyProject.Forms.frmMain.Handle     ' clsBoot's timers tick on this thread, as in the program
-                gw.Status(64)
-                DirectCast(Ctl(form, "CheckedListBox_NND"), CheckedListBox).Items.Add("20 - Battery")
-                GetType(frmMain).GetMethod("Button_LoadAllNND_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {Nothing, EventArgs.Empty})
-                GetType(frmMain).GetMethod("TimerMultiLoadAPP_Tick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {Nothing, EventArgs.Empty})    ' its multi-load timer's first tick
+                StartLoadAll(gw, form)
                 Assert.Equal({comm, 8, 2, 0, 0, 0, &H80, 2, 0}, Head(gw.Read(), 8))   ' 128 bytes, pages of 512
                 Assert.Equal({comm, &H83, 2, 0, 0, 0, 0, 0, &H80}, Head(gw.Read(), 8))
                 gw.Send(Gateway.Frame(0, 1, node, &H83))
@@ -417,21 +428,14 @@ Public Class BusJobsTests
     ''' <summary>Load all: a node that answers a written page without its OK bit ends the load as an error.</summary>
     <Fact>
     Public Sub LoadAll_NodeRefusalIsReportedAsError()
-        Dim dir As String = LoadDataCopy()
-        IO.File.WriteAllLines(IO.Path.Combine(dir, "app_20.hex"), App20Hex)
-        xdoc.<Table>.<Element>.Single(Function(x) x.<Name>.Value = "Path_NND").<Value>.Value = dir
-        g_can = 1
-        arrCAN(1).arrNND(&H20).Name = "BOOT 1.0"
+        PrepareNode20Image()
         Dim comm As UInteger = &H40441FC0UI, node As UInteger = &H405FC400UI
         bootResult = Nothing
         AddHandler evBoot_Finish, AddressOf OnBootFinish
         Try
             Using gw As New Gateway, form As New frmMain
                 Dim main As IntPtr = SyraVik.My.MyProject.Forms.frmMain.Handle
-                gw.Status(64)
-                DirectCast(Ctl(form, "CheckedListBox_NND"), CheckedListBox).Items.Add("20 - Battery")
-                GetType(frmMain).GetMethod("Button_LoadAllNND_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {Nothing, EventArgs.Empty})
-                GetType(frmMain).GetMethod("TimerMultiLoadAPP_Tick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {Nothing, EventArgs.Empty})
+                StartLoadAll(gw, form)
                 Assert.Equal(comm, Head(gw.Read(), 0)(0))       ' size
                 Assert.Equal({comm, &H83}, Head(gw.Read(), 1))   ' page
                 gw.Send(Gateway.Frame(0, 1, node, &H83))
