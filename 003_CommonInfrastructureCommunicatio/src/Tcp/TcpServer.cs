@@ -52,8 +52,7 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp
         public event Action Stopped;
 
         /// <summary>
-        /// maxConnections is also the initial list capacity and the listen backlog, so a very large
-        /// value reserves a large list.
+        /// maxConnections is also the listen backlog.
         /// </summary>
         protected TcpServer(EndPoint address, int timeout = 0, int maxConnections = int.MaxValue) : base(address,
             timeout)
@@ -61,7 +60,7 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp
             MaxConnections = maxConnections;
 
             _sessions = new Dictionary<IntPtr, TCommunication>();
-            _sockets = new List<Socket>(maxConnections);
+            _sockets = new List<Socket>();
 
             _acceptAutoResetEvent = new AutoResetEvent(false);
         }
@@ -85,9 +84,9 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp
         }
 
         /// <summary>
-        /// Each call posts one asynchronous accept. It waits for a signal when a timeout is set,
-        /// then calls itself again while connections are allowed. This keeps one accept outstanding
-        /// per round.
+        /// Each call posts one asynchronous accept. It waits for a signal, up to Timeout or with no
+        /// limit when Timeout is 0, then calls itself again while connections are allowed. This
+        /// keeps one accept outstanding per round.
         /// </summary>
         public override void Open()
         {
@@ -103,10 +102,7 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp
                 }, Socket
             );
 
-            if (Timeout != 0)
-            {
-                _acceptAutoResetEvent.WaitOne(Timeout);
-            }
+            _acceptAutoResetEvent.WaitOne(Timeout != 0 ? Timeout : System.Threading.Timeout.Infinite);
 
             if (_cancellationToken.IsCancellationRequested)
                 return;
