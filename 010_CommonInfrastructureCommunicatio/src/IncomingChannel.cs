@@ -18,8 +18,15 @@ namespace CommonInfrastructure.Communication.Channels
             CountConnected = countConnected;
         }
 
+        /// <summary>
+        /// Listens on Address with a new socket each time (a timed-out Open disposes the last one),
+        /// CountConnected being the backlog.
+        /// </summary>
         public override void Open()
         {
+            Socket = new Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp);
+            Socket.Bind(Address);
+            Socket.Listen(CountConnected);
             // The accepted socket is raised on a thread-pool thread, not the caller's.
             IAsyncResult result = Socket.BeginAccept(ar => { Accepted?.Invoke(((Socket) ar.AsyncState).EndAccept(ar)); },
                 Socket);
