@@ -165,14 +165,16 @@ namespace SyraVik.Workshop.Components.Filters
             // Cutting the text to two characters sets Text again and so re-enters this handler;
             // the inner call does the real parse.
             if (_numberCanFilterTextBox.Text.Length > 2) _numberCanFilterTextBox.Text = _numberCanFilterTextBox.Text.Remove(2);
-            if (_numberCanFilterTextBox.Text != "XX" && _numberCanFilterTextBox.Text != "")
+            byte numberCan;
+            if (_numberCanFilterTextBox.Text != "XX" && _numberCanFilterTextBox.Text != "" &&
+                byte.TryParse(_numberCanFilterTextBox.Text.Replace('X', '0'), out numberCan))
             {
                 // Replacing X with 0 also re-enters this handler. Unlike the application fields,
                 // the number is parsed as decimal, so "1X" stores 10 and "XX" clears. Non-digits
-                // make Convert.ToByte throw.
+                // switch the number off.
                 _numberCanFilterTextBox.Text = _numberCanFilterTextBox.Text.Replace('X', '0');
                 filter.EnabledCan = true;
-                filter.NumberCan = Convert.ToByte(_numberCanFilterTextBox.Text);
+                filter.NumberCan = numberCan;
             }
             else filter.EnabledCan = false;
         }

@@ -491,13 +491,15 @@ namespace SyraVik.Workshop.Components.Filters
             // more with the cut text.
             if (_numberCanFilterMaskedTextBox.Text.Length > 2)
                 _numberCanFilterMaskedTextBox.Text = _numberCanFilterMaskedTextBox.Text.Remove(2);
-            if (_numberCanFilterMaskedTextBox.Text != "XX" && _numberCanFilterMaskedTextBox.Text != "")
+            byte numberCan;
+            if (_numberCanFilterMaskedTextBox.Text != "XX" && _numberCanFilterMaskedTextBox.Text != "" &&
+                byte.TryParse(_numberCanFilterMaskedTextBox.Text.Replace('X', '0'), out numberCan))
             {
                  // Replacing 'X' changes Text and re-enters this handler before NumberCan is set.
-                 // Convert.ToByte throws on text such as "X" alone that is not decimal.
+                 // Text that is not decimal switches the number off.
                  _numberCanFilterMaskedTextBox.Text = _numberCanFilterMaskedTextBox.Text.Replace('X', '0');
                  Filter.EnabledCan = true;
-                 Filter.NumberCan = Convert.ToByte(_numberCanFilterMaskedTextBox.Text);
+                 Filter.NumberCan = numberCan;
             }
             else
             {
