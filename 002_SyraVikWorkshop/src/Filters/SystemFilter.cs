@@ -4,8 +4,8 @@ using SyraVik.Workshop.Projects;
 namespace SyraVik.Workshop.Filters
 {
     /// <summary>
-    /// Matches messages whose id_layer_mesw equals 0b10, optionally by source node and by the first
-    /// data byte as message type.
+    /// Matches messages of the SYS layer, optionally by source node and by the first data byte as
+    /// message type.
     /// </summary>
     [Serializable]
     public sealed class SystemFilter : Filter
@@ -82,8 +82,8 @@ namespace SyraVik.Workshop.Filters
             if (!base.Applicable(message))
                 return false;
 
-            // The whole id_layer_mesw must equal 2, so any set high bits make the message fail.
-            if (message.id_layer_mesw != 0b10)
+            // The layer is the one the log shows: the id's highest set bit is bit 14 (SYS).
+            if (message.SyraVikLogicLayer != BufferManagement.enSyraVikLogicLayer.SYS)
                 return false;
 
             if (EnabledSourceNnd)
