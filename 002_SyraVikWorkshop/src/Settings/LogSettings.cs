@@ -38,9 +38,9 @@ namespace SyraVik.Workshop.Settings
         {
             ControlCustomizationUI = (ControlCustomization) settings.ControlCustomizationUI.Clone();
             ControlCustomizationData = (ControlCustomization) settings.ControlCustomizationData.Clone();
-            // Array.Clone copies only the array. The copy holds the same GridColumnCustomization
-            // objects as the source, so editing one column through either instance changes both.
-            ControlGridColumnsCustomized = (GridColumnCustomization[]) settings.ControlGridColumnsCustomized.Clone();
+            // Each column is copied too, so editing one column of the copy leaves the source as it
+            // was.
+            ControlGridColumnsCustomized = Array.ConvertAll(settings.ControlGridColumnsCustomized, column => (GridColumnCustomization) column.Clone());
             ControlGridCustomization = (ControlGridCustomization) settings.ControlGridCustomization.Clone();
             ControlRefreshCustomization = (ControlRefreshCustomization) settings.ControlRefreshCustomization.Clone();
         }
@@ -445,14 +445,14 @@ namespace SyraVik.Workshop.Settings
         }
 
         /// <summary>
-        /// Reads through the getters, so parts still unset are copied from the defaults. The column
-        /// array copy is shallow, as in LogSettings.
+        /// Reads through the getters, so parts still unset are copied from the defaults. Each column
+        /// is copied, as in LogSettings.
         /// </summary>
         public UniqueMessagesCanInterfaceSettings(UniqueMessagesCanInterfaceSettings settings)
         {
             ControlCustomizationUI = (ControlCustomization) settings.ControlCustomizationUI.Clone();
             ControlCustomizationData = (ControlCustomization) settings.ControlCustomizationData.Clone();
-            ControlGridColumnsCustomized = (GridColumnCustomization[]) settings.ControlGridColumnsCustomized.Clone();
+            ControlGridColumnsCustomized = Array.ConvertAll(settings.ControlGridColumnsCustomized, column => (GridColumnCustomization) column.Clone());
             ControlGridCustomization = (ControlGridCustomization) settings.ControlGridCustomization.Clone();
             ControlRefreshCustomization = (ControlRefreshCustomization) settings.ControlRefreshCustomization.Clone();
         }

@@ -50,8 +50,8 @@ namespace SyraVik.Workshop.Settings
         /// <param name="settings"></param>
         public Settings(Settings settings)
         {
-            // Window settings are not copied. The new instance keeps its own fresh three windows,
-            // so the clone loses the source's positions and sizes.
+            // The windows are copied with their positions, sizes and save flags.
+            _windowSettings = Array.ConvertAll(settings.WindowSettings, window => (WindowSettings) window.Clone());
             ControlCustomizationUI = (ControlCustomization) settings.ControlCustomizationUI.Clone();
             ControlCustomizationData = (ControlCustomization) settings.ControlCustomizationData.Clone();
             ControlIconCustomization = (ControlIconCustomization) settings.ControlIconCustomization.Clone();
