@@ -93,9 +93,9 @@ namespace SyraVik.Workshop.Components
                     
                     #endregion
                     
-                    // Inactive headers are shifted up by the difference between
-                    // ActiveTabPageHeaderSize's height and the default height so they line up.
-                    rectangle.Y -= ActiveTabPageHeaderSize.Height - defaultRectangleSize.Height;
+                    // Inactive headers are shifted up by the difference between the height just
+                    // chosen and the default height so they line up.
+                    rectangle.Y -= rectangle.Height - defaultRectangleSize.Height;
 
                     e.Graphics.FillRectangle(new SolidBrush(TabPageHeaderColor), rectangle);
                     e.Graphics.DrawImage(Resources.Close16x16, rectangle.X + rectangle.Width - 16, (rectangle.Height-12)/2, 12, 12);
@@ -106,10 +106,11 @@ namespace SyraVik.Workshop.Components
 
         protected override void OnMouseClick(MouseEventArgs e)
         {
-            // Only the selected tab's close icon is hit-tested, at y = 3, matching the drawn
-            // position.
+            // Only the selected tab's close icon is hit-tested, where OnDrawItem draws it in a
+            // header of TabPageHeaderSize.
             var rectangle = GetTabRect(SelectedIndex);
-            rectangle = new Rectangle(rectangle.X + rectangle.Width - 16, 3, 12, 12);
+            rectangle.Size = TabPageHeaderSize;
+            rectangle = new Rectangle(rectangle.X + rectangle.Width - 16, (rectangle.Height-12)/2, 12, 12);
             if (!rectangle.Contains(e.X, e.Y)) return;
             
             TabPageClosing?.Invoke(TabPages[SelectedIndex]);
