@@ -33,9 +33,9 @@ namespace SyraVik.map.protocols.PS
         [FieldOffset(0x1A)] public byte idData;
         [FieldOffset(0x1B)] public byte mess;
         /// <summary>
-        /// Offset 0x1C is not mapped, and data runs past the declared 32-byte size.
+        /// idCash takes 0x1C-0x1D, and data runs past the declared 32-byte size.
         /// </summary>
-        [FieldOffset(0x1D)] public UInt16 idCash;
+        [FieldOffset(0x1C)] public UInt16 idCash;
         [FieldOffset(0x1E)] public uint data;
     };
 }
