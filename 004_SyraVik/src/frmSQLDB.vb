@@ -8,7 +8,7 @@ Public Class frmSQLDB
     Private myCmd As SqlCommand
     Private myReader As SqlDataReader
     Private results As String = ""
-    Dim connectionstring As String = "Data Source=192.168.144.2;Initial Catalog=Protok_database_test;User Id = sa; Password = <password>"
+    Dim connectionstring As String = SQL_CONNECTION
 
     Public Sub New(serial As String, type As String)
         serialNumber = serial

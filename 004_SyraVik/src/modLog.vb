@@ -157,7 +157,7 @@ Module modLog
         Dim myCmd As System.Data.SqlClient.SqlCommand = Nothing
         Dim myReader As SqlDataReader = Nothing
         Dim results As String = ""
-        Dim connectionstring As String = "Data Source=192.168.144.2  ;Initial Catalog=Protok_database_test;User Id = sa; Password = <password>"
+        Dim connectionstring As String = SQL_CONNECTION
         Try
             myConn = New SqlConnection(connectionstring)
             myCmd = myConn.CreateCommand()

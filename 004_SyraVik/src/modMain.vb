@@ -9,6 +9,8 @@ Module modMain
 
     ''' <summary>Base address of the update server; the Registry key "Update_Host" overrides it.</summary>
     Friend UPDATE_HOST As String = "http://updates.example:8090"
+    ''' <summary>Connection string of the controllers' log database (AddController, GetHistory): the Registry key "SQL_Connection".</summary>
+    Friend SQL_CONNECTION As String = ""
 
     <STAThread()>
     Public Sub Main()
@@ -53,6 +55,8 @@ Module modMain
                     If value <> "" AndAlso File.Exists(value) Then dbFile = value
                 Case "Update_Host"
                     If value <> "" Then UPDATE_HOST = value
+                Case "SQL_Connection"
+                    SQL_CONNECTION = value
             End Select
         Next
         xdocDBfilename = dbFile
