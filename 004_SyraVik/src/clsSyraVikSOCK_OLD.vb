@@ -142,6 +142,8 @@ Public Class clsSyraVikSOCK_OLD
                     TimerTx.Dispose()
                     TimerTx = Nothing
                 End If
+                ' Frames still queued (the peer had too little free buffer) are sent on the next tick.
+                If tx_id AndAlso Not disposed Then TimerTx = New Threading.Timer(New Threading.TimerCallback(AddressOf OnTimerTx), Nothing, 1, 0)
             End Try
         End If
     End Sub
