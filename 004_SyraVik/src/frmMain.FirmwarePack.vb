@@ -49,7 +49,7 @@ Partial Public Class frmMain
                 e.Graphics.DrawLine(bbvTxPen, X, bbvDY, X, Y)
                 ' With transmit traffic, the receive bar is stacked on top of the transmit bar.
                 ' Otherwise it starts from the baseline.
-                e.Graphics.DrawLine(bbvRxPen, X, Y + 1, X, bbvDY - bbvArrRx(i))
+                e.Graphics.DrawLine(bbvRxPen, X, Y + 1, X, Y - bbvArrRx(i))
             Else
                 e.Graphics.DrawLine(bbvRxPen, X, Y, X, Y - bbvArrRx(i))
             End If
