@@ -41,11 +41,9 @@ Partial Public Class frmNND
             For Each xe_CurrentDeviceType In xe_Devices.Elements("Element")
                 If xe_CurrentDeviceType.Elements("ID_TypeDevice").Value = mType Then
                     Try
-                        ' NextNode.NextNode then PreviousNode lands on the following type. When
-                        ' fewer than two nodes follow, a null reference throws, and the catch
+                        ' The following type. After the last type First throws, and the catch
                         ' wraps to the first type in the list.
-                        xe_NextDeviceType = xe_CurrentDeviceType.NextNode.NextNode
-                        xe_NextDeviceType = xe_NextDeviceType.PreviousNode
+                        xe_NextDeviceType = xe_CurrentDeviceType.ElementsAfterSelf.First
                     Catch ex As Exception
                         xe_NextDeviceType = xe_Devices.Element("Element")
                     End Try
