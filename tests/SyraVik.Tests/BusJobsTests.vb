@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports System.Windows.Forms
 Imports System.Net
 Imports System.Net.Sockets
@@ -140,6 +141,23 @@ Public Class BusJobsTests
             Assert.True(isAll)
         End Using
         StartForm = start
+    End Sub
+
+    ''' <summary>The bus load graph: the newest sample's receive bar is drawn on top of its transmit bar.</summary>
+    <Fact>
+    Public Sub BusLoadGraph_StacksReceiveOnTransmit()
+        Using form As New frmMain, bmp As New Bitmap(form.ClientSize.Width, form.ClientSize.Height), g As Graphics = Graphics.FromImage(bmp)
+            form.BusBusyView_Init()
+            mess_Tx = 5 << 5
+            mess_Rx = 5 << 5
+            form.BusBusyView_Refresh()
+            GetType(frmMain).GetMethod("OnPaint", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {New PaintEventArgs(g, form.ClientRectangle)})
+            Dim baseline As Integer = GetType(frmMain).GetField("bbvDY", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(form)
+            Assert.Equal(Color.Red.ToArgb, bmp.GetPixel(0, baseline - 2).ToArgb)
+            Assert.Equal(Color.Lime.ToArgb, bmp.GetPixel(0, baseline - 8).ToArgb)
+        End Using
+        mess_Tx = 0
+        mess_Rx = 0
     End Sub
 
     Private Shared ReadOnly infos As New List(Of String)

@@ -39,17 +39,19 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub LoadData_FollowsPathDbXmlAndUpdateHost()
+    Public Sub LoadData_FollowsPathDbXmlUpdateHostAndSqlConnection()
         Dim other As String = Path.Combine(Path.GetTempPath(), "syravik-db-" & Guid.NewGuid().ToString("N") & ".xml")
         WriteDB(other, 5)
         Dim dir As String = NewFolder("<Element><Name>Path_DB_xml</Name><Value>" & other & "</Value></Element>" &
-                                      "<Element><Name>Update_Host</Name><Value>http://127.0.0.1:8090</Value></Element>")
+                                      "<Element><Name>Update_Host</Name><Value>http://127.0.0.1:8090</Value></Element>" &
+                                      "<Element><Name>SQL_Connection</Name><Value>Data Source=localhost</Value></Element>")
         SyraVik.modMain.LoadData(dir)
 
         Assert.Equal(other, SyraVik.modStartUp.xdocDBfilename)
         Assert.Equal(Path.GetDirectoryName(other), SyraVik.modStartUp.FOLDER_DB)
         Assert.Equal(CByte(5), SyraVik.modCC01.structCRIS_NND(0).min_NND)
         Assert.Equal("http://127.0.0.1:8090", SyraVik.modMain.UPDATE_HOST)
+        Assert.Equal("Data Source=localhost", SyraVik.modMain.SQL_CONNECTION)
     End Sub
 
 End Class

@@ -81,6 +81,31 @@ namespace SyraVik.Workshop.Tests.Commons
             Thread.Sleep(100);
             server.Stop();
             Assert.False(started);
+
+            // With the default timeout (0) the listener waits for its client with no limit.
+            var unlimited = new TcpTwoWayServer(new IPEndPoint(IPAddress.Loopback, FreePort()));
+            unlimited.Start();
+            Thread.Sleep(1000);
+            unlimited.Stop();
+        }
+
+        [Fact]
+        public void IncomingChannelAnnouncesAConnection()
+        {
+            var port = FreePort();
+            var channel = new CommonInfrastructure.Communication.Channels.IncomingChannel(new IPEndPoint(IPAddress.Loopback, port), 5000, 1);
+            var accepted = new ManualResetEventSlim();
+            channel.Accepted += socket => accepted.Set();
+            var client = new System.Net.Sockets.TcpClient();
+            var connect = new Thread(() => { Thread.Sleep(200); client.Connect(IPAddress.Loopback, port); });
+            connect.Start();
+
+            channel.Open();
+
+            Assert.True(accepted.Wait(5000));
+            connect.Join();
+            client.Close();
+            channel.Close();
         }
 
         public class Sample

@@ -119,6 +119,9 @@ namespace SyraVik.Workshop.Tests.Map
                 Assert.Equal(new DateTime(2024, 3, 15, 12, 31, 0, DateTimeKind.Utc).ToLocalTime().ToString("dd.MM.yyyy HH.mm.ss"), row.Text);
                 Assert.Equal(55.76f.ToString("F6"), row.SubItems[1].Text);
                 Assert.Equal(37.63f.ToString("F6"), row.SubItems[2].Text);
+                map.TrackLayer.mesages.AddItem(0, 0x15, 0x03, 0x24, 0x12, 0x32, 0x00, 0, 55.77f, 37.64f, 0, 0, 0, 0, 0, 0, 0x1234, 0xAABBCCDD);
+                Assert.Equal(0x1234, map.TrackLayer.mesages.Message(2).idCash);
+                Assert.Equal(0xAABBCCDDu, map.TrackLayer.mesages.Message(2).data);
             }
         }
     }

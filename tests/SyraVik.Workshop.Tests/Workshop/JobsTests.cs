@@ -315,8 +315,14 @@ namespace SyraVik.Workshop.Tests.Workshop
 
             box.Text = "1F";
             box.Text = "G1";
+            Control component = settings;
+            while (!(component is Components.Filters.FilterSettingsComponent)) component = component.Parent;
+            var number = Field<TextBox>(Field<Components.Filters.BaseFilterSettings>(component, "_baseFilterSettings"), "_numberCanFilterTextBox");
+            number.Text = "2";
+            number.Text = "A1";
 
             Assert.False(filter.EnabledMessageType);
+            Assert.False(filter.EnabledCan);
             main.Dispose();
         }
 

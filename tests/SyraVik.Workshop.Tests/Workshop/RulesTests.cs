@@ -60,6 +60,7 @@ namespace SyraVik.Workshop.Tests.Workshop
         [InlineData(EFilterType.Object, 0x02000000u)]
         [InlineData(EFilterType.File, 0x04000000u)]
         [InlineData(EFilterType.System, 0x00004000u)]
+        [InlineData(EFilterType.System, 0x00006000u)]
         [InlineData(EFilterType.Info, 0x10000000u)]
         [InlineData(EFilterType.General, 0x00000123u)]
         public void EachFilterTypeMatchesItsLayer(EFilterType type, uint id)
@@ -76,6 +77,21 @@ namespace SyraVik.Workshop.Tests.Workshop
 
             Assert.True(filter.Applicable(Message(Frame(0, Extended | id, 1))));
             Assert.False(filter.Applicable(Message(Frame(0, 0x100, 1))));
+        }
+
+        [Fact]
+        public void SettingsWindowEditsACopyThatKeepsWindowsAndLeavesTheSourceColumns()
+        {
+            var source = new Settings.ApplicationSettings();
+            var copy = (Settings.ApplicationSettings) source.Clone();
+            copy.LogSettings.ControlGridColumnsCustomized[0].Width = source.LogSettings.ControlGridColumnsCustomized[0].Width + 10;
+            copy.UniqueMessagesCanInterfacesSettings.ControlGridColumnsCustomized[0].Width = source.UniqueMessagesCanInterfacesSettings.ControlGridColumnsCustomized[0].Width + 10;
+            var windows = new Settings.Settings();
+            windows.WindowSettings[0].Size = new System.Drawing.Size(123, 45);
+
+            Assert.NotEqual(copy.LogSettings.ControlGridColumnsCustomized[0].Width, source.LogSettings.ControlGridColumnsCustomized[0].Width);
+            Assert.NotEqual(copy.UniqueMessagesCanInterfacesSettings.ControlGridColumnsCustomized[0].Width, source.UniqueMessagesCanInterfacesSettings.ControlGridColumnsCustomized[0].Width);
+            Assert.Equal(new System.Drawing.Size(123, 45), ((Settings.Settings) windows.Clone()).WindowSettings[0].Size);
         }
     }
 }
