@@ -423,7 +423,7 @@ Public Class clsEventsCAN
                         byteWaitRequest = &H55
                         MacroArrData(&H55, 0, 0, 0, 0, 0, 0, 0)
 
-                        hwCAN.SendCanMsg(g_can, g_id(&H10000), &H80, 1, _sCAN.m_bData)
+                        hwCAN.SendCanMsg(g_can, g_id(&H10000), &H80, 1, can_arr)
 
                     End If
 
