@@ -786,7 +786,7 @@ Partial Public Class clsUSB_SysTec
     ''' <summary>
     ''' new topic for supports advanced mode for enabeling 
     ''' </summary>
-    Public Shared Function GetBaudrateExMessage(ByVal dwBTR_p As Short) As String
+    Public Shared Function GetBaudrateExMessage(ByVal dwBTR_p As Integer) As String
         If dwBTR_p = -1 Then
             Return "auto baudrate"
         ElseIf dwBTR_p >= 7799910 Then
