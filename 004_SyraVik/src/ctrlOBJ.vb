@@ -1205,10 +1205,11 @@ Public Class ctrlOBJ
         Select Case e.KeyChar
             Case ControlChars.Back
                 ' Backspace clears all crosses of the object. D writes &HFFFF into the selected
-                ' slot.
+                ' slot, and does nothing while no slot is selected.
                 SendCanMsg_OBJ(myOBJ.CAN, messOBJ._ClearCross, myOBJ.NND, myOBJ.Number, 0, eventOBJ._nothing, typeOBJ._Cross, _OK)
             Case "D", "d"
-                SendCanMsg_OBJ(g_can, messOBJ._NewData, myOBJ.NND, myOBJ.Number, 0, eventOBJ._nothing, typeOBJ._Cross, CByte(ListBox_Cross.SelectedIndex), &HFFFF)
+                If ListBox_Cross.SelectedIndex < 0 Then Exit Sub
+                SendCanMsg_OBJ(myOBJ.CAN, messOBJ._NewData, myOBJ.NND, myOBJ.Number, 0, eventOBJ._nothing, typeOBJ._Cross, CByte(ListBox_Cross.SelectedIndex), &HFFFF)
         End Select
     End Sub
 
