@@ -1255,12 +1255,15 @@ Public Class ctrlOBJ
 
         strTXT = e.Data.GetData("Text")
         ' Fields are taken by position as hex: characters 1–2, 3–4, 5–6, 7–8. For example,
-        ' "0A030105" gives 10, 3, 1 and 5. Shorter or non-hex text makes CByte throw, and nothing
-        ' catches it here.
-        _can = CByte("&h" & Mid(strTXT, 1, 2))
-        _nnd = CByte("&h" & Mid(strTXT, 3, 2))
-        _cross = CByte("&h" & Mid(strTXT, 5, 2))
-        _obj = CByte("&h" & Mid(strTXT, 7, 2))
+        ' "0A030105" gives 10, 3, 1 and 5. Shorter or non-hex text is dropped and nothing is sent.
+        Try
+            _can = CByte("&h" & Mid(strTXT, 1, 2))
+            _nnd = CByte("&h" & Mid(strTXT, 3, 2))
+            _cross = CByte("&h" & Mid(strTXT, 5, 2))
+            _obj = CByte("&h" & Mid(strTXT, 7, 2))
+        Catch ex As Exception
+            Exit Sub
+        End Try
         SendCanMsg_OBJ(myOBJ.CAN, messOBJ._NewData, _can, _nnd, _obj, eventOBJ._nothing, typeOBJ._Cross, _cross, valUInt16(myOBJ.NND, myOBJ.Number))
     End Sub
     Private Sub ListBox_Cross_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles ListBox_Cross.DragEnter
