@@ -22,9 +22,10 @@ Public Class frmHelp
                 End If
             Next
             lblHelpText.Text = StrAsc
-            ' This must follow setting the text, since AutoSize sizes the label from it.
-            Me.Height = lblHelpText.Height + border * 15
+            ' This must follow setting the text and the label's width limit, since AutoSize sizes
+            ' the label from both.
             lblHelpText.MaximumSize = New Point(Me.Width - lblHelpText.Left - border * 5, 0)
+            Me.Height = lblHelpText.Height + border * 15
             PicAlt.Visible = True
             PicShift.Visible = True
             PicMMB.Visible = True
