@@ -143,8 +143,8 @@ Partial Public Class frmNND
                 If xe_OBJ.Elements("OBJ_NND").Value = CStr(idNND) And xe_OBJ.Elements("OBJ_Number").Value = CStr(CheckListOBJ.OBJ) Then
                     search += 1
                     ' Marks are cut to 8 characters. A record created below holds only the mark,
-                    ' not a remark.
-                    xe_OBJ.Elements("OBJ_Mark").Value = Strings.Left(TextBox_OBJ_Mark.Text, 8)
+                    ' not a remark; a record without a mark gets one here.
+                    xe_OBJ.SetElementValue("OBJ_Mark", Strings.Left(TextBox_OBJ_Mark.Text, 8))
                     Exit For
                 End If
             Next
@@ -166,8 +166,8 @@ Partial Public Class frmNND
             For Each xe_OBJ In xdocDB.Element("Table").Element("OBJ").Elements("Element")
                 If xe_OBJ.Elements("OBJ_NND").Value = CStr(idNND) And xe_OBJ.Elements("OBJ_Number").Value = CStr(CheckListOBJ.OBJ) Then
                     search += 1
-                    ' Remarks are cut to 64 characters.
-                    xe_OBJ.Elements("OBJ_Remark").Value = Strings.Left(TextBox_OBJ_Discription.Text, 64)
+                    ' Remarks are cut to 64 characters; a record without a remark gets one here.
+                    xe_OBJ.SetElementValue("OBJ_Remark", Strings.Left(TextBox_OBJ_Discription.Text, 64))
                     Exit For
                 End If
             Next
