@@ -142,8 +142,9 @@ Partial Public Class frmNND
             For Each xe_OBJ In xdocDB.Element("Table").Element("OBJ").Elements("Element")
                 If xe_OBJ.Elements("OBJ_NND").Value = CStr(idNND) And xe_OBJ.Elements("OBJ_Number").Value = CStr(CheckListOBJ.OBJ) Then
                     search += 1
-                    ' Marks are cut to 8 characters. A record created below holds only the mark,
-                    ' not a remark; a record without a mark gets one here.
+                    ' Marks are cut to 8 characters. A record created below holds the mark, an
+                    ' empty remark and the filter off, as listOBJ makes them; a record without a
+                    ' mark gets one here.
                     xe_OBJ.SetElementValue("OBJ_Mark", Strings.Left(TextBox_OBJ_Mark.Text, 8))
                     Exit For
                 End If
@@ -153,6 +154,8 @@ Partial Public Class frmNND
                 xe_Element.Add(New XElement("OBJ_NND", idNND))
                 xe_Element.Add(New XElement("OBJ_Number", CheckListOBJ.OBJ))
                 xe_Element.Add(New XElement("OBJ_Mark", Strings.Left(TextBox_OBJ_Mark.Text, 8)))
+                xe_Element.Add(New XElement("OBJ_Remark", ""))
+                xe_Element.Add(New XElement("OBJ_Filter", False))
                 xdocDB.Element("Table").Element("OBJ").Add(xe_Element)
             End If
             ' The whole database file is rewritten on each edit.
@@ -175,7 +178,9 @@ Partial Public Class frmNND
                 Dim xe_Element As New XElement("Element", "")
                 xe_Element.Add(New XElement("OBJ_NND", idNND))
                 xe_Element.Add(New XElement("OBJ_Number", CheckListOBJ.OBJ))
+                xe_Element.Add(New XElement("OBJ_Mark", ""))
                 xe_Element.Add(New XElement("OBJ_Remark", Strings.Left(TextBox_OBJ_Discription.Text, 64)))
+                xe_Element.Add(New XElement("OBJ_Filter", False))
                 xdocDB.Element("Table").Element("OBJ").Add(xe_Element)
             End If
             xdocDB.Save(xdocDBfilename)
