@@ -433,6 +433,11 @@ Public Class listOBJ
         'if a virtual device - set up to 128 objects
         If virtualNND Then
             countOBJ = 128
+            ' A selected object's name and help are read by index, so they cover every listed one
+            ' (arrHelpDB too, since the loop below grows arrHelp to its size).
+            If UBound(arrName) < 127 Then ReDim Preserve arrName(127)
+            If UBound(arrHelp) < 127 Then ReDim Preserve arrHelp(127)
+            If UBound(arrHelpDB) < 127 Then ReDim Preserve arrHelpDB(127)
         Else
             countOBJ = strucMyNND.OBJs
         End If
