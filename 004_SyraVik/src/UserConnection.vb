@@ -55,7 +55,8 @@ Public Class UserConnection
             End SyncLock
             Dim strbuffer As String = strPending & System.Text.Encoding.ASCII.GetString(readBuffer, 0, bytesRead)
             ' No new read is started on this path, so a closed peer ends the read loop; any
-            ' exception below ends it the same way.
+            ' exception below ends it the same way and closes the link, so the client sees it
+            ' end and the next send to it fails.
             If bytesRead = 0 Then
                 'If no bytes were read server has close.
                 client.Close()
@@ -77,7 +78,7 @@ Public Class UserConnection
                 client.GetStream.BeginRead(readBuffer, 0, READ_BUFFER_SIZE, AddressOf StreamReceiver, Nothing)
             End SyncLock
         Catch ex As Exception
-
+            If client IsNot Nothing Then client.Close()
         End Try
 
     End Sub
