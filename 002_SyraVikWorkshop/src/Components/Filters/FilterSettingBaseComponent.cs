@@ -48,9 +48,11 @@ namespace SyraVik.Workshop.Components.Filters
         {
             get => _filter;
             // Assigning fills the UI from the new filter at once, so a null value fails inside
-            // SetUI. Use Reset to clear the panel instead of assigning null.
+            // SetUI. Use Reset to clear the panel instead of assigning null. The filter shown
+            // before is unsubscribed first.
             set
             {
+                if (_filter != null) _filter.PropertyChanged -= FilterOnPropertyChanged;
                 _filter = value;
                 SetUI();
             }
@@ -370,8 +372,8 @@ namespace SyraVik.Workshop.Components.Filters
             _enabledFilterCheckBox.Enabled = true;
             _colorFilterButton.Enabled = true;
             // Subscribe only after the controls are filled so the initial values do not come back
-            // through FilterOnPropertyChanged. Every set adds one more subscription unless ResetUI
-            // or Reset ran first.
+            // through FilterOnPropertyChanged. The Filter setter, ResetUI and Reset drop the
+            // previous subscription.
             _filter.PropertyChanged += FilterOnPropertyChanged;
             _tableLayoutPanel.ResumeLayout();
             _baseExpander.ResumeLayout();
