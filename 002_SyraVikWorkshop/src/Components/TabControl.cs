@@ -68,13 +68,13 @@ namespace SyraVik.Workshop.Components
                 
                 var tabTextSize = e.Graphics.MeasureString(TabPages[i].Text, Font);
 
-                // The selected tab uses TabPageHeaderSize and the others use
-                // ActiveTabPageHeaderSize when it is set.
+                // The selected tab uses ActiveTabPageHeaderSize when it is set and the others use
+                // TabPageHeaderSize.
                 if (i == SelectedIndex)
                 {
                     #region Увеличение размеров прямоугольника под текст
                     
-                    rectangle.Size = TabPageHeaderSize;
+                    rectangle.Size = ActiveTabPageHeaderSize.IsEmpty ? TabPageHeaderSize : ActiveTabPageHeaderSize;
                     
                     #endregion
 
@@ -88,7 +88,7 @@ namespace SyraVik.Workshop.Components
                 {
                     #region Увеличение размеров прямоугольника под текст
 
-                    rectangle.Size = ActiveTabPageHeaderSize.IsEmpty ? TabPageHeaderSize : ActiveTabPageHeaderSize;
+                    rectangle.Size = TabPageHeaderSize;
 
                     
                     #endregion
@@ -106,10 +106,10 @@ namespace SyraVik.Workshop.Components
 
         protected override void OnMouseClick(MouseEventArgs e)
         {
-            // Only the selected tab's close icon is hit-tested, where OnDrawItem draws it in a
-            // header of TabPageHeaderSize.
+            // Only the selected tab's close icon is hit-tested, where OnDrawItem draws it in the
+            // selected header's size.
             var rectangle = GetTabRect(SelectedIndex);
-            rectangle.Size = TabPageHeaderSize;
+            rectangle.Size = ActiveTabPageHeaderSize.IsEmpty ? TabPageHeaderSize : ActiveTabPageHeaderSize;
             rectangle = new Rectangle(rectangle.X + rectangle.Width - 16, (rectangle.Height-12)/2, 12, 12);
             if (!rectangle.Contains(e.X, e.Y)) return;
             
