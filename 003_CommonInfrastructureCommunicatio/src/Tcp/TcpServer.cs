@@ -33,13 +33,14 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp
         public int MaxConnections { get; }
 
         /// <summary>
-        /// With a timeout, this also waits up to Timeout for an accept signal. The AutoResetEvent
-        /// is consumed by the wait, so each read of this property can use up one signal.
+        /// With a timeout, this is where Open waits up to Timeout for the accept signal, before the
+        /// connections are counted. The AutoResetEvent is consumed by the wait, so each read of
+        /// this property can use up one signal.
         /// </summary>
         public bool CanConnect
         {
             get => Timeout > 0
-                ? CountConnections < MaxConnections && _acceptAutoResetEvent.WaitOne(Timeout)
+                ? _acceptAutoResetEvent.WaitOne(Timeout) && CountConnections < MaxConnections
                 : CountConnections < MaxConnections;
         }
 
@@ -84,9 +85,9 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp
         }
 
         /// <summary>
-        /// Each call posts one asynchronous accept. It waits for a signal, up to Timeout or with no
-        /// limit when Timeout is 0, then calls itself again while connections are allowed. This
-        /// keeps one accept outstanding per round.
+        /// Each call posts one asynchronous accept. It waits for its signal, with no limit when
+        /// Timeout is 0 and else up to Timeout in CanConnect, then calls itself again while
+        /// connections are allowed. This keeps one accept outstanding per round.
         /// </summary>
         public override void Open()
         {
@@ -102,7 +103,7 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp
                 }, Socket
             );
 
-            _acceptAutoResetEvent.WaitOne(Timeout != 0 ? Timeout : System.Threading.Timeout.Infinite);
+            if (Timeout <= 0) _acceptAutoResetEvent.WaitOne(System.Threading.Timeout.Infinite);
 
             if (_cancellationToken.IsCancellationRequested)
                 return;
