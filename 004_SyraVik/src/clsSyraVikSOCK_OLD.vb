@@ -152,6 +152,7 @@ Public Class clsSyraVikSOCK_OLD
         Static iPaket As Integer = 0
         Static iLast As Integer = 0
         Static iCount As Integer
+        Static iRest As Integer = 0
         Static uiInforeceived As UInt32 = 0
         Static can As clsUSB_SysTec.tCanMsgStruct = New clsUSB_SysTec.tCanMsgStruct
         ReDim Preserve can.m_bData(7)
@@ -164,6 +165,9 @@ Public Class clsSyraVikSOCK_OLD
                 Exit Sub
             End If
 
+            ' The bytes of a packet split over two reads stay at rx_id and count with the next read.
+            iCount += iRest
+            iRest = iCount And &HF
             iCount = iCount And &HFFFFFFF0
             rx_read += iCount >> 4
             Do While iCount > 0
@@ -211,6 +215,7 @@ Public Class clsSyraVikSOCK_OLD
                 iCount -= LEN_CAN_PACKET
             Loop
             If rx_id >= 4320 Then
+                Array.Copy(rx_arr, rx_id, rx_arr, 0, iRest)
                 rx_id = 0
             End If
             rx_avaible += 1
@@ -224,7 +229,7 @@ Public Class clsSyraVikSOCK_OLD
             End If
             SyncLock client.GetStream
                 Try
-                    client.GetStream.BeginRead(rx_arr, rx_id, MAX_TCP_PACKET, New AsyncCallback(AddressOf StreamReceiver), Nothing)
+                    client.GetStream.BeginRead(rx_arr, rx_id + iRest, MAX_TCP_PACKET, New AsyncCallback(AddressOf StreamReceiver), Nothing)
                 Catch ex As Exception
                     Dispose(True)
                 End Try
