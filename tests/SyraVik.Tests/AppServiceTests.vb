@@ -169,6 +169,7 @@ Public Class AppServiceTests
     ''' <summary>
     ''' A client whose CONNECT line is already waiting when its connection is made, as the APP
     ''' listener makes it, gets JOIN: the line is not raised before the APP handler is attached.
+    ''' A line that the commands cannot take ends the connection, which the client sees.
     ''' </summary>
     <Fact>
     Public Sub AppService_ConnectSentWithTheConnectionIsJoined()
@@ -182,6 +183,8 @@ Public Class AppServiceTests
                 Assert.Equal("JOIN", app.ReadLine())
                 app.Send("DISCONNECT")
                 WaitFor(Function() Not CType(GetType(SyraVik.modSocket).GetField("clientsAPP", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), Hashtable).Contains("T1"))
+                app.Send("MESS")
+                Assert.Equal(-1, app.GetStream.ReadByte())
             End Using
         Finally
             listener.Stop()

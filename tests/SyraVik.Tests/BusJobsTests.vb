@@ -167,18 +167,32 @@ Public Class BusJobsTests
         End SyncLock
     End Sub
 
-    ''' <summary>A node's answer to the info request reaches frmMain's handler as (CAN, NND, CRIS).</summary>
+    ''' <summary>
+    ''' A node's answer to the info request reaches frmMain's handler as (CAN, NND, CRIS). With Go
+    ''' boot on, the program answers it with the &H55 request.
+    ''' </summary>
     <Fact>
     Public Sub NodeAnswerIsReported()
         g_can = 1
         infos.Clear()
         AddHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo
+        Dim start As frmMain = StartForm
         Try
-            Using gw As New Gateway
+            Using gw As New Gateway, form As New frmMain
                 gw.Send(Gateway.Frame(0, 8, &H40000000UI Or &H10000442UI, &H41, &H50, &H50, &H20, 7, 1, 4, 1))
                 Assert.Equal({"1/22/1 10000000:41-50-50-20-07-01-04-01"}, infos.ToArray)
+
+                StartForm = form
+                isGoBoot = True
+                gw.Status(64)
+                gw.Send(Gateway.Frame(0, 8, &H40000000UI Or &H10000442UI, &H41, &H50, &H50, &H20, 7, 1, 4, 1))
+                Dim f() As Byte = gw.Read()
+                Assert.Equal(CByte(&H55), f(8))
+                isGoBoot = False
             End Using
         Finally
+            StartForm = start
+            byteWaitRequest = _WARNING
             RemoveHandler evCAN.evSyraVik_MessInfo, AddressOf OnInfo
         End Try
     End Sub

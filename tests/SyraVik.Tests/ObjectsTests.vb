@@ -16,6 +16,7 @@ Public Class ObjectsTests
 
     Private Const NND As Byte = &H20
     Private sent As New List(Of String)
+    Private lastBus As Byte
 
     ''' <summary>Bus 1 as frmMain.Load leaves it; the main window has another node (21) selected.</summary>
     Private Sub Setup()
@@ -35,6 +36,7 @@ Public Class ObjectsTests
 
     Private Sub OnSend(_can As Byte, _id As UInt32, _FF As Byte, _dlc As Byte, ByRef _arr As Byte())
         sent.Add(Hex(_id) & " " & BitConverter.ToString(_arr, 0, _dlc))
+        lastBus = _can
     End Sub
 
     ''' <summary>A frame from the gateway, handed on as clsSyraVikServer does.</summary>
@@ -99,6 +101,11 @@ Public Class ObjectsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Edits in the object control send _NewData frames: the value, the status, and D in the cross
+    ''' list, which clears the selected slot on the object's own bus and does nothing with no slot
+    ''' selected. Text dropped on the finder that is no object is ignored.
+    ''' </summary>
     <Fact>
     Public Sub ValueEdit_SendsNewDataFrame()
         Setup()
@@ -116,6 +123,24 @@ Public Class ObjectsTests
             sent.Clear()
             ctrl.NumericUpDown_Status.Value = 9
             Assert.Equal({"2841FC0 03-FF-00-00-00-00-00-09"}, sent.ToArray())
+
+            Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+            Dim key As Reflection.MethodInfo = GetType(ctrlOBJ).GetMethod("ListBox_Cross_KeyPress", flags)
+            sent.Clear()
+            ctrl.ListBox_Cross.SelectedIndex = -1
+            key.Invoke(ctrl, {ctrl.ListBox_Cross, New KeyPressEventArgs("D"c)})
+            Assert.Empty(sent)
+            ctrl.ListBox_Cross.SelectedIndex = 1
+            modCAN.g_can = 2
+            key.Invoke(ctrl, {ctrl.ListBox_Cross, New KeyPressEventArgs("D"c)})
+            modCAN.g_can = 1
+            Assert.Equal(1, lastBus)
+            Assert.StartsWith("2841FC0 03-", sent.Single())
+
+            sent.Clear()
+            GetType(ctrlOBJ).GetMethod("PictureBox_Finder_DragDrop", flags).Invoke(ctrl, {ctrl.PictureBox_Finder,
+                New DragEventArgs(New DataObject("Text", "pump"), 0, 0, 0, DragDropEffects.Link, DragDropEffects.Link)})
+            Assert.Empty(sent)
         End Using
         RemoveHandler modHwCAN.hwCAN.eventCANsend, AddressOf OnSend
     End Sub
@@ -198,6 +223,29 @@ Public Class ObjectsTests
         Return t
     End Function
 
+    ''' <summary>
+    ''' The main window's object list: a virtual node (serial 00000000) lists 128 objects, and any
+    ''' of them can be selected.
+    ''' </summary>
+    <Fact>
+    Public Sub ObjectList_VirtualNodeListsAllObjects()
+        Setup()
+        Dim dir As String = UpdateCheckTests.LoadCopy()
+        modStartUp.arrCAN(1).arrNND(NND).NND = NND
+        modStartUp.arrCAN(1).arrNND(NND).OBJs = 2
+        modStartUp.arrCAN(1).arrNND(NND).SerialStr = "00000000"
+        Using host As New Form, list As New listOBJ, c1 As New ctrlOBJ, c2 As New ctrlOBJ, c3 As New ctrlOBJ
+            host.Controls.Add(list) : host.Show()
+            list.FirstStart()
+            list.Initialize(1, modStartUp.arrCAN(1).arrNND(NND), c1, c2, c3)
+            Assert.Equal(128, list.Items.Count)
+            list.SelectedIndex = 100
+            Assert.Equal(100, list.OBJ)
+        End Using
+        RemoveHandler modHwCAN.hwCAN.eventCANsend, AddressOf OnSend
+        Directory.Delete(dir, True)
+    End Sub
+
     <Fact>
     Public Sub NodeWindow_ObjTab_MarkButton_AndObjsFileSavedAndLoaded()
         Setup()
@@ -205,6 +253,9 @@ Public Class ObjectsTests
         Dim objs As String = Path.Combine(dir, "n20.objs")
         Dim row As XElement = modStartUp.xdocDB.Root.Element("NND").Elements("Element").First(Function(x) x.Element("NND_Number").Value = "32")
         row.Element("NND_PathOBJ").Value = objs
+        ' Objects 0 and 1 have no records yet: the edits below make them.
+        modStartUp.xdocDB.Root.Element("OBJ").Elements("Element").Where(Function(x) x.Element("OBJ_NND").Value = "4" AndAlso CInt(x.Element("OBJ_Number").Value) < 2).Remove()
+        Dim objRow = Function(n As String) modStartUp.xdocDB.Root.Element("OBJ").Elements("Element").First(Function(x) x.Element("OBJ_NND").Value = "4" AndAlso x.Element("OBJ_Number").Value = n)
         modStartUp.arrCAN(1).arrNND(NND).NND = NND
         modStartUp.arrCAN(1).arrNND(NND).OBJs = 2
         modStartUp.arrCAN(1).arrNND(NND).SerialStr = "01020304"
@@ -215,15 +266,31 @@ Public Class ObjectsTests
         Try
             frm.Show()
             frm.TabControl_NND.SelectedTab = frm.TabPage_OBJ
-            frm.TabPage_OBJ.Controls.OfType(Of listOBJ)().First().SelectedIndex = 1
+            Dim list As listOBJ = frm.TabPage_OBJ.Controls.OfType(Of listOBJ)().First()
+            list.SelectedIndex = 1
             ' Mark: the first click opens the box, the second saves it to TBus (node row 4). The
             ' designer hides the button and the Init group, and nothing in the program shows them.
             frm.Button_OBJ_Mark.Visible = True
             frm.Button_OBJ_Mark.PerformClick()
             frm.TextBox_OBJ_Mark.Text = "Pump"
             frm.Button_OBJ_Mark.PerformClick()
-            Assert.Equal("Pump", modStartUp.xdocDB.Root.Element("OBJ").Elements("Element").First(Function(x) x.Element("OBJ_NND").Value = "4" AndAlso x.Element("OBJ_Number").Value = "1").Element("OBJ_Mark").Value)
+            Assert.Equal("Pump", objRow("1").Element("OBJ_Mark").Value)
             Assert.Contains("Pump", IO.File.ReadAllText(Path.Combine(dir, "TBus-5.0.xml")))
+            ' The remark joins the record the mark made; object 0 gets a remark first, then a mark.
+            frm.Button_OBJ_Discription.Visible = True
+            frm.Button_OBJ_Discription.PerformClick()
+            frm.TextBox_OBJ_Discription.Text = "Main pump"
+            frm.Button_OBJ_Discription.PerformClick()
+            list.SelectedIndex = 0
+            frm.Button_OBJ_Discription.PerformClick()
+            frm.TextBox_OBJ_Discription.Text = "Valve"
+            frm.Button_OBJ_Discription.PerformClick()
+            frm.Button_OBJ_Mark.PerformClick()
+            frm.TextBox_OBJ_Mark.Text = "V1"
+            frm.Button_OBJ_Mark.PerformClick()
+            Assert.Equal("Main pump", objRow("1").Element("OBJ_Remark").Value)
+            Assert.Equal("V1", objRow("0").Element("OBJ_Mark").Value)
+            Assert.Equal(2, list.Items.Count)
 
             ' Save OBJ data: status, cross and value of each object, as the node reports them.
             frm.GroupBox_OBJ_Init.Visible = True

@@ -69,6 +69,24 @@ namespace SyraVik.Workshop.Tests.Commons
             server.Stop();
             session.Dispose();
             Assert.True(stopped);
+
+            // With a timeout and room for two, the client after the first is accepted too.
+            port = FreePort();
+            var two = new TcpTwoWayServer(new IPEndPoint(IPAddress.Loopback, port), 5000, 10, 1000, 16, 16, 2);
+            two.Start();
+            using (var first = new System.Net.Sockets.TcpClient())
+            using (var second = new System.Net.Sockets.TcpClient())
+            {
+                for (var tries = 0; !first.Connected; tries++)
+                {
+                    try { first.Connect(IPAddress.Loopback, port); }
+                    catch (SocketException) when (tries < 50) { Thread.Sleep(20); }
+                }
+                second.Connect(IPAddress.Loopback, port);
+                for (var i = 0; i < 100 && two.CountConnections < 2; i++) Thread.Sleep(20);
+                Assert.Equal(2, two.CountConnections);
+            }
+            two.Stop();
         }
 
         [Fact]
