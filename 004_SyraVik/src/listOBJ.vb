@@ -433,11 +433,6 @@ Public Class listOBJ
         'if a virtual device - set up to 128 objects
         If virtualNND Then
             countOBJ = 128
-            ' A selected object's name and help are read by index, so they cover every listed one
-            ' (arrHelpDB too, since the loop below grows arrHelp to its size).
-            If UBound(arrName) < 127 Then ReDim Preserve arrName(127)
-            If UBound(arrHelp) < 127 Then ReDim Preserve arrHelp(127)
-            If UBound(arrHelpDB) < 127 Then ReDim Preserve arrHelpDB(127)
         Else
             countOBJ = strucMyNND.OBJs
         End If
@@ -656,6 +651,10 @@ Public Class listOBJ
             Exit Sub
         Else
             If i <> -1 And Not bCheckFiltr Then
+                ' A virtual node lists more objects than the arrays hold, so they grow to the
+                ' selected one, as ViewList_OBJ grows them for a stored object.
+                If i > UBound(arrName) Then ReDim Preserve arrName(i)
+                If i > UBound(arrHelp) Then ReDim Preserve arrHelp(i)
                 mesStr = arrName(i) & ""
 
                 If arrHelp(i) <> Nothing Then
