@@ -167,6 +167,12 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp
             _listenerThread = null;
             Close();
 
+            // The accepted clients are released and closed with the listener.
+            foreach (var session in _sessions.Values) ReleaseTcpClientCommunicator(session);
+            foreach (var socket in _sockets) socket.Close();
+            _sessions.Clear();
+            _sockets.Clear();
+
             Stopped?.Invoke();
         }
 

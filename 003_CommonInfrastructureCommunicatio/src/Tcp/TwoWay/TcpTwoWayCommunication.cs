@@ -217,14 +217,15 @@ namespace CommonInfrastructure.Communication.Sockets.Tcp.TwoWay
 
         /// <summary>
         /// Cancel comes before Set, so the woken sending thread sees cancellation and returns
-        /// instead of sending.
+        /// instead of sending. A session that was not started, or is stopped again, has no
+        /// threads to wait for.
         /// </summary>
         public override void Stop()
         {
             _cancellationTokenSource.Cancel();
-            _sendManualResetEventSlim.Set();
-            _receivingThread.Join();
-            _sendingThread.Join();
+            _sendManualResetEventSlim?.Set();
+            _receivingThread?.Join();
+            _sendingThread?.Join();
             _receivingThread = null;
             _sendingThread = null;
         }
