@@ -43,7 +43,12 @@ Partial Public Class frmNND
                         newNndRow.Add(New XElement("NND_CRIS", find_CRIS(mNND)))
                         newNndRow.Add(New XElement("NND_MCU", mMCU))
                         newNndRow.Add(New XElement("NND_Mark"))
+                        newNndRow.Add(New XElement("NND_Remark"))
                         newNndRow.Add(New XElement("NND_PathAPP"))
+                        newNndRow.Add(New XElement("NND_PathBOOT"))
+                        newNndRow.Add(New XElement("NND_PathHASH"))
+                        newNndRow.Add(New XElement("NND_PathOBJ"))
+                        newNndRow.Add(New XElement("NND_FLASHUtil"))
                         newNndRow.Add(New XElement("NND_Manufacture"))
                         newNndRow.Add(New XElement("NND_OBJs"))
                         newNndRow.Add(New XElement("NND_OBJmodelID"))
@@ -104,11 +109,13 @@ Partial Public Class frmNND
                         Case Is > 1
                             'Select program from my_prog
                             Button_ChangePROG.Visible = True
-                            For Each elemDB As XElement In xdocDB.Element("Table").Element("NND").Elements("Element")
+                            ' A new record is not in the table yet, so it is searched after the table,
+                            ' and it gets its NND_PROG child here.
+                            For Each elemDB As XElement In xdocDB.Element("Table").Element("NND").Elements("Element").Concat({newNndRow})
                                 If (elemDB.Elements("NND_Number").Value = mNND) Then
                                     For Each elemDB1 As XElement In xdocDB.Element("Table").Element("PROG").Elements("Element")
                                         If (elemDB1.Elements("PROG_MCU").Value = answID_MCU) Then
-                                            elemDB.Elements("NND_PROG").Value = elemDB1.Elements("ID_PROG").Value
+                                            elemDB.SetElementValue("NND_PROG", elemDB1.Elements("ID_PROG").Value)
                                             Exit For
                                         End If
                                     Next
@@ -148,10 +155,9 @@ Partial Public Class frmNND
                             Try
                                 ' NextNode walks sibling nodes in document order, so this steps
                                 ' through the whole PROG table, not only programs of the node's
-                                ' MCU. When a node is missing, Nothing reaches PreviousNode and
-                                ' the exception sends the choice back to the first PROG element.
-                                nElem = elemPROG.NextNode.NextNode ' (content)[next](set)
-                                nElem = nElem.PreviousNode        ' [previous](content)(set)
+                                ' MCU. After the last PROG element First throws, and the exception
+                                ' sends the choice back to the first PROG element.
+                                nElem = elemPROG.ElementsAfterSelf().First() ' [next](set)
                             Catch ex As Exception
                                 nElem = xdocDB.Element("Table").Element("PROG").Element("Element")
                             End Try
