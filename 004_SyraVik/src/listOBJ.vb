@@ -450,11 +450,12 @@ Public Class listOBJ
             ' reattaches the handler even when reading the database fails.
             RemoveHandler ItemCheck, AddressOf CheckedListBox_OBJ_ItemCheck
             Me.BeginUpdate()
-            bFiltr = False
             ' myOBJ serves as the loop counter and is set to _WARNING afterwards, so the selection
             ' is not kept across a reload.
             For myOBJ = 0 To countOBJ - 1
                 tempstr = byteHEX(myOBJ) & " - "
+                ' The filter flag is read per object; an object without a record is unchecked.
+                bFiltr = False
                 For Each row In xdocDB.Element("Table").Element("OBJ").Elements("Element")
                     If row.Elements("OBJ_NND").Value = idNND And _
                        row.Elements("OBJ_Number").Value = myOBJ Then
@@ -475,9 +476,8 @@ Public Class listOBJ
                                 tempstr &= " " & char_slash & " " & arrHelp(myOBJ)
                             End If
 
-                            bFiltr = CBool(row.Element("OBJ_Filter").Value)
-
                         End If
+                        bFiltr = CBool(row.Element("OBJ_Filter").Value)
 
                     End If
                 Next
