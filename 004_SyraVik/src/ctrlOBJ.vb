@@ -1225,9 +1225,11 @@ Public Class ctrlOBJ
             strTXT = modMCS51.byteHEX(myOBJ.CAN) & modMCS51.byteHEX(myOBJ.NND) & modMCS51.byteHEX(myOBJ.Number) & modMCS51.byteHEX(myOBJ.STATUS) & _
                                                 Chr(&H95) & myOBJ.Name & Chr(&H95) & myOBJ.Help
 
-            ' DoDragDrop returns only after the drop ends, so the two lines below run afterwards.
-            tmp.DoDragDrop(strTXT, DragDropEffects.Link)
+            ' The finder takes no drop of its own link while the drag runs. DoDragDrop returns only
+            ' after the drop ends, so the two lines below run afterwards.
             PictureBox_Finder.AllowDrop = False
+            tmp.DoDragDrop(strTXT, DragDropEffects.Link)
+            PictureBox_Finder.AllowDrop = True
             self_drag = True
         Catch ex As Exception
 
@@ -1321,14 +1323,14 @@ Public Class ctrlOBJ
         End If
         ' Pressing always sends a change event. Releasing sends a second one only when status bit
         ' 1 is clear.
-        SendCanMsg_OBJ(myOBJ.CAN, messOBJ._Event, myOBJ.NND, myOBJ.Number, myOBJ.STATUS, eventOBJ._change, typeOBJ._Status)
+        SendCanMsg_OBJ(myOBJ.CAN, messOBJ._Event, myOBJ.NND, myOBJ.Number, stat, eventOBJ._change, typeOBJ._Status)
     End Sub
     Private Sub Button_State_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Button_State.MouseUp
         Dim stat As Byte
         stat = myOBJ.STATUS
         If (myOBJ.STATUS And 2) = 0 Then
             stat = stat And (Not 2 ^ 2)
-            SendCanMsg_OBJ(g_can, messOBJ._Event, myOBJ.NND, myOBJ.Number, myOBJ.STATUS, eventOBJ._change, typeOBJ._Status)
+            SendCanMsg_OBJ(myOBJ.CAN, messOBJ._Event, myOBJ.NND, myOBJ.Number, stat, eventOBJ._change, typeOBJ._Status)
         End If
     End Sub
 
