@@ -194,9 +194,13 @@ Partial Public Class frmNND
                 If xe_NND.Elements("NND_Number").Value = CStr(mNND) Then
                     ' The typed text is read as hex and stored in decimal, for example "1F" is
                     ' saved as "31" and read back as 31. Empty or non-hex text, or a value above
-                    ' FF, throws. The match uses NND_Number alone, and only the first match is
+                    ' FF, is ignored. The match uses NND_Number alone, and only the first match is
                     ' updated.
-                    xe_NND.Elements("NND_OBJs").Value = CByte("&h" & TextBox_ALL_OBJ.Text)
+                    Try
+                        xe_NND.Elements("NND_OBJs").Value = CByte("&h" & TextBox_ALL_OBJ.Text)
+                    Catch ex As Exception
+                        Exit Sub
+                    End Try
                     arrCAN(mCAN).arrNND(mNND).OBJs = CByte(xe_NND.Elements("NND_OBJs").Value)
                     xdocDB.Save(xdocDBfilename)
                     Exit For
