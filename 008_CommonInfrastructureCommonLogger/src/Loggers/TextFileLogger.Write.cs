@@ -31,6 +31,7 @@ namespace CommonInfrastructure.Common.Loggers.Loggers
 
         protected override void SetSettings(Dictionary<string, string> settings)
         {
+            _settings.Dispose();
             _settings = new TextFileLoggerSettings();
         }
 

@@ -4,7 +4,7 @@ using CommonInfrastructure.Common.Loggers.Settings;
 
 namespace CommonInfrastructure.Common.Loggers.Loggers
 {
-    public sealed partial class TextFileLogger : Logger, ILogger
+    public sealed partial class TextFileLogger : Logger, ILogger, IDisposable
     {
         private TextFileLoggerSettings _settings;
 
@@ -22,5 +22,14 @@ namespace CommonInfrastructure.Common.Loggers.Loggers
         /// copied.
         /// </summary>
         public TextFileLogger(TextFileLoggerSettings settings) => _settings = settings;
+
+        /// <summary>
+        /// Saves what is queued, then closes the settings' file.
+        /// </summary>
+        public new void Dispose()
+        {
+            base.Dispose();
+            _settings.Dispose();
+        }
     }
 }

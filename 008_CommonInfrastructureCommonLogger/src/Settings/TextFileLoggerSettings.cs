@@ -4,7 +4,7 @@ using System.Reflection;
 
 namespace CommonInfrastructure.Common.Loggers.Settings
 {
-    public class TextFileLoggerSettings
+    public class TextFileLoggerSettings : IDisposable
     {
         public const string FileExtension = ".txt";
         public const string FileSearchPattern = "*.txt";
@@ -25,5 +25,10 @@ namespace CommonInfrastructure.Common.Loggers.Settings
             // follows the working directory.
             Stream = new FileStream("1.txt", FileMode.Append);
         }
+
+        /// <summary>
+        /// Closes the file, so that the next settings can open it again.
+        /// </summary>
+        public void Dispose() => Stream.Dispose();
     }
 }
