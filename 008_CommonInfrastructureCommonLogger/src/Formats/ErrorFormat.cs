@@ -11,10 +11,10 @@ namespace CommonInfrastructure.Common.Loggers.Formats
 
         public string Format(string format, object arg, IFormatProvider formatProvider)
         {
-            // A bare {0} passes a null format and throws; any specifier, such as {0:x}, is
-            // accepted and ignored.
+            // A bare {0} passes a null format and gives the argument's text; any specifier, such
+            // as {0:x}, is accepted and ignored.
             if (string.IsNullOrEmpty(format))
-                throw new ArgumentNullException(nameof(format));
+                return arg.ToString();
 
             var result = arg.ToString();
             
