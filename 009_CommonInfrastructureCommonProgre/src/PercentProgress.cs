@@ -140,6 +140,15 @@ namespace CommonInfrastructure.Common.Progresses
             OnSet();
         }
 
+        /// <inheritdoc />
+        public override void Reset()
+        {
+            // Reset restores the 0 to 100 range, so the percent unit follows it.
+            _percent = Math.Abs(MaxPercentValue - MinPercentValue)/MaxPercentValue;
+
+            base.Reset();
+        }
+
         #endregion
     }
 }
