@@ -106,6 +106,9 @@ namespace SyraVik.Workshop.Components
 
         protected override void OnMouseClick(MouseEventArgs e)
         {
+            base.OnMouseClick(e);
+            if (SelectedIndex < 0) return;
+
             // Only the selected tab's close icon is hit-tested, where OnDrawItem draws it in the
             // selected header's size.
             var rectangle = GetTabRect(SelectedIndex);
