@@ -37,9 +37,9 @@ namespace SyraVik.Workshop.Repositories
         public CanInterfaceRepository() => _entities = new List<CanInterface>();
 
         /// <summary>
-        /// Entities passed here are not subscribed to, so their changes raise no Edited event.
+        /// Entities passed here are subscribed to as in AddRange, so their changes raise Edited.
         /// </summary>
-        public CanInterfaceRepository(IEnumerable<CanInterface> entities) : this() => _entities.AddRange(entities);
+        public CanInterfaceRepository(IEnumerable<CanInterface> entities) : this() => AddRange(entities);
 
         #endregion
         #region Methods
