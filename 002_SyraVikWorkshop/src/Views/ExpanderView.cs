@@ -131,7 +131,7 @@ namespace SyraVik.Workshop.Views
 
         public uint ContentMaxHeight
         {
-            get => (uint)(MaximumSize.Height + HeaderHeight);
+            get => (uint)(MaximumSize.Height - HeaderHeight);
             set => MaximumSize = new Size(Content.MaximumSize.Width, (int)(value + HeaderHeight));
         }
 
