@@ -250,9 +250,6 @@ Public Class clsSyraVikModule_
                             ' field.
                             ticks = Runtime.InteropServices.Marshal.ReadInt32(rx_arr, i)
 
-                            If cCanMsg.m_bDLC = &HF1 Then
-                                cCanMsg.m_bFF = cCanMsg.m_bFF + &H40 'MSG_RTR
-                            End If
                             If (cCanMsg.m_bDLC > 8) Then
                                 cCanMsg.m_bDLC = 0 '// SIG ERROR HW
                             End If
@@ -263,6 +260,10 @@ Public Class clsSyraVikModule_
                                 cCanMsg.m_bFF = &H80 'MSG_EXTENDED;
                             Else
                                 cCanMsg.m_bFF = 0
+                            End If
+                            ' A remote request carries the &HF1 mark that the send ORs into byte 3.
+                            If (rx_arr(i - 1) And &HF1) = &HF1 Then
+                                cCanMsg.m_bFF = cCanMsg.m_bFF + &H40 'MSG_RTR
                             End If
                             ' Keep only the 29 ID bits, which drops the extended flag.
                             cCanMsg.m_dwID = cCanMsg.m_dwID And &H1FFFFFFF
@@ -342,9 +343,6 @@ Public Class clsSyraVikModule_
                 rx_id += 3
 
                 cCanMsg.m_bDLC = rx_arr(rx_id) >> 3
-                If cCanMsg.m_bDLC = &HF1 Then
-                    cCanMsg.m_bFF = cCanMsg.m_bFF + &H40 'MSG_RTR
-                End If
                 If (cCanMsg.m_bDLC > 8) Then
                     cCanMsg.m_bDLC = 0 '// SIG ERROR HW
                 End If
@@ -355,6 +353,10 @@ Public Class clsSyraVikModule_
                     cCanMsg.m_bFF = &H80 'MSG_EXTENDED;
                 Else
                     cCanMsg.m_bFF = 0
+                End If
+                ' A remote request carries the &HF1 mark that the send ORs into byte 3.
+                If (rx_arr(rx_id - 1) And &HF1) = &HF1 Then
+                    cCanMsg.m_bFF = cCanMsg.m_bFF + &H40 'MSG_RTR
                 End If
                 cCanMsg.m_dwID = cCanMsg.m_dwID And &H1FFFFFFF
                 rx_id += 4

@@ -180,9 +180,6 @@ Public Class clsSyraVikSOCK_OLD
 
                 rx_id += 3
                 can.m_bDLC = rx_arr(rx_id) >> &H3
-                If can.m_bDLC = &HF1 Then
-                    can.m_bFF += &H40
-                End If
                 If can.m_bDLC > 8 Then
                     can.m_bDLC = 0
                 End If
@@ -192,6 +189,10 @@ Public Class clsSyraVikSOCK_OLD
                     can.m_bFF = &H80
                 Else
                     can.m_bFF = 0
+                End If
+                ' A remote request carries the &HF1 mark that the send ORs into byte 3.
+                If (rx_arr(rx_id - 1) And &HF1) = &HF1 Then
+                    can.m_bFF += &H40
                 End If
                 can.m_dwID = can.m_dwID And &H1FFFFFFF
                 rx_id += &H4
