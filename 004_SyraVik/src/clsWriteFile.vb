@@ -111,6 +111,8 @@ Public Class clsWriteFile_TEMP
 
         If ar.IsCompleted Then
         End If
+        ' Ends the write; a write that failed, such as on a full disk, throws its error here.
+        Me.mFS.EndWrite(ar)
 
         Try
             mBGW.ReportProgress(100)
