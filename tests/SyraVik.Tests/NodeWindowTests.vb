@@ -1,4 +1,5 @@
 Imports System.Windows.Forms
+Imports System.Xml.Linq
 Imports System.IO
 Imports Xunit
 
@@ -18,6 +19,27 @@ Public Class NodeWindowTests
             Dim el = n.DB().Element("Table").Element("NND").Elements("Element").First(Function(x) x.Element("NND_Number").Value = "32")
             Assert.Equal("Pack A", el.Element("NND_Mark").Value)
             Assert.Contains("[Pack A]", f.Text)
+        End Using
+        ' Node 37 has no record, and its MCU gets a second program (PROG 4, the last).
+        Using n As New NodeFixture
+            Dim prog As New XElement(SyraVik.modStartUp.xdocDB.Root.Element("PROG").Elements().ElementAt(1))
+            prog.Element("ID_PROG").Value = "4"
+            SyraVik.modStartUp.xdocDB.Root.Element("PROG").Add(prog)
+            Dim f As SyraVik.frmNND = n.Open(&H25)
+            f.TabControl_NND.SelectedTab = f.TabPage_Common
+            f.Button_ChangeMCU.PerformClick()
+            f.ComboBox_SelectMSU.Text = "STM32F4xxxG"
+            f.Button_ChangeMCU.PerformClick()
+            f.Button_NND_Discription.PerformClick()
+            f.TextBox_NND_Discription.Text = "Spare"
+            f.Button_NND_Discription.PerformClick()
+            Dim row = Function() n.DB().Element("Table").Element("NND").Elements("Element").First(Function(x) x.Element("NND_Number").Value = "37")
+            Assert.Equal({"2", "2", "Spare"}, {row().Element("NND_MCU").Value, row().Element("NND_PROG")?.Value, row().Element("NND_Remark")?.Value})
+            ' With the picker open, the program steps to the next PROG row, to the last one too.
+            f.Button_ChangeMCU.PerformClick()
+            n.Call("Button_ChangePROG_Click", f.Button_ChangePROG, EventArgs.Empty)
+            n.Call("Button_ChangePROG_Click", f.Button_ChangePROG, EventArgs.Empty)
+            Assert.Equal("4", row().Element("NND_PROG").Value)
         End Using
     End Sub
 

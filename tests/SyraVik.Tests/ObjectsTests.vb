@@ -137,6 +137,17 @@ Public Class ObjectsTests
             Assert.Equal(1, lastBus)
             Assert.StartsWith("2841FC0 03-", sent.Single())
 
+            ' The state button (status 9, bit 1 clear): pressing sends bit 2 set, releasing sends
+            ' it clear, both on the object's bus.
+            sent.Clear()
+            modCAN.g_can = 2
+            Dim click As New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)
+            GetType(ctrlOBJ).GetMethod("Button_State_MouseDown", flags).Invoke(ctrl, {ctrl.Button_State, click})
+            GetType(ctrlOBJ).GetMethod("Button_State_MouseUp", flags).Invoke(ctrl, {ctrl.Button_State, click})
+            modCAN.g_can = 1
+            Assert.Equal(1, lastBus)
+            Assert.Equal({"0D", "09"}, sent.Select(Function(x) x.Split("-"c)(2)).ToArray())
+
             sent.Clear()
             GetType(ctrlOBJ).GetMethod("PictureBox_Finder_DragDrop", flags).Invoke(ctrl, {ctrl.PictureBox_Finder,
                 New DragEventArgs(New DataObject("Text", "pump"), 0, 0, 0, DragDropEffects.Link, DragDropEffects.Link)})
@@ -291,6 +302,15 @@ Public Class ObjectsTests
             Assert.Equal("Main pump", objRow("1").Element("OBJ_Remark").Value)
             Assert.Equal("V1", objRow("0").Element("OBJ_Mark").Value)
             Assert.Equal(2, list.Items.Count)
+            ' The filter boxes: object 0 is on, object 1 has no record and stays off.
+            objRow("0").Element("OBJ_Filter").Value = "True"
+            objRow("1").Remove()
+            list.ViewList_OBJ(-1)
+            Assert.Equal({True, False}, {list.GetItemChecked(0), list.GetItemChecked(1)})
+            ' Enter in the objects count box with no number in it changes nothing.
+            frm.TextBox_ALL_OBJ.Text = ""
+            GetType(frmNND).GetMethod("TextBox_ALL_OBJ_KeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frm, {frm.TextBox_ALL_OBJ, New KeyEventArgs(Keys.Enter)})
+            Assert.Equal(2, CInt(modStartUp.arrCAN(1).arrNND(NND).OBJs))
 
             ' Save OBJ data: status, cross and value of each object, as the node reports them.
             frm.GroupBox_OBJ_Init.Visible = True

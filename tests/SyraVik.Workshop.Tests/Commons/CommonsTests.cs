@@ -64,9 +64,13 @@ namespace SyraVik.Workshop.Tests.Commons
                 client.ReceiveTimeout = 5000;
                 while (read < 16) read += client.GetStream().Read(answer, read, 16 - read);
                 Assert.Equal(frame.Reverse().ToArray(), answer);
+
+                // Stop closes the accepted client too.
+                server.Stop();
+                Assert.Equal(0, client.GetStream().Read(answer, 0, 16));
+                Assert.Equal(0, server.CountConnections);
             }
 
-            server.Stop();
             session.Dispose();
             Assert.True(stopped);
 
@@ -164,6 +168,13 @@ namespace SyraVik.Workshop.Tests.Commons
                 logger.Write("line 7");
                 var lines = ReadShared(Path.Combine(folder, "1.txt")).Split(new[] { Environment.NewLine }, StringSplitOptions.RemoveEmptyEntries);
                 Assert.Equal(Enumerable.Range(0, 8).Select(i => "line " + i), lines);
+
+                // A disposed logger closes its file, so the next one can append to it.
+                ((IDisposable) logger).Dispose();
+                var next = new TextFileLoggerFactory().Create();
+                for (var i = 8; i < 16; i++) next.Write("line " + i);
+                Assert.Equal(16, ReadShared(Path.Combine(folder, "1.txt")).Split(new[] { Environment.NewLine }, StringSplitOptions.RemoveEmptyEntries).Length);
+                ((IDisposable) next).Dispose();
             }
             finally
             {
